@@ -1,0 +1,239 @@
+Imports System.Drawing
+Imports System.Windows.Forms
+Imports Microsoft.DirectX
+Imports Microsoft.DirectX.Direct3D
+
+''' <summary>
+''' Same scene as RenderToTexture. The difference is that the first pass points the device's render
+''' target at the texture's top surface by hand instead of using a RenderToSurface object.
+''' </summary>
+Public Class RenderToTextureOldStyle
+    Inherits DXTTesterExt.BaseExample
+    Implements DXTTesterExt.IExample
+
+    ''' <summary>
+    ''' Shared by the viewport and the texture. The border rectangle's 255 is this value minus one.
+    ''' </summary>
+    Private Const RTS_SIZE As Integer = 256
+
+#Region "Init and cleanup"
+    ''' <summary>
+    ''' Draw the box
+    ''' </summary>
+    Private Sub DrawBox(ByVal Rot As Single)
+        'Get the world matrix
+        Dim matSet As Matrix = Matrix.Identity
+
+        'Set
+        matSet = Matrix.Identity
+        ' Pitch follows sin(Rot)/2, so the tilt stays within ±0.5 radians while yaw keeps growing.
+        matSet.Multiply(Matrix.RotationYawPitchRoll(Rot, Math.Sin(Rot) / 2, 0))
+        DXTools.GraphicsHelpers.SetWorldMatrix(matSet)
+
+        'Draw the object
+        DXTools.Cameras.SetCurrentCamera("BoxCam", True)
+        DXTools.DrawingHelpers.DrawMesh("Box", True, True)
+    End Sub
+
+    ''' <summary>
+    ''' Draw the sky
+    ''' </summary>
+    Private Sub DrawSky(ByVal Rot As Single)
+        'Get the world matrix
+        Dim matSet As Matrix = Matrix.Identity
+
+        'Set
+        matSet = Matrix.Identity
+        matSet.Multiply(Matrix.RotationYawPitchRoll(Rot, Math.Sin(Rot) / 2, 0))
+        DXTools.GraphicsHelpers.SetWorldMatrix(matSet)
+
+        'Draw the object
+        DXTools.Cameras.SetCurrentCamera("SkyCam", True)
+        DXTools.DrawingHelpers.DrawMesh("Sky", True, True)
+    End Sub
+#End Region
+
+    Public Sub Run() Implements DXTTesterExt.IExample.Run
+        ' lngRotationTick starts at 0, so the first frame steps. 100000 ticks is 10 ms, which caps
+        ' the turn at 0.01 radians per 10 ms.
+        Dim lngRotationTick As Long, sngRotation As Single
+        Dim surfaceRect As RectangleF
+        Dim intX As Integer, objSurface As Surface, objOtherSurface As Surface
+        Dim objError As Exception
+        Dim objDevice As Device
+
+        'Init
+        DoInit()
+
+        'Load the surface for the texture
+        objDevice = DXTools.Graphics.GetCurrentD3DDevice
+        ' Top-level surface of the render target texture. The first pass draws into it.
+        objOtherSurface = DXTools.Textures.ReturnTexture("RenderTarget").GetSurfaceLevel(0)
+        ' The current back buffer, kept so it can be restored after each off-screen pass.
+        objSurface = objDevice.GetRenderTarget(0)
+
+        'Loop
+        Do While mobjForm.Created
+            'Should we rotate or wait a bit?
+            If Now.Ticks > lngRotationTick + 100000 Then sngRotation += 0.01 : lngRotationTick = Now.Ticks
+
+            'Setup the scene
+            Try
+                ' The target is switched only after this call. If the call fails, the back buffer
+                ' is still current when the loop exits.
+                DXTools.Graphics.BeginScene(True, False, "RenderToTextureVP")
+            Catch objError
+                MsgBox("This example cannot run on this machine.")
+                Exit Do
+            End Try
+
+            'Set the texture as the render target
+            objDevice.SetRenderTarget(0, objOtherSurface)
+
+            'Draw the mesh
+            DrawSky(sngRotation)
+
+            'Draw the lines on the texture
+            DXTools.DrawingHelpers.BeginLineDrawing()
+            ' Eleven rectangles, each inset one more pixel, draw an eleven-pixel semi-transparent
+            ' border at alpha 192.
+            surfaceRect = New RectangleF(0, 0, 255, 255)
+            For intX = 0 To 10
+                DXTools.DrawingHelpers.DrawRectangle(surfaceRect, Color.FromArgb(192, 255, 255, 255))
+                surfaceRect.Inflate(-1, -1)
+            Next
+            DXTools.DrawingHelpers.EndLineDrawing()
+
+            'Render the scene
+            DXTools.Graphics.EndScene(False, Filter.None, -1)
+
+            'Set the surface to the back buffer again
+            objDevice.SetRenderTarget(0, objSurface)
+
+            'Setup the scene
+            DXTools.Graphics.BeginScene(True, False, "{58A6DD2B-BFBF-4542-B931-9FF95A82F0B9}")
+
+            'Draw the mesh
+            DrawSky(sngRotation)
+            ' Runs after the back buffer is restored. Drawing the box while its texture was still
+            ' the render target would sample the surface being written.
+            DrawBox(sngRotation)
+
+            'Render the scene
+            DXTools.Graphics.EndScene(True, Filter.None, -1)
+
+            'Check events
+            Application.DoEvents()
+        Loop
+
+        'Cleanup
+        objOtherSurface.Dispose() : objOtherSurface = Nothing
+        ' Both surfaces are held across the loop and released here, also after Exit Do on failure.
+        ' They were fetched after DoInit, so they are released before DoCleanUp.
+        objSurface.Dispose() : objSurface = Nothing
+        DoCleanUp()
+    End Sub
+
+#Region "Init and Cleanup"
+    ''' <summary>
+    ''' Mirrors the two AddHandler calls at the end of DoInit.
+    ''' </summary>
+    Protected Overrides Sub DoCleanUp()
+        'Remove
+        RemoveHandler mobjForm.Click, AddressOf Form_Click
+        RemoveHandler mobjForm.KeyDown, AddressOf Form_KeyDown
+        MyBase.DoCleanUp()
+    End Sub
+
+    ''' <summary>
+    ''' Init
+    ''' </summary>
+    Protected Overrides Sub DoInit(Optional ByVal Windowed As Boolean = True, Optional ByVal Software As Boolean = False, Optional ByVal Depth As Microsoft.DirectX.Direct3D.DepthFormat = Microsoft.DirectX.Direct3D.DepthFormat.D16)
+        ' Software and Depth are ignored in the base call, so hardware and D16 are always used.
+        Dim objDevice As Device
+        Dim objMesh As DXTools.Mesh
+
+        'Call the inherited version
+        MyBase.DoInit(Windowed, False, Microsoft.DirectX.Direct3D.DepthFormat.D16)
+
+        'Get the D3d Device
+        objDevice = DXTools.Graphics.GetCurrentD3DDevice
+
+        'Load
+        objMesh = New DXTools.Mesh
+        ' Managed-pool meshes keep a system copy that Direct3D restores after a device reset.
+        objMesh.Mesh = Microsoft.DirectX.Direct3D.Mesh.FromStream(LoadResource("SkyBox.X", "DX9Tools_Tester."), MeshFlags.Managed, objDevice)
+        objMesh.Materials.Add("White")
+        objMesh.Textures.Add("Back")
+        DXTools.Meshes.AddMesh("Sky", objMesh)
+
+        objMesh = New DXTools.Mesh
+        objMesh.Mesh = Microsoft.DirectX.Direct3D.Mesh.FromStream(LoadResource("Box.X", "DX9Tools_Tester."), MeshFlags.Managed, objDevice)
+        objMesh.Materials.Add("White")
+        objMesh.Textures.Add("RenderTarget")
+        DXTools.Meshes.AddMesh("Box", objMesh)
+
+        'Create the material
+        DXTools.Materials.AddMaterial("White", Color.White, Color.White, False)
+
+        'Create the viewport
+        DXTools.Viewports.AddViewport("RenderToTextureVP", New DXTools.Viewport(RTS_SIZE, RTS_SIZE))
+
+        'Create the textures
+        DXTools.Textures.AddTexture("Back", LoadResourceImage("Back.png", "DX9Tools_Tester."))
+        ' Only the texture is created here, with no render surface object, unlike RenderToTexture.
+        DXTools.Textures.CreateRenderTargetTexture("RenderTarget", RTS_SIZE, RTS_SIZE, 1)
+
+        'Setup the camera
+        DXTools.Cameras.AddCamera("SkyCam", New Vector3(0, 500, -500), New Vector3(0, 500, 0), New Vector3(0, 1, 0), 0.7853982, 1, 10000, False)
+        ' Looks at the box at the origin from 200 units back on Z, with π/2 as its angle.
+        DXTools.Cameras.AddCamera("BoxCam", New Vector3(0, 0, -200), New Vector3(0, 0, 0), New Vector3(0, 1, 0), 1.5707964, 1, 10000, False)
+
+        'Change the text
+        mobjForm.Text = "Render To Texture (Old Style) Example"
+
+        'Add the handlers
+        AddHandler mobjForm.Click, AddressOf Form_Click
+        AddHandler mobjForm.KeyDown, AddressOf Form_KeyDown
+    End Sub
+#End Region
+
+    ''' <summary>
+    ''' Events
+    ''' </summary>
+    Private Sub Form_Click(ByVal sender As Object, ByVal e As EventArgs)
+        ' Any click or key closes the form, which ends the loop in Run.
+        mobjForm.Close()
+    End Sub
+    Private Sub Form_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs)
+        mobjForm.Close()
+    End Sub
+
+    ''' <summary>
+    ''' Get the description
+    ''' </summary>
+    ''' <returns>The description of this example</returns>
+    ''' <remarks></remarks>
+    Public Function GetDescription() As String Implements DXTTesterExt.IExample.GetDescription
+        Return "Demonstrates how to render to a texture without using the Direct3D.RenderToSurface object."
+    End Function
+
+    ''' <summary>
+    ''' Get the example image
+    ''' </summary>
+    ''' <returns>The image for this examples</returns>
+    ''' <remarks></remarks>
+    Public Function GetImage() As Image Implements DXTTesterExt.IExample.GetImage
+        Return New Bitmap(Me.GetType, "RenderToTexture.png")
+    End Function
+
+    ''' <summary>
+    ''' Get the name of this example
+    ''' </summary>
+    ''' <returns>The name</returns>
+    ''' <remarks></remarks>
+    Public Function GetName() As String Implements DXTTesterExt.IExample.GetName
+        Return "Render To Texture Old Style"
+    End Function
+
+End Class

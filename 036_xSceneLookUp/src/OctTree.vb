@@ -1,0 +1,6 @@
+''' <summary>
+''' Has no members and implements no interface.
+''' </summary>
+Public Class OctTree
+
+End Class

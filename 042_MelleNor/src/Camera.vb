@@ -1,0 +1,6 @@
+''' <summary>
+''' Provides a camera.
+''' </summary>
+Public Class Camera
+
+End Class

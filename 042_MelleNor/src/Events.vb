@@ -1,0 +1,4 @@
+Public Partial Class Events
+    Inherits IxdaTra.Events
+
+End Class

@@ -1,0 +1,6 @@
+''' <summary>
+''' Declares no members and inherits nothing beyond Object.
+''' </summary>
+Public Class StaticEnvironmentBrush
+
+End Class
