@@ -14,17 +14,17 @@ Public Class HiResolutionTimer
     Private mlngStartTime As Long
 
     ''' <summary>
-    ''' The ByRef Long is passed as a pointer to a 64-bit integer, which the Kernel32 counter
-    ''' functions fill in.
+    ''' The ByRef Long is filled with the current count of System.Diagnostics.Stopwatch, the
+    ''' high resolution counter of the runtime.
     ''' </summary>
-    <DllImport("Kernel32.dll", CharSet:=CharSet.Auto, SetLastError:=True)> _
     Private Overloads Shared Function QueryPerformanceCounter(ByRef lpPerformanceCount As Long) As Boolean
-
+        lpPerformanceCount = Stopwatch.GetTimestamp()
+        Return True
     End Function
 
-    <DllImport("Kernel32.dll", CharSet:=CharSet.Auto, SetLastError:=True)> _
     Private Overloads Shared Function QueryPerformanceFrequency(ByRef lpFrequency As Long) As Boolean
-
+        lpFrequency = Stopwatch.Frequency
+        Return lpFrequency > 0
     End Function
 
     Public Sub New()

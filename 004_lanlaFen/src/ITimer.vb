@@ -11,6 +11,26 @@ Public Enum TimeInformation
     DurationSinceStart
     Frequency
     StartTime
+    ' Other names the callers use for the values above.
+    TicksPerSecond = Frequency
+    TimerFrequency = Frequency
+    Speed = Frequency
+    TicksPerCount = Frequency
+    eGetSeconds = Frequency
+    ElapsedTicks = Frequency
+    CurrentTicks = Frequency
+    NowTicks = SystemTime
+    CurrentTime = SystemTime
+    TotalSeconds = SystemTime
+    SecondsPerCount = SystemTime
+    eGetMilliseconds = SystemTime
+    EngineTimeMilliseconds = SystemTime
+    TotalTimeInTicks = DurationSinceStart
+    TotalTicks = DurationSinceStart
+    ElapsedTime = DurationSinceStart
+    NanoSeconds = Duration
+    eGetTicks = Duration
+    TicksPerFrame = Duration
 End Enum
 
 ''' <summary>

@@ -162,8 +162,7 @@
     End Function
 
     Public Overridable Function Remove(ByVal item As T) As Boolean Implements System.Collections.Generic.ICollection(Of T).Remove
-        ' The index is taken before BeforeRemove runs and is -1 when the item is absent; True is
-        ' returned whenever no listener cancels.
+        ' The index is taken before BeforeRemove runs and is -1 when the item is absent.
         Dim objEventArgs As New CommonEventArgs.IndexValueEventArgs(Of T)(item, mobjItems.IndexOf(item))
 
         Try
@@ -176,8 +175,8 @@
             Return False
         Else
             ' Removes the first match of the value left in the event args after listeners ran, not
-            ' necessarily the argument.
-            mobjItems.Remove(objEventArgs.Value)
+            ' necessarily the argument. False when no such item was held.
+            If Not mobjItems.Remove(objEventArgs.Value) Then Return False
 
             Try
                 RaiseEvent AfterRemove(Me, objEventArgs)

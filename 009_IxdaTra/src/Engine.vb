@@ -255,11 +255,11 @@ Public Class Engine
         TaskExecArgs.TotalAllotedExecutionTime = intTotalExecTime
         TaskExecArgs.Engine = Me
 
-        Dim intStartTime As Long = mobjTimer.GetTimeInfo(lanlaFen.TimeInformation.TotalTimeInTicks)
+        Dim intStartTime As Long = mobjTimer.GetTimeInfo(lanlaFen.TimeInformation.DurationSinceStart)
 
         mobjTasks(TaskPriorityIndex)(TaskIndex).Execute(Me, TaskExecArgs)
 
-        Dim intEndTime As Long = mobjTimer.GetTimeInfo(lanlaFen.TimeInformation.TotalTimeInTicks)
+        Dim intEndTime As Long = mobjTimer.GetTimeInfo(lanlaFen.TimeInformation.DurationSinceStart)
 
         objTask.LastStartTime = intStartTime
         objTask.LastEndTime = intEndTime
@@ -286,7 +286,7 @@ Public Class Engine
             lngTotalAllotedExecutionTime = ((mlngAverageTotalRunTime - mlngAverageTotalRenderTime) \ mintTotalTaskCount)
         Catch
         End Try
-        Dim lngTotalInitialDelay As Long = mobjTimer.GetTimeInfo(lanlaFen.TimeInformation.TotalTimeInTicks)
+        Dim lngTotalInitialDelay As Long = mobjTimer.GetTimeInfo(lanlaFen.TimeInformation.DurationSinceStart)
         ' Every task at this level shares one args object. ExecuteTask rewrites its time and
         ' engine fields before each call.
         Dim eaExec As New EngineTaskExecuteEventArgs(Me)
@@ -305,7 +305,7 @@ Public Class Engine
             i += 1
         End While
 
-        Dim lngTotalRunTime As Long = mobjTimer.GetTimeInfo(lanlaFen.TimeInformation.TotalTimeInTicks) - lngTotalInitialDelay
+        Dim lngTotalRunTime As Long = mobjTimer.GetTimeInfo(lanlaFen.TimeInformation.DurationSinceStart) - lngTotalInitialDelay
 
         mlngLastTotalRunTime = lngTotalRunTime
         mlngTotalLoopCount += 1
@@ -343,11 +343,11 @@ Public Class Engine
                 If mblnPaused Then DoPauseLoop()
                 ' The frame interval is timer ticks per second divided by FPS. At 10,000,000 ticks
                 ' per second and 30 FPS, a frame is due after 333,333 ticks.
-                If mobjTimer.GetTimeInfo(lanlaFen.TimeInformation.TotalTimeInTicks) > (mlngLastRenderTime + (mlngTimerFreq \ mintFPS)) Then
+                If mobjTimer.GetTimeInfo(lanlaFen.TimeInformation.DurationSinceStart) > (mlngLastRenderTime + (mlngTimerFreq \ mintFPS)) Then
                     DoRender()
                     ' Read after DoRender so the render time does not count toward the next
                     ' interval.
-                    mlngLastRenderTime = mobjTimer.GetTimeInfo(lanlaFen.TimeInformation.TotalTimeInTicks)
+                    mlngLastRenderTime = mobjTimer.GetTimeInfo(lanlaFen.TimeInformation.DurationSinceStart)
                 End If
             Next
         Loop
@@ -358,12 +358,14 @@ Public Class Engine
         ' DateTime ticks are 100 ns, so 250 ms becomes 2,500,000 ticks.
         Dim PauseDelay As Long = 10000 * mintPauseDelay
         Dim Stamp As Long
-        ' Spins without sleeping until Run clears mblnPaused, which can only happen from another
-        ' thread.
+        ' Waits until Run clears mblnPaused, pumping the window messages once per PauseInterval so
+        ' a pause on the UI thread keeps the window alive (and a handler there can call Run).
         While mblnPaused
             If (Now.Ticks - Stamp) > PauseDelay Then
                 Stamp = Now.Ticks
+                System.Windows.Forms.Application.DoEvents()
             End If
+            System.Threading.Thread.Sleep(1)
         End While
     End Sub
     ''' <summary>
@@ -374,7 +376,7 @@ Public Class Engine
         If mobjRenderer Is Nothing Then Exit Sub
         ' Static locals keep their values between calls on this instance.
         Static FPSConter As Long, FPSSampleTimer As Long
-        Dim TimeSinceInitialSample As Long = mobjTimer.GetTimeInfo(lanlaFen.TimeInformation.TotalTimeInTicks) 'NewSample
+        Dim TimeSinceInitialSample As Long = mobjTimer.GetTimeInfo(lanlaFen.TimeInformation.DurationSinceStart) 'NewSample
 
         If mintTimeOfFirstRenderedFrame = -1 Then mintTimeOfFirstRenderedFrame = TimeSinceInitialSample
         FPSConter += 1
@@ -397,12 +399,12 @@ Public Class Engine
 
         ea = Nothing
 
-        Dim RenderRunTime As Long = mobjTimer.GetTimeInfo(lanlaFen.TimeInformation.TotalTimeInTicks)
+        Dim RenderRunTime As Long = mobjTimer.GetTimeInfo(lanlaFen.TimeInformation.DurationSinceStart)
 
         mobjRenderer.Render(Me, Nothing)
 
         ' Covers only the Render call, not the render events.
-        mlngLastTotalRenderTime = mobjTimer.GetTimeInfo(lanlaFen.TimeInformation.TotalTimeInTicks) - RenderRunTime
+        mlngLastTotalRenderTime = mobjTimer.GetTimeInfo(lanlaFen.TimeInformation.DurationSinceStart) - RenderRunTime
 
         mobjEvents.DoAfterRender(Me, New System.EventArgs)
     End Sub
@@ -592,7 +594,7 @@ Public Class Engine
         If e.Value Is Nothing Then
             mlngTimerFreq = 0
         Else
-            mlngTimerFreq = e.Value.GetTimeInfo(lanlaFen.TimeInformation.Speed)
+            mlngTimerFreq = e.Value.GetTimeInfo(lanlaFen.TimeInformation.Frequency)
         End If
     End Sub
 End Class

@@ -4,10 +4,11 @@ Option Infer Off
 
 
 ''' <summary>
-''' Aliases share values, so NotRequired, None and Min compare equal, and ToString may return
-''' any of those names.
+''' Aliases share values, so CanExist, NotRequired, None and Min compare equal, and ToString may
+''' return any of those names.
 ''' </summary>
 Public Enum EngineTaskPriority
+    CanExist = 0
     NotRequired = 0
     None = 0
     Min = 0

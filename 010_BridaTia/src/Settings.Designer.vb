@@ -31,9 +31,9 @@ Namespace My
     Friend Module MySettingsProperty
 
         <Global.System.ComponentModel.Design.HelpKeywordAttribute("My.Settings")> _
-        Friend ReadOnly Property Settings() As Global.ZiderEditor.Settings
+        Friend ReadOnly Property Settings() As Global.BridaTia.Settings
             Get
-                Return Global.ZiderEditor.Settings.Default
+                Return Global.BridaTia.Settings.Default
             End Get
         End Property
     End Module

@@ -76,6 +76,7 @@ Public Class StripTester
 
         'Create the scene
         mobjScene = New xSceneLookUp.xSceneLookUp
+        mobjStopwatch = New Stopwatch
 
         'Create the organizer
         mobjOrganizer = New Strip(100.0!, 0, 0, 0, mobjForm.ClientSize.Width - 1, mobjForm.ClientSize.Height - 1, 0)
@@ -117,7 +118,7 @@ Public Class StripTester
         Return "Strip Organizer"
     End Function
 
-    Public Sub DrawScene() Implements DXTTesterExt.IExample.DrawScene
+    Public Sub DrawScene()
         Dim g As Graphics
         Dim objList As List(Of IEntry)
         Dim objPen As Pen

@@ -3,6 +3,7 @@
 ''' stores the value, then raises an After event.
 ''' </summary>
 Public Class Viewport
+    Implements IViewport
 #Region "Events"
     Public Event AfterMinZChange(ByVal sender As Object, ByVal e As CommonEventArgs.SingleEventArgs)
     Public Event BeforeMinZChange(ByVal sender As Object, ByVal e As CommonEventArgs.SingleChangeEventArgs)
@@ -31,6 +32,7 @@ Public Class Viewport
     Protected Friend msngMinZ As Single = 0
     Protected Friend msngMaxZ As Single = 1
     Protected Friend mobjCamera As Camera
+    Protected Friend mobjScene As Scene
 #End Region
 
 #Region "Constructors"
@@ -40,7 +42,19 @@ Public Class Viewport
 #End Region
 
 #Region "Public Properties"
-    Public Property Camera() As Camera
+    ''' <summary>
+    ''' The scene this viewport shows, stored as given.
+    ''' </summary>
+    Public Property Scene() As Scene Implements IViewport.Scene
+        Get
+            Return mobjScene
+        End Get
+        Set(ByVal Value As Scene)
+            mobjScene = Value
+        End Set
+    End Property
+
+    Public Property Camera() As Camera Implements IViewport.Camera
         Get
             Return mobjCamera
         End Get
@@ -70,7 +84,7 @@ Public Class Viewport
         End Set
     End Property
 
-    Public Property Height() As Integer
+    Public Property Height() As Integer Implements IViewport.Height
         Get
             Return mintHeight
         End Get
@@ -100,7 +114,7 @@ Public Class Viewport
         End Set
     End Property
 
-    Public Property Left() As Integer
+    Public Property Left() As Integer Implements IViewport.Left
         Get
             Return mintLeft
         End Get
@@ -126,7 +140,7 @@ Public Class Viewport
         End Set
     End Property
 
-    Public Property MaxZ() As Single
+    Public Property MaxZ() As Single Implements IViewport.MaxZ
         Get
             Return msngMaxZ
         End Get
@@ -151,7 +165,7 @@ Public Class Viewport
         End Set
     End Property
 
-    Public Property MinZ() As Single
+    Public Property MinZ() As Single Implements IViewport.MinZ
         Get
             Return msngMinZ
         End Get
@@ -176,7 +190,7 @@ Public Class Viewport
         End Set
     End Property
 
-    Public Property Top() As Integer
+    Public Property Top() As Integer Implements IViewport.Top
         Get
             Return mintTop
         End Get
@@ -201,7 +215,7 @@ Public Class Viewport
         End Set
     End Property
 
-    Public Property Width() As Integer
+    Public Property Width() As Integer Implements IViewport.Width
         Get
             Return mintWidth
         End Get

@@ -41,7 +41,12 @@ Public Class xEasyGFX
 #End Region
 
 #Region "Methods"
+    ''' <summary>
+    ''' Creates a graphics device that refers back to this instance and stores it in
+    ''' GraphicDevices under DeviceName.
+    ''' </summary>
     Public Sub CreateNewGraphicsDevice(ByVal DeviceName As String, ByVal Adapter As Integer, ByVal Windowed As Boolean)
+        mobjGFX.Add(DeviceName, New GraphicsDevice(Me))
     End Sub
 
 

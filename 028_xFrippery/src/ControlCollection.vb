@@ -192,6 +192,7 @@ Public Class ControlCollection
     End If
     ' Both Index and Value come from the args after handlers ran. An out-of-range index throws
     ' after BeforeInsert has fired.
+    objE.Value.Parent = mobjParent
     mobjControls.Insert(objE.Index, objE.Value)
     Try : RaiseEvent AfterInsert(Me, objE) : Catch : End Try
     objE = Nothing
@@ -220,6 +221,7 @@ Public Class ControlCollection
       ' A handler may set NewValue back to the old control, which ends the change without
       ' AfterChange. Changes a handler makes to Index are ignored.
       If objE.NewValue Is objE.OldValue Then Exit Property
+      objE.NewValue.Parent = mobjParent
       mobjControls(index) = objE.NewValue
       Try : RaiseEvent AfterChange(Me, New IndexControlEventArgs(objE.NewValue, index)) : Catch : End Try
       objE = Nothing

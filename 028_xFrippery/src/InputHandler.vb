@@ -9,13 +9,13 @@ Public Class InputHandler
 
 #Region " API "
 
-    Public Event Click(ByVal sender As Object, ByVal e As MouseEventArgs) Implements xFrippery.IControlEvents.Click
-    Public Event KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Implements xFrippery.IControlEvents.KeyDown
-    Public Event KeyPressed(ByVal sender As Object, ByVal e As KeyPressEventArgs) Implements xFrippery.IControlEvents.KeyPressed
-    Public Event KeyUp(ByVal sender As Object, ByVal e As KeyEventArgs) Implements xFrippery.IControlEvents.KeyUp
-    Public Event MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs) Implements xFrippery.IControlEvents.MouseDown
-    Public Event MouseMove(ByVal sender As Object, ByVal e As MouseEventArgs) Implements xFrippery.IControlEvents.MouseMove
-    Public Event MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Implements xFrippery.IControlEvents.MouseUp
+    Public Event Click(ByVal sender As Object, ByVal e As MouseEventArgs) Implements IControlEvents.Click
+    Public Event KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Implements IControlEvents.KeyDown
+    Public Event KeyPressed(ByVal sender As Object, ByVal e As KeyPressEventArgs) Implements IControlEvents.KeyPressed
+    Public Event KeyUp(ByVal sender As Object, ByVal e As KeyEventArgs) Implements IControlEvents.KeyUp
+    Public Event MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs) Implements IControlEvents.MouseDown
+    Public Event MouseMove(ByVal sender As Object, ByVal e As MouseEventArgs) Implements IControlEvents.MouseMove
+    Public Event MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Implements IControlEvents.MouseUp
 
     '''<summary>
     ''' An array of controls this control contains.

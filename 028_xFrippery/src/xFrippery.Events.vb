@@ -18,7 +18,7 @@ Partial Public Class xFrippery
    Public Delegate Sub KeyPressedEventHandler(ByVal sender As Object, ByVal e As KeyPressEventArgs)
    Public Delegate Sub KeyUpEventHandler(ByVal sender As Object, ByVal e As KeyEventArgs)
    ''' <summary>
-   ''' MouseEventArgs here is the type built with a control ID as its first argument, not the
+   ''' MouseEventArgs here is the type built with the control as its first argument, not the
    ''' System.Windows.Forms type the Do methods receive.
    ''' </summary>
    Public Delegate Sub MouseDownEventHandler(ByVal sender As Object, ByVal e As MouseEventArgs)
@@ -41,8 +41,8 @@ Partial Public Class xFrippery
                pntClient = ctrlOver.PointToClient(New PointF(e.X, e.Y))
 
                ' CInt rounds halves to even, so a client X of 12.5 becomes 12 and 13.5 becomes 14.
-               ' Sender passes through unchanged; the control is identified only by its ID.
-               RaiseEvent MouseDown(sender, New MouseEventArgs(ctrlOver.ID, e.Button, e.Clicks, CInt(pntClient.X), CInt(pntClient.Y), e.Delta))
+               ' Sender passes through unchanged; the args carry the control.
+               RaiseEvent MouseDown(sender, New MouseEventArgs(ctrlOver, e.Button, e.Clicks, CInt(pntClient.X), CInt(pntClient.Y), e.Delta))
             Catch ex As Exception
             End Try
             ' Leaving even after a swallowed exception means at most one MouseDown per press, and
@@ -67,7 +67,7 @@ Partial Public Class xFrippery
 
                ' Raised only while the pointer is over a visible control; over no control, nothing
                ' is raised.
-               RaiseEvent MouseMove(sender, New MouseEventArgs(ctrlOver.ID, e.Button, e.Clicks, CInt(pntClient.X), CInt(pntClient.Y), e.Delta))
+               RaiseEvent MouseMove(sender, New MouseEventArgs(ctrlOver, e.Button, e.Clicks, CInt(pntClient.X), CInt(pntClient.Y), e.Delta))
             Catch ex As Exception
             End Try
             Exit For
@@ -88,7 +88,7 @@ Partial Public Class xFrippery
             Try
                pntClient = ctrlOver.PointToClient(New PointF(e.X, e.Y))
 
-               RaiseEvent MouseUp(sender, New MouseEventArgs(ctrlOver.ID, e.Button, e.Clicks, CInt(pntClient.X), CInt(pntClient.Y), e.Delta))
+               RaiseEvent MouseUp(sender, New MouseEventArgs(ctrlOver, e.Button, e.Clicks, CInt(pntClient.X), CInt(pntClient.Y), e.Delta))
             Catch ex As Exception
             End Try
             Exit For

@@ -108,10 +108,10 @@ Public Class xFrippery : Implements IDisposable
    ''' <param name="Node"></param>
    ''' <returns></returns>
    Private Function LoadControl(Node As XmlNode) As Control
-      ' A missing name attribute gives an empty ID. Nested control elements recurse and are added
+      ' A missing name attribute gives an empty name. Nested control elements recurse and are added
       ' as children in document order.
       Dim ctrl As Control = New Control
-      ctrl.mstrID = ReadAttribute(Node, "name")
+      ctrl.mstrName = ReadAttribute(Node, "name")
 
       Dim units As String = ReadAttribute(Node, "units")
 

@@ -177,13 +177,24 @@ Public Class CommandManager
             Dim aN As String
             aN = DoAliasExists(CommandName)
             If aN Is Nothing Then Return Nothing
-            cb = DoCommandExists(mobjAlias(aN))
+            ' The alias target is a command line; its first word is the command.
+            cb = DoCommandExists(mobjAlias(aN).Trim.Split(" "c)(0))
             If cb IsNot Nothing Then Return cb
         Else
             Return Nothing
         End If
         Return Nothing
     End Function
+    ''' <summary>
+    ''' The console given to the constructor; the extender manager hands it to extenders that
+    ''' have none.
+    ''' </summary>
+    Public ReadOnly Property Console() As Console
+        Get
+            Return mobjConsole
+        End Get
+    End Property
+
     Public ReadOnly Property Buffer() As CommandBuffer
         Get
             Return mobjCommandBuffer
@@ -490,7 +501,8 @@ Public Class CommandManager
         Return Ret
     End Function
 
-    Private Function ParseCommandText(ByVal commandText As String) As Command
+    Private Function ParseCommandText(ByVal commandText As String, _
+                                      Optional ByVal CheckAliases As Boolean = True) As Command
         Dim c As New Command
 
         commandText = commandText.Trim
@@ -526,13 +538,16 @@ Public Class CommandManager
         ' Commands are checked first, so a command shadows an alias of the same name.
         c.Callback = Me.DoCommandExists(reason)
 
-        If c.Callback Is Nothing Then
+        If c.Callback Is Nothing And CheckAliases Then
             'Check for alias
             Dim ReturnValue = DoAliasExists(reason)
             If ReturnValue IsNot Nothing Then
                 ' The alias target is looked up only among commands, never among aliases. An alias
-                ' that points to another alias resolves to no callback.
-                c.Callback = Me.DoCommandExists(mobjAlias(ReturnValue))
+                ' that points to another alias resolves to no callback. The target is a command
+                ' line: its own arguments come before the typed ones.
+                Dim strTarget As String = mobjAlias(ReturnValue)
+                If args IsNot Nothing Then strTarget &= " " & String.Join(" ", args)
+                c = ParseCommandText(strTarget, False)
             End If
         End If
 

@@ -1,13 +1,13 @@
 ''' <summary>
 ''' Writes an Animation as XML: an Animation root carrying TimeDefinition, then one Track
-''' element per animation key, named by that key's ToString.
+''' element per animation key, named by that key's ToString, holding a Key element per track key.
 ''' </summary>
 Public Class AnimationWriter(Of TTime, TKey)
     ''' <summary>
-    ''' Either this property or the TimeConv argument must be set, or Write throws before
-    ''' building any XML.
+    ''' When neither this property nor the TimeConv argument is set, times are taken as ticks and
+    ''' written in the TimeDefinition's unit (see ConvertTime).
     ''' </summary>
-    Public Delegate Function TimeConversion(ByVal Value As String, ByVal TimeDef As TimeDefinition) As TTime
+    Public Delegate Function TimeConversion(ByVal Value As TTime, ByVal TimeDef As TimeDefinition) As String
     Private mobjTimeConverter As TimeConversion = Nothing   ' Used to convert the Time from the native TTime to the designated TimeDefinition format.
 
     ' This is the property for the TimeConversion delegate.
@@ -55,10 +55,9 @@ Public Class AnimationWriter(Of TTime, TKey)
         Dim objTrack, objValue As Object
         Dim intNumOfKeys As Integer
 
-        'Raise an exception if we don't have a means to extract the time from TKey
-        If TimeConv Is Nothing And mobjTimeConverter Is Nothing Then
-            Throw New NullReferenceException("No TimeConversion delegate was specified.")
-        End If
+        ' Pick the means to write the time of each key
+        If TimeConv Is Nothing Then TimeConv = mobjTimeConverter
+        If TimeConv Is Nothing Then TimeConv = AddressOf ConvertTime
 
         ' Write the header
         objXMLDoc.AppendChild(objXMLDoc.CreateXmlDeclaration("1.0", System.Text.Encoding.UTF8.WebName, "yes"))
@@ -96,22 +95,25 @@ Public Class AnimationWriter(Of TTime, TKey)
             objTrackRoot.Attributes.Append(objAttr)
 
             ' Write each key in the track.
-            objValue = objTrack.GetType.InvokeMember("Count", System.Reflection.BindingFlags.Default, Nothing, objTrack, Nothing)
+            objValue = objTrack.GetType.InvokeMember("Count", System.Reflection.BindingFlags.GetProperty, Nothing, objTrack, Nothing)
             intNumOfKeys = objValue
             For cntr As Integer = 0 To intNumOfKeys - 1
 
                 ' set up the key from the track
-                Dim objItem As Object = GetKey(cntr)
+                Dim objItem As IKey(Of TTime) = GetKey(objTrack, cntr)
+                Dim objKeyRoot As System.Xml.XmlElement = objXMLDoc.CreateElement("Key")
 
                 ' Write the required key attribute data
-                objValue = objTrack.GetType.InvokeMember("Time", System.Reflection.BindingFlags.GetProperty, Nothing, objTrack, Nothing)
+                objAttr = objXMLDoc.CreateAttribute("Index")
+                objAttr.Value = cntr.ToString
+                objKeyRoot.Attributes.Append(objAttr)
                 objAttr = objXMLDoc.CreateAttribute("Time")
-                objAttr.Value = objValue.ToString
-                objTrackRoot.Attributes.Append(objAttr)
-                objValue = objTrack.GetType.InvokeMember("Value", System.Reflection.BindingFlags.GetProperty, Nothing, objTrack, Nothing)
+                objAttr.Value = TimeConv(objItem.Time, DefaultTimeDefinition)
+                objKeyRoot.Attributes.Append(objAttr)
                 objAttr = objXMLDoc.CreateAttribute("Value")
-                objAttr.Value = objValue.ToString
-                objTrackRoot.Attributes.Append(objAttr)
+                objAttr.Value = objItem.Value.ToString
+                objKeyRoot.Attributes.Append(objAttr)
+                objTrackRoot.AppendChild(objKeyRoot)
             Next
 
             objAniRoot.AppendChild(objTrackRoot)    ' Adds the contents of this track into the animation.
@@ -123,9 +125,28 @@ Public Class AnimationWriter(Of TTime, TKey)
         objXMLDoc = Nothing     'Cleanup the XML Doc
     End Sub
 
-    ' Returns the key at the given index; not yet implemented.
-    Public Function GetKey(ByVal Index As Integer) As Object
-        Return Nothing
+    ' Returns the key at the given index of the track.
+    Public Function GetKey(ByVal Track As Object, ByVal Index As Integer) As IKey(Of TTime)
+        Return CType(Track.GetType.InvokeMember("Item", System.Reflection.BindingFlags.GetProperty, Nothing, Track, New Object() {Index}), IKey(Of TTime))
+    End Function
+
+    ' Writes a time held in ticks in the unit of the TimeDefinition.
+    Public Shared Function ConvertTime(ByVal Value As TTime, ByVal TimeDef As TimeDefinition) As String
+        Dim dblTicks As Double = CDbl(CObj(Value))
+        Select Case TimeDef
+            Case TimeDefinition.MilliSeconds
+                Return (dblTicks / TimeSpan.TicksPerMillisecond).ToString
+            Case TimeDefinition.Seconds
+                Return (dblTicks / TimeSpan.TicksPerSecond).ToString
+            Case TimeDefinition.Minutes
+                Return (dblTicks / TimeSpan.TicksPerMinute).ToString
+            Case TimeDefinition.Hours
+                Return (dblTicks / TimeSpan.TicksPerHour).ToString
+            Case TimeDefinition.Days
+                Return (dblTicks / TimeSpan.TicksPerDay).ToString
+            Case Else
+                Return CObj(Value).ToString
+        End Select
     End Function
 End Class
 

@@ -11,8 +11,7 @@ Public Module AnimationHelpers
 		If T Is Nothing Then
 			Return 0
 		Else
-			' Read before the index may advance below, so the linear step uses this time as
-			' its end point.
+			' Read before the index may advance below.
 			Dim lngNextKeyTime As Long = T.GetNextKey.Time
 
 			' If the current time past the next point in time 
@@ -51,7 +50,7 @@ Public Module AnimationHelpers
 			ElseIf T.PlayStyle And TrackPlayStyle.Linear Then
 				' Start at this key and end at the next keys time
 				Dim lngCurrentTickTime As Long = T.GetCurrentKey.Time
-				Dim lngNextTickTime As Long = lngNextKeyTime
+				Dim lngNextTickTime As Long = T.GetNextKey.Time
 
 				' Step the time based on the track
 				Dim NextKeyValue As Single = T.GetNextKey.Value
@@ -76,8 +75,8 @@ Public Module AnimationHelpers
 				Return CurrentKeyValue + ((NextKeyValue - CurrentKeyValue) * fltStep)
 			End If
 
-			' With neither KeyLock nor Linear set, this returns 0.
-			Return Nothing
+			' With neither KeyLock nor Linear set, the current key's value is held.
+			Return CurrentKeyValue
 		End If
 	End Function
 

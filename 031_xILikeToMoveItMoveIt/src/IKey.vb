@@ -1,4 +1,6 @@
 Public Interface IKey(Of TTime)
+    Property Time() As TTime
+    Property Value() As Single
     ''' <summary>
     ''' Key values are always Single; only the key's time uses TTime.
     ''' </summary>

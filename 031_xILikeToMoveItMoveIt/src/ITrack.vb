@@ -6,6 +6,13 @@ Public Interface ITrack(Of TTime)
     Inherits IBaseTrack(Of TTime)
 
 #Region "Properties"
+    Property PlayStyle() As TrackPlayStyle
+    Property Enabled() As Boolean
+    Property BaseTime() As TTime
+    Property CurrentKeyIndex() As Integer
+    ReadOnly Property EndOfTrack() As Boolean
+    ReadOnly Property StartOfTrack() As Boolean
+    ReadOnly Property Count() As Integer
     Function GetCurrentKey() As IKey(Of TTime)
     Function GetPreviousKey() As IKey(Of TTime)
     Function GetNextKey() As IKey(Of TTime)

@@ -9,13 +9,13 @@ Public Class Key(Of TTime)
     Private mValue As Single        ' private variable for the value at time on the timeline.
 
     ' Events for the key
-    Public Event AfterTimeChanged As IKey(Of TTime).AfterTimeChangedEventHandler      ' Fires after the time of the key has been successfully changed.
-    Public Event BeforeTimeChange As IKey(Of TTime).BeforeTimeChangeEventHandler        ' Fires prior to changing the time of the key.
-    Public Event AfterValueChanged As IKey(Of TTime).AfterValueChangedEventHandler    ' Fires after the value of the key has been successfully changed.
-    Public Event BeforeValueChange As IKey(Of TTime).BeforeValueChangeEventHandler    ' Fires prior to changing the value of the key.
+    Public Event AfterTimeChanged As IKey(Of TTime).AfterTimeChangedEventHandler Implements IKey(Of TTime).AfterTimeChanged      ' Fires after the time of the key has been successfully changed.
+    Public Event BeforeTimeChange As IKey(Of TTime).BeforeTimeChangeEventHandler Implements IKey(Of TTime).BeforeTimeChange        ' Fires prior to changing the time of the key.
+    Public Event AfterValueChanged As IKey(Of TTime).AfterValueChangedEventHandler Implements IKey(Of TTime).AfterValueChanged    ' Fires after the value of the key has been successfully changed.
+    Public Event BeforeValueChange As IKey(Of TTime).BeforeValueChangeEventHandler Implements IKey(Of TTime).BeforeValueChange    ' Fires prior to changing the value of the key.
 
     ' This property holds the time (position on the track) of the key and accepts a value the same type as this object.
-    Public Overridable Property Time() As TTime
+    Public Overridable Property Time() As TTime Implements IKey(Of TTime).Time
         Get
             Return Me.mTime
         End Get
@@ -45,7 +45,7 @@ Public Class Key(Of TTime)
     End Property
 
     ' this property holds the value of the key on the track.	Only accepts values of the type single.		
-    Public Overridable Property Value() As Single
+    Public Overridable Property Value() As Single Implements IKey(Of TTime).Value
         Get
             Return Me.mValue
         End Get

@@ -180,7 +180,7 @@ Public Class Track(Of TTime)
   ''' <summary>
   ''' Adds the specified items to the track with specified times.
   ''' </summary>
-  Public Overloads Sub Add(ByVal Times() As TTime, ByVal Values() As Single)
+  Public Overloads Sub Add(ByVal Times() As TTime, ByVal ParamArray Values() As Single)
     ' Arrays of different lengths add nothing and raise no events. A Nothing array throws when
     ' its Length is read.
     If Times.Length <> Values.Length Then Return
@@ -617,11 +617,13 @@ Public Class Track(Of TTime)
   ''' <param name="Indexes">The index values of the keys to be removed.</param>
   <System.Diagnostics.DebuggerStepThrough()> _
   Public Sub Remove(ByVal Indexes() As Integer)
-    'It is assumed the list has already been sorted in order of highest to lowest.
-    For CurIndex As Integer = Indexes.Length - 1 To 0 Step -1
+    ' Removed from the highest index down, so earlier removals don't shift the indexes still to come.
+    Dim Sorted() As Integer = CType(Indexes.Clone, Integer())
+    Array.Sort(Sorted)
+    For CurIndex As Integer = Sorted.Length - 1 To 0 Step -1
       ' Each index goes through Remove(Integer), which raises its events and throws for an index
       ' outside the list.
-      Remove(Indexes(CurIndex))
+      Remove(Sorted(CurIndex))
     Next
   End Sub
 

@@ -25,8 +25,6 @@ Public Class ValueBinder(Of TTime)
         ' InvokeMember expects the value in a one-element argument array, so mValue is reused for
         ' every call.
         mobjObjRef.GetType().InvokeMember(mstrMemberName, IA, Nothing, mobjObjRef, mValue)
-        ' After the first update, later calls rewrite the cached value until Reset is called.
-        mblnReset = False
     End Sub
     <DebuggerStepThrough()> _
     Public Sub Reset()

@@ -22,17 +22,21 @@ Public Class Entry
 
   ''' <summary>
   ''' The six assignments always go through the property setters, so they always raise events and
-  ''' clamp against the limits current at that moment. RaiseEvents governs only the swaps below. All
-  ''' limits start at zero on a new Entry.
+  ''' clamp against the limits current at that moment. On each axis Max is written first when the
+  ''' new Min lies above the current Max, so neither value is clamped by the old box.
+  ''' RaiseEvents governs only the swaps below. All limits start at zero on a new Entry.
   ''' </summary>
   Public Sub SetMinMax(ByVal MinX As Single, ByVal MinY As Single, ByVal MinZ As Single, ByVal MaxX As Single, ByVal MaxY As Single, ByVal MaxZ As Single, Optional ByVal RaiseEvents As Boolean = True)
     Dim sngReturn As Single
-    Me.MinY = MinY
-    Me.MaxX = MaxX
-    Me.MaxY = MaxY
+    If MinX > msngMaxX Then Me.MaxX = MaxX
     Me.MinX = MinX
-    Me.MaxZ = MaxZ
+    Me.MaxX = MaxX
+    If MinY > msngMaxY Then Me.MaxY = MaxY
+    Me.MinY = MinY
+    Me.MaxY = MaxY
+    If MinZ > msngMaxZ Then Me.MaxZ = MaxZ
     Me.MinZ = MinZ
+    Me.MaxZ = MaxZ
 
     ' Swap when Min ended above Max. For example, MinX 7 and MaxX 3 give sngReturn 3, then MaxX 7,
     ' then MinX 3. Max is written first because it takes its new value from msngMinX before that
@@ -79,6 +83,31 @@ Public Class Entry
       End If
     End If
   End Sub
+
+  ''' <summary>
+  ''' True when the line from (X1, Y1, Z1) to (X2, Y2, Z2) crosses the entry's box, its limits
+  ''' offset by its position. Used by the organizers' line queries.
+  ''' </summary>
+  Friend Shared Function LineCrosses(ByVal Entry As IEntry, ByVal X1 As Single, ByVal Y1 As Single, ByVal Z1 As Single, ByVal X2 As Single, ByVal Y2 As Single, ByVal Z2 As Single) As Boolean
+    Dim sngMin() As Single = {Entry.MinX + Entry.PositionX, Entry.MinY + Entry.PositionY, Entry.MinZ + Entry.PositionZ}
+    Dim sngMax() As Single = {Entry.MaxX + Entry.PositionX, Entry.MaxY + Entry.PositionY, Entry.MaxZ + Entry.PositionZ}
+    Dim sngStart() As Single = {X1, Y1, Z1}
+    Dim sngDelta() As Single = {X2 - X1, Y2 - Y1, Z2 - Z1}
+    ' The part of the line (0 at its start, 1 at its end) inside the box narrows axis by axis.
+    Dim sngEnter As Single = 0, sngLeave As Single = 1
+    For i As Integer = 0 To 2
+      If sngDelta(i) = 0 Then
+        If sngStart(i) < sngMin(i) Or sngStart(i) > sngMax(i) Then Return False
+      Else
+        Dim sngT1 As Single = (sngMin(i) - sngStart(i)) / sngDelta(i)
+        Dim sngT2 As Single = (sngMax(i) - sngStart(i)) / sngDelta(i)
+        sngEnter = Math.Max(sngEnter, Math.Min(sngT1, sngT2))
+        sngLeave = Math.Min(sngLeave, Math.Max(sngT1, sngT2))
+        If sngEnter > sngLeave Then Return False
+      End If
+    Next
+    Return True
+  End Function
 
   ''' <summary>
   ''' All limits stay at zero, and no events are raised.

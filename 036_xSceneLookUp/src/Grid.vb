@@ -194,18 +194,17 @@ Public Class Grid
     Public Function GetEntries(ByVal X As Single, ByVal Y As Single, ByVal Z As Single) As List(Of IEntry) Implements IOrganizer.GetEntries
         Dim ixMinX, ixMinY, ixMinZ As Integer
         Dim objEntries As New List(Of IEntry)
-        ' The cell index comes from the coordinate rounded to a whole number, then integer-divided
-        ' by the cell size, also rounded. With size 25, X = 37.6 gives 38 \ 25 = 1. Integer
-        ' division truncates toward zero, so X = -10 gives index 0, not -1.
-        ixMinX = CInt(X) \ CInt(msngGridSize)
-        ixMinY = CInt(Y) \ CInt(msngGridSize)
-        ixMinZ = CInt(Z) \ CInt(msngGridSize)
+        ' The cell index comes from the coordinate less the bounds' Min, rounded to a whole number,
+        ' then integer-divided by the cell size, also rounded. With size 25 and MinX 0, X = 37.6
+        ' gives 38 \ 25 = 1. Integer division truncates toward zero, so X = -10 gives index 0.
+        ixMinX = CInt(X - mobjBounds.MinX) \ CInt(msngGridSize)
+        ixMinY = CInt(Y - mobjBounds.MinY) \ CInt(msngGridSize)
+        ixMinZ = CInt(Z - mobjBounds.MinZ) \ CInt(msngGridSize)
 
-        ' A point outside the cell array returns Nothing rather than an empty list, while an empty
-        ' cell inside it returns an empty list, so callers must test for both.
-        If ixMinX < 0 Or ixMinX > mobjGrid.GetUpperBound(0) Then Return Nothing
-        If ixMinY < 0 Or ixMinY > mobjGrid.GetUpperBound(1) Then Return Nothing
-        If ixMinZ < 0 Or ixMinZ > mobjGrid.GetUpperBound(2) Then Return Nothing
+        ' A point outside the cell array returns the empty list.
+        If ixMinX < 0 Or ixMinX > mobjGrid.GetUpperBound(0) Then Return objEntries
+        If ixMinY < 0 Or ixMinY > mobjGrid.GetUpperBound(1) Then Return objEntries
+        If ixMinZ < 0 Or ixMinZ > mobjGrid.GetUpperBound(2) Then Return objEntries
         Dim objBlock As GridBlock = mobjGrid(ixMinX, ixMinY, ixMinZ)
 
         ' The entries are copied into a new list, so adding to or removing from the returned list
@@ -238,12 +237,12 @@ Public Class Grid
 
         ' The entry's extent is its local Min and Max offset by its position. An entry with MinX
         ' -5 and MaxX 5 at PositionX 30 covers 25 to 35, which with size 25 is cells 1 to 1.
-        Dim ixMinX As Integer = CInt(Entry.MinX + Entry.PositionX) \ CInt(msngGridSize)
-        Dim ixMaxX As Integer = CInt(Entry.MaxX + Entry.PositionX) \ CInt(msngGridSize)
-        Dim ixMinY As Integer = CInt(Entry.MinY + Entry.PositionY) \ CInt(msngGridSize)
-        Dim ixMaxY As Integer = CInt(Entry.MaxY + Entry.PositionY) \ CInt(msngGridSize)
-        Dim ixMinZ As Integer = CInt(Entry.MinZ + Entry.PositionZ) \ CInt(msngGridSize)
-        Dim ixMaxZ As Integer = CInt(Entry.MaxZ + Entry.PositionZ) \ CInt(msngGridSize)
+        Dim ixMinX As Integer = CInt(Entry.MinX + Entry.PositionX - mobjBounds.MinX) \ CInt(msngGridSize)
+        Dim ixMaxX As Integer = CInt(Entry.MaxX + Entry.PositionX - mobjBounds.MinX) \ CInt(msngGridSize)
+        Dim ixMinY As Integer = CInt(Entry.MinY + Entry.PositionY - mobjBounds.MinY) \ CInt(msngGridSize)
+        Dim ixMaxY As Integer = CInt(Entry.MaxY + Entry.PositionY - mobjBounds.MinY) \ CInt(msngGridSize)
+        Dim ixMinZ As Integer = CInt(Entry.MinZ + Entry.PositionZ - mobjBounds.MinZ) \ CInt(msngGridSize)
+        Dim ixMaxZ As Integer = CInt(Entry.MaxZ + Entry.PositionZ - mobjBounds.MinZ) \ CInt(msngGridSize)
 
         ' The entry is recorded in every cell its extent touches. Cells beyond the array are
         ' skipped, so an entry lying wholly outside the grid is stored nowhere and no query
@@ -276,20 +275,24 @@ Public Class Grid
     ''' <param name="X2">The maximum X coordinate of entries to be queried</param>
     ''' <param name="Y2">The maximum Y coordinate of entries to be queried</param>
     ''' <param name="Z2">The maximum Z coordinate of entries to be queried</param>
-    ''' <param name="IsBoundingBox">Flag that determines if X1,Y1,Z1 and X2,Y2,Z2 define a bounding box of entries. If False, no entries are returned.</param>
+    ''' <param name="IsBoundingBox">Flag that determines if X1,Y1,Z1 and X2,Y2,Z2 define a bounding box of entries. If False, they are the ends of a line and the entries it crosses are returned.</param>
     ''' <returns>List or Entries</returns>
     Public Function GetEntries(ByVal X1 As Single, ByVal Y1 As Single, ByVal Z1 As Single, ByVal X2 As Single, ByVal Y2 As Single, ByVal Z2 As Single, ByVal IsBoundingBox As Boolean) As List(Of IEntry) Implements IOrganizer.GetEntries
         Dim entries As New List(Of IEntry)
         Dim ixMinX, ixMinY, ixMinZ, ixMaxX, ixMaxY, ixMaxZ As Integer
-        ' With IsBoundingBox False no cells are visited and an empty list comes back. If a minimum
-        ' exceeds its maximum, that loop runs zero times and the list is also empty.
-        If IsBoundingBox Then
-            ixMinX = CInt(X1) \ CInt(msngGridSize)
-            ixMaxX = CInt(X2) \ CInt(msngGridSize)
-            ixMinY = CInt(Y1) \ CInt(msngGridSize)
-            ixMaxY = CInt(Y2) \ CInt(msngGridSize)
-            ixMinZ = CInt(Z1) \ CInt(msngGridSize)
-            ixMaxZ = CInt(Z2) \ CInt(msngGridSize)
+        ' If a minimum exceeds its maximum, that loop runs zero times and the list is empty.
+        If Not IsBoundingBox Then
+            ' A line visits the cells of the box around it and keeps the entries it crosses.
+            For Each Entry As IEntry In GetEntries(Math.Min(X1, X2), Math.Min(Y1, Y2), Math.Min(Z1, Z2), Math.Max(X1, X2), Math.Max(Y1, Y2), Math.Max(Z1, Z2), True)
+                If Global.xSceneLookUp.Entry.LineCrosses(Entry, X1, Y1, Z1, X2, Y2, Z2) Then entries.Add(Entry)
+            Next
+        Else
+            ixMinX = CInt(X1 - mobjBounds.MinX) \ CInt(msngGridSize)
+            ixMaxX = CInt(X2 - mobjBounds.MinX) \ CInt(msngGridSize)
+            ixMinY = CInt(Y1 - mobjBounds.MinY) \ CInt(msngGridSize)
+            ixMaxY = CInt(Y2 - mobjBounds.MinY) \ CInt(msngGridSize)
+            ixMinZ = CInt(Z1 - mobjBounds.MinZ) \ CInt(msngGridSize)
+            ixMaxZ = CInt(Z2 - mobjBounds.MinZ) \ CInt(msngGridSize)
 
             For X As Integer = ixMinX To ixMaxX
                 If X >= 0 And X <= mobjGrid.GetUpperBound(0) Then

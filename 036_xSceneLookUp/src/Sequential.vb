@@ -2,14 +2,14 @@
 ''' Keeps entries in a flat list in insertion order. Every query ignores its position or area
 ''' and returns all stored entries.
 ''' </summary>
-Public Class Sequential : Implements xSceneLookUp.IOrganizer : Implements System.IDisposable
+Public Class Sequential : Implements Global.xSceneLookUp.IOrganizer : Implements System.IDisposable
 
     Public Event AfterAddEntry As IOrganizer.AfterAddEntryEventHandler Implements IOrganizer.AfterAddEntry
     Public Event AfterBoundsChanged As IOrganizer.AfterBoundsChangedEventHandler Implements IOrganizer.AfterBoundsChanged
     Public Event BeforeAddEntry As IOrganizer.BeforeAddEntryEventHandler Implements IOrganizer.BeforeAddEntry
     Public Event BeforeBoundsChanged As IOrganizer.BeforeBoundsChangedEventHandler Implements IOrganizer.BeforeBoundsChanged
 
-    Protected Friend WithEvents mobjBounds As xSceneLookUp.IBoundingBox = New xSceneLookUp.BoundingBox()
+    Protected Friend WithEvents mobjBounds As Global.xSceneLookUp.IBoundingBox = New Global.xSceneLookUp.BoundingBox()
     Protected Friend mobjEntries As New List(Of IEntry)
 
 #Region " Public Properties "
@@ -20,7 +20,7 @@ Public Class Sequential : Implements xSceneLookUp.IOrganizer : Implements System
     ''' </summary>
     ''' <returns>IBoundingBox</returns>
     ''' ----------------------------------------------------------------------
-    Public Property Bounds() As xSceneLookUp.IBoundingBox Implements xSceneLookUp.IOrganizer.Bounds
+    Public Property Bounds() As Global.xSceneLookUp.IBoundingBox Implements Global.xSceneLookUp.IOrganizer.Bounds
         Get
             Return mobjBounds
         End Get
@@ -70,10 +70,10 @@ Public Class Sequential : Implements xSceneLookUp.IOrganizer : Implements System
     End Sub
 
     Public Sub New(ByVal MinX As Single, ByVal MinY As Single, ByVal MinZ As Single, ByVal MaxX As Single, ByVal MaxY As Single, ByVal MaxZ As Single)
-        mobjBounds = New xSceneLookUp.BoundingBox(MinX, MinY, MinZ, MaxX, MaxY, MaxZ)
+        mobjBounds = New Global.xSceneLookUp.BoundingBox(MinX, MinY, MinZ, MaxX, MaxY, MaxZ)
     End Sub
 
-    Public Sub New(ByVal Bounds As xSceneLookUp.IBoundingBox)
+    Public Sub New(ByVal Bounds As Global.xSceneLookUp.IBoundingBox)
         mobjBounds = Bounds
     End Sub
 
@@ -81,7 +81,7 @@ Public Class Sequential : Implements xSceneLookUp.IOrganizer : Implements System
 
 #Region " Public Methods "
 
-    Public Function GetEntries(ByVal X As Single, ByVal Y As Single, ByVal Z As Single) As System.Collections.Generic.List(Of IEntry) Implements xSceneLookUp.IOrganizer.GetEntries
+    Public Function GetEntries(ByVal X As Single, ByVal Y As Single, ByVal Z As Single) As System.Collections.Generic.List(Of IEntry) Implements Global.xSceneLookUp.IOrganizer.GetEntries
         Return GetAllEntries()
     End Function
 
@@ -92,11 +92,11 @@ Public Class Sequential : Implements xSceneLookUp.IOrganizer : Implements System
     ''' <summary>
     ''' Nothing and duplicates are stored as given.
     ''' </summary>
-    Public Sub AddEntry(ByVal Entry As xSceneLookUp.IEntry) Implements xSceneLookUp.IOrganizer.AddEntry
+    Public Sub AddEntry(ByVal Entry As Global.xSceneLookUp.IEntry) Implements Global.xSceneLookUp.IOrganizer.AddEntry
         mobjEntries.Add(Entry)
     End Sub
 
-    Public Function GetEntries(ByVal X1 As Single, ByVal Y1 As Single, ByVal Z1 As Single, ByVal X2 As Single, ByVal Y2 As Single, ByVal Z2 As Single, ByVal IsBoundingBox As Boolean) As System.Collections.Generic.List(Of IEntry) Implements xSceneLookUp.IOrganizer.GetEntries
+    Public Function GetEntries(ByVal X1 As Single, ByVal Y1 As Single, ByVal Z1 As Single, ByVal X2 As Single, ByVal Y2 As Single, ByVal Z2 As Single, ByVal IsBoundingBox As Boolean) As System.Collections.Generic.List(Of IEntry) Implements Global.xSceneLookUp.IOrganizer.GetEntries
         Return GetAllEntries()
     End Function
 
@@ -105,7 +105,7 @@ Public Class Sequential : Implements xSceneLookUp.IOrganizer : Implements System
     ''' entries themselves are shared. With zero entries, objEntries(-1) is an empty array and
     ''' an empty list is returned.
     ''' </summary>
-    Public Function GetAllEntries() As System.Collections.Generic.List(Of IEntry) Implements xSceneLookUp.IOrganizer.GetAllEntries
+    Public Function GetAllEntries() As System.Collections.Generic.List(Of IEntry) Implements Global.xSceneLookUp.IOrganizer.GetAllEntries
         Dim objEntries(mobjEntries.Count - 1) As IEntry
         mobjEntries.CopyTo(objEntries)
 

@@ -4,9 +4,9 @@ Public Class Strip
 
 #Region "IOrganizer Events"
     Public Event AfterAddEntry As IOrganizer.AfterAddEntryEventHandler Implements IOrganizer.AfterAddEntry
-    Public Event AfterBoundsChanged As IOrganizer.AfterBoundsChangedEventHandler Implements xSceneLookUp.IOrganizer.AfterBoundsChanged
+    Public Event AfterBoundsChanged As IOrganizer.AfterBoundsChangedEventHandler Implements Global.xSceneLookUp.IOrganizer.AfterBoundsChanged
     Public Event BeforeAddEntry As IOrganizer.BeforeAddEntryEventHandler Implements IOrganizer.BeforeAddEntry
-    Public Event BeforeBoundsChanged As IOrganizer.BeforeBoundsChangedEventHandler Implements xSceneLookUp.IOrganizer.BeforeBoundsChanged
+    Public Event BeforeBoundsChanged As IOrganizer.BeforeBoundsChangedEventHandler Implements Global.xSceneLookUp.IOrganizer.BeforeBoundsChanged
 #End Region
 
     Protected Friend WithEvents mobjBounds As IBoundingBox = New BoundingBox
@@ -117,17 +117,16 @@ Public Class Strip
         Set(ByVal value As IBoundingBox)
         End Set
     End Property
-    Public Function GetEntries(ByVal X As Single, ByVal Y As Single, ByVal Z As Single) As System.Collections.Generic.List(Of xSceneLookUp.IEntry) Implements IOrganizer.GetEntries
+    Public Function GetEntries(ByVal X As Single, ByVal Y As Single, ByVal Z As Single) As System.Collections.Generic.List(Of Global.xSceneLookUp.IEntry) Implements IOrganizer.GetEntries
         Dim tmpLst As New List(Of IEntry)
 
-        ' The strip index comes from X alone, with Y and Z ignored. Both values are rounded before
-        ' the integer division, so X 37.6 gives 38 \ 25 = 1. AddEntry and the box query use the
-        ' same formula, so all three must change together.
-        Dim mobjGridNumber As Integer = (CInt(X) \ CInt(msngStripWidth))
-        ' An X outside the strip array returns Nothing rather than an empty list, so callers must
-        ' check for Nothing.
+        ' The strip index comes from X alone, measured from Bounds.MinX, with Y and Z ignored. Both
+        ' values are rounded before the integer division, so X 37.6 (MinX 0) gives 38 \ 25 = 1.
+        ' AddEntry and the box and line queries use the same formula, so all must change together.
+        Dim mobjGridNumber As Integer = (CInt(X - mobjBounds.MinX) \ CInt(msngStripWidth))
+        ' An X outside the strip array returns the empty list.
         If mobjGridNumber < 0 Or mobjGridNumber > (mobjStrips.Length - 1) Then
-            Return Nothing
+            Return tmpLst
         End If
         With mobjStrips(mobjGridNumber)
             ' Copying into a new list means callers can change the result without touching the
@@ -138,7 +137,7 @@ Public Class Strip
         End With
         Return tmpLst
     End Function
-    Public Function GetEntries(ByVal Area As IBoundingBox) As System.Collections.Generic.List(Of xSceneLookUp.IEntry) Implements IOrganizer.GetEntries
+    Public Function GetEntries(ByVal Area As IBoundingBox) As System.Collections.Generic.List(Of Global.xSceneLookUp.IEntry) Implements IOrganizer.GetEntries
         Return GetEntries(Area.MinX, Area.MinY, Area.MinZ, Area.MaxX, Area.MaxY, Area.MaxZ, True)
     End Function
     Public Sub AddEntry(ByVal Entry As IEntry) Implements IOrganizer.AddEntry
@@ -148,8 +147,8 @@ Public Class Strip
 
         ' The entry's extent is local MinX and MaxX shifted by PositionX. For PositionX 40, MinX
         ' -5, MaxX 20 and width 25, that is 35 to 60, which covers strips 1 and 2.
-        Dim mobjMinGridNumber As Integer = CInt(Entry.MinX + Entry.PositionX) \ CInt(msngStripWidth)
-        Dim mobjMaxGridNumber As Integer = CInt(Entry.MaxX + Entry.PositionX) \ CInt(msngStripWidth)
+        Dim mobjMinGridNumber As Integer = CInt(Entry.MinX + Entry.PositionX - mobjBounds.MinX) \ CInt(msngStripWidth)
+        Dim mobjMaxGridNumber As Integer = CInt(Entry.MaxX + Entry.PositionX - mobjBounds.MinX) \ CInt(msngStripWidth)
         Dim i As Integer
         ' If the max index is below the min index, the loop body never runs.
         For i = mobjMinGridNumber To mobjMaxGridNumber
@@ -174,9 +173,10 @@ Public Class Strip
     End Sub
     ''' <summary>
     ''' Only X1 and X2 pick the strips, and Y and Z are not checked. X1 must not exceed X2, or the
-    ''' result is empty. When IsBoundingBox is False, an empty list is returned.
+    ''' result is empty. When IsBoundingBox is False, the coordinates are the ends of a line, and the
+    ''' entries whose box the line crosses are returned.
     ''' </summary>
-    Public Function GetEntries(ByVal X1 As Single, ByVal Y1 As Single, ByVal Z1 As Single, ByVal X2 As Single, ByVal Y2 As Single, ByVal Z2 As Single, ByVal IsBoundingBox As Boolean) As System.Collections.Generic.List(Of xSceneLookUp.IEntry) Implements IOrganizer.GetEntries
+    Public Function GetEntries(ByVal X1 As Single, ByVal Y1 As Single, ByVal Z1 As Single, ByVal X2 As Single, ByVal Y2 As Single, ByVal Z2 As Single, ByVal IsBoundingBox As Boolean) As System.Collections.Generic.List(Of Global.xSceneLookUp.IEntry) Implements IOrganizer.GetEntries
         Dim tmpLst As New List(Of IEntry)
         Dim tmpObj As IEntry
 
@@ -184,8 +184,8 @@ Public Class Strip
 
 
 
-            Dim mobjMinGridNumber As Integer = CInt(X1) \ CInt(msngStripWidth)
-            Dim mobjMaxGridNumber As Integer = CInt(X2) \ CInt(msngStripWidth)
+            Dim mobjMinGridNumber As Integer = CInt(X1 - mobjBounds.MinX) \ CInt(msngStripWidth)
+            Dim mobjMaxGridNumber As Integer = CInt(X2 - mobjBounds.MinX) \ CInt(msngStripWidth)
             Dim i As Integer
             For i = mobjMinGridNumber To mobjMaxGridNumber
                 Dim mobjGridNumber As Integer = i
@@ -204,7 +204,10 @@ Public Class Strip
                 End If
             Next
         Else
-
+            ' A line visits the strips it passes over and keeps the entries it crosses.
+            For Each tmpObj In GetEntries(Math.Min(X1, X2), Y1, Z1, Math.Max(X1, X2), Y2, Z2, True)
+                If Entry.LineCrosses(tmpObj, X1, Y1, Z1, X2, Y2, Z2) Then tmpLst.Add(tmpObj)
+            Next
         End If
 
         Return tmpLst
@@ -265,7 +268,7 @@ Public Class Strip
         ''' This returns the block's own list, not a copy, so changes made through it alter the
         ''' index.
         ''' </summary>
-        Public ReadOnly Property Entries() As System.Collections.Generic.List(Of xSceneLookUp.IEntry)
+        Public ReadOnly Property Entries() As System.Collections.Generic.List(Of Global.xSceneLookUp.IEntry)
             Get
                 Return mobjBlockEntries
             End Get

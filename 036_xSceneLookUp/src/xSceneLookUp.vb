@@ -141,7 +141,6 @@ Public Class xSceneLookUp
                     RaiseEvent AfterOrganizerChanged(Me, New OrganizerEventArgs(mobjOrganizer))
                 Catch
                 End Try
-                mobjOrganizer = value
             End If
         End Set
     End Property

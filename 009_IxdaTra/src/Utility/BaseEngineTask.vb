@@ -89,24 +89,8 @@ Namespace Utility
                 Return mblnExceededLastAllottedExecutionTime
             End Get
             Set(value As Boolean)
-                Dim e As New BooleanChangeEventArgs(mblnExceededLastAllottedExecutionTime, value)
-
-                Try
-                    RaiseEvent BeforeEnabledChange(Me, e)
-                Catch ex As Exception
-                End Try
-
-                If (e.Cancel) Then
-                    e = Nothing
-                Else
-                    mblnExceededLastAllottedExecutionTime = e.NewValue
-                    e = Nothing
-
-                    Try
-                        RaiseEvent AfterEnabledChange(Me, New BooleanEventArgs(mblnExceededLastAllottedExecutionTime))
-                    Catch ex As Exception
-                    End Try
-                End If
+                ' No event of its own: the Enabled events are for Enabled only.
+                mblnExceededLastAllottedExecutionTime = value
             End Set
         End Property
 
@@ -117,6 +101,7 @@ Namespace Utility
                 Return mlngLastEndTime
             End Get
             Set(ByVal value As Long)
+                mlngLastEndTime = value
             End Set
         End Property
 
@@ -127,6 +112,7 @@ Namespace Utility
                 Return mlngLastStartTime
             End Get
             Set(ByVal value As Long)
+                mlngLastStartTime = value
             End Set
         End Property
 

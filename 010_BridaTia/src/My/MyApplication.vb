@@ -11,13 +11,13 @@ Namespace My
 				mobjEditor = value
 			End Set
 		End Property
-		Private Sub MyApplication_Shutdown(ByVal sender As Object, ByVal e As System.EventArgs)
+		Private Sub MyApplication_Shutdown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shutdown
 			' Editor must not be Nothing here; Startup creates it, but the public setter can
 			' replace it.
 			mobjEditor.Dispose()
 			mobjEditor = Nothing
 		End Sub
-		Private Sub MyApplication_Startup(ByVal sender As Object, ByVal e As Microsoft.VisualBasic.ApplicationServices.StartupEventArgs)
+		Private Sub MyApplication_Startup(ByVal sender As Object, ByVal e As Microsoft.VisualBasic.ApplicationServices.StartupEventArgs) Handles Me.Startup
 			mobjEditor = New BridaTiaExt.BridaTia
 		End Sub
 		Public ReadOnly Property SplashGUI() As BridaTiaExt.ISplashGUI

@@ -68,8 +68,9 @@ Namespace GenericCommands
             ' Cancel only when the name belongs to this extender and this extender is not removing
             ' it itself. During DoRemoveCommands the flag is True, so its own RemoveCommand calls
             ' pass.
-            e.Cancel = (Not (mobjCommandList.IndexOf(CommandName) = -1)) And (Not mblnRemovingCommands)
-            If e.Cancel Then
+            ' Only ever set to True, so a guard of an earlier extender is not undone by this one.
+            If (Not (mobjCommandList.IndexOf(CommandName) = -1)) And (Not mblnRemovingCommands) Then
+                e.Cancel = True
                 ' The removal stays cancelled even when the warning is skipped here.
                 If Not mblnIsConnected Then Exit Sub
                 If mobjExtenderManager.CommandManager Is Nothing Then Exit Sub

@@ -41,7 +41,7 @@ Namespace GenericCommands
             If Not Me.mobjManager.CaseSensitivity Then
                 strCommand = e.Command.ToLower
             End If
-            strArgs = String.Join(" ", e.Args)
+            If e.Args IsNot Nothing Then strArgs = String.Join(" ", e.Args)
             If strCommand = mstrStartloggingcommands And strArgs = mstrFile Then Exit Sub
             ' Opened in append mode and closed for each command, so no file handle is held between
             ' entries.

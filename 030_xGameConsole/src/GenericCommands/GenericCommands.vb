@@ -8,7 +8,7 @@ Namespace GenericCommands
     ' I suppost this class could also be used to implement general commands that
     ' modify the console state and behavior.
     Public Class GenericCommands
-        Inherits xGameConsole.BaseCommands
+        Inherits xGameConsole.GenericCommands.BaseCommands
         ' This class will intergrate with the console and provide some basic commands. such as
         ' create alias, debug, setsize, setspeed, etc etc.
 
@@ -565,6 +565,8 @@ Namespace GenericCommands
 
                 ' Loop through all aliases
                 Dim keys() As String = mobjManager.GetAliasList()
+                ' GetAliasList gives Nothing when there are no aliases.
+                If keys Is Nothing Then keys = New String() {}
                 For Each key As String In keys
                     ' Aliases shorter than 25 characters are padded to column 25. A 30-character
                     ' alias gets 5 spaces instead.

@@ -5,7 +5,7 @@ Namespace GenericCommands
     ''' Provides iftrue, iffalse and equals for simple scripting in the console.
     ''' </summary>
     Public Class LogicCommands
-        Inherits xGameConsole.BaseCommands
+        Inherits xGameConsole.GenericCommands.BaseCommands
         ' Not scoped yet as a variable system would require message passing for
         ' a better console.
 

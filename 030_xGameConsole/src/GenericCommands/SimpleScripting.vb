@@ -20,7 +20,8 @@ Namespace GenericCommands
                 While True
                     mintCurrentLine += 1
                     If mintCurrentLine > (mobjLines.Count - 1) Then
-                        mintCurrentLine = 0
+                        ' Back before the first line, so the next run starts with it.
+                        mintCurrentLine = -1
                         Exit While
                     Else
                         ' An exception from one line is swallowed so the remaining lines still
