@@ -1,11 +1,44 @@
 Imports NUnit.Framework
+Imports CommonBaseTypes
 
 <TestFixture>
 Public Class CommonTests
 
     <Test>
-    Public Sub Placeholder()
-        Assert.AreEqual(1, 1)
+    Public Sub GenericCollectionBeforeEventsCancelAndAfterEventsFire()
+        Dim objList As New GenericCollection(Of String)
+        Dim objAfter As New List(Of String)
+        AddHandler objList.BeforeAdded, Sub(s, e) e.Cancel = (e.Value = "no")
+        AddHandler objList.AfterAdded, Sub(s, e) objAfter.Add("added " & e.Value)
+        AddHandler objList.BeforeChange, Sub(s, e) e.NewValue = e.NewValue.ToUpper()
+        AddHandler objList.AfterRemove, Sub(s, e) objAfter.Add("removed " & e.Value)
+
+        objList.Add("a")
+        objList.Add("no")
+        objList.Add("b")
+        objList(1) = "c"
+
+        Assert.AreEqual(New String() {"a", "C"}, objList.ToArray())
+        Assert.IsTrue(objList.Remove("a"))
+        Assert.IsFalse(objList.Remove("missing"))
+        Assert.AreEqual(New String() {"added a", "added b", "removed a"}, objAfter.ToArray())
+    End Sub
+
+    <Test>
+    Public Sub VectorObjectEventsAndMaths()
+        Dim objVector As New VectorObject(1, 2, 3)
+        Dim objAfter As New List(Of Single)
+        AddHandler objVector.BeforeXChange, Sub(s, e) e.Cancel = (e.NewValue < 0)
+        AddHandler objVector.AfterXChange, Sub(s, e) objAfter.Add(e.Value)
+
+        objVector.X = -5
+        objVector.X = 4
+        Assert.AreEqual(4.0F, objVector.X)
+        Assert.AreEqual(New Single() {4}, objAfter.ToArray())
+
+        Dim objCross As VectorObject = VectorObject.Cross(New VectorObject(1, 0, 0), New VectorObject(0, 1, 0))
+        Assert.IsTrue(objCross = New VectorObject(0, 0, 1))
+        Assert.AreEqual(4 + 4 + 9, VectorObject.Dot(objVector, New VectorObject(1, 2, 3)))
     End Sub
 
 End Class

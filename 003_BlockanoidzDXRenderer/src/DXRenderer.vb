@@ -147,8 +147,6 @@ Public Class DXRenderer : Implements IRenderer, IDisposable
         End Set
     End Property
     Private Sub DoInit()
-        If mblnIsInit Then Return
-
         If Not mobjEngine.Control Is Nothing Then
             'Initilize Graphics
             Dim Settings As GameSettings = mobjEngine.GameSettings
@@ -228,6 +226,8 @@ Public Class DXRenderer : Implements IRenderer, IDisposable
             ' The DeviceReset handler sets the render states and the vertex declaration.
             ' Calling it here applies them to the new device without waiting for a reset.
             mobjDevice_DeviceReset(Me, Nothing)
+            ' A rebuild for a new control gives the material the new device.
+            If mobjTexturedMaterial IsNot Nothing Then mobjTexturedMaterial.Device = mobjDevice : mobjTexturedMaterial.Recreate()
         End If
     End Sub
 
@@ -308,7 +308,7 @@ Public Class DXRenderer : Implements IRenderer, IDisposable
 
             CreateRenderForm()
             mobjEngine.Control = mobjControl
-            mblnSupportsShaders = General.SupportsShaders(DeviceType.Hardware, 0)
+            mblnSupportsShaders = DXTools.General.SupportsShaders(DeviceType.Hardware, 0)
             ' The material receives whatever mobjDevice holds at this point, and mobjDevice is
             ' only assigned in DoInit.
             mobjTexturedMaterial = New MaterialTextured(mobjDevice, mblnSupportsShaders)
@@ -316,7 +316,7 @@ Public Class DXRenderer : Implements IRenderer, IDisposable
             'Initilize Materials
             MaterialEvents = mobjGame.Materials
 
-            ' This is set last, and DoInit does nothing once it is True.
+            ' This is set last.
             mblnIsInit = True
         End If
     End Sub
@@ -334,7 +334,7 @@ Public Class DXRenderer : Implements IRenderer, IDisposable
         ' The single shared plane mesh takes each control's material in turn, just before that
         ' control is drawn.
         mobjPlaneMesh.Material = Ctrl.Material
-        DrawVB(mstrPlane1x1, P.X, P.Y, Ctrl.Width, Ctrl.Height)
+        DrawScreenMesh(mstrPlane1x1, P.X, P.Y, Ctrl.Width, Ctrl.Height)
         DrawControlText(Ctrl)
         ' Children are drawn after their parent so they appear on top of it.
         For intI As Integer = 0 To Ctrl.Children.Count - 1
@@ -415,7 +415,7 @@ Public Class DXRenderer : Implements IRenderer, IDisposable
         ' Every cached texture is disposed and then reloaded from its filename key. Files that
         ' fail to reload are dropped from the cache.
         For Each T As BaseTexture In mobjTextures.Values
-            T.Dispose()
+            If T IsNot Nothing Then T.Dispose()
         Next
 
         ' The keys are copied before Clear because Clear empties the key collection.
@@ -454,7 +454,7 @@ Public Class DXRenderer : Implements IRenderer, IDisposable
             End With
         End If
     End Sub
-    Public Sub BeginRenderingMenu()
+    Public Sub BeginRenderingMenu() Implements IRenderer.BeginRenderingMenu
         ' Must be called between BeginRender and EndRender with no other pass open. Stack.Peek
         ' throws InvalidOperationException on an empty stack, so calling this before
         ' BeginRender throws instead of returning. The same holds for the other pass methods.
@@ -470,7 +470,7 @@ Public Class DXRenderer : Implements IRenderer, IDisposable
         DXTools.Graphics.EnableZBuffer(mstrGraphics, False)
         SetupGUIRendering()
     End Sub
-    Public Sub EndRenderingMenu()
+    Public Sub EndRenderingMenu() Implements IRenderer.EndRenderingMenu
         If mobjRenderMode.Peek <> RenderMode.RenderingMenu Then
             Exit Sub
         End If
@@ -482,7 +482,7 @@ Public Class DXRenderer : Implements IRenderer, IDisposable
 
         mobjRenderMode.Pop()
     End Sub
-    Public Sub RenderMenu(ByVal Menu As MelleNor.Menu)
+    Public Sub RenderMenu(ByVal Menu As MelleNor.Menu) Implements IRenderer.RenderMenu
         If mobjRenderMode.Peek <> RenderMode.RenderingMenu Then
             Exit Sub
         End If
@@ -550,6 +550,7 @@ Public Class DXRenderer : Implements IRenderer, IDisposable
         mobjVertexDeclaration = Nothing
 
         mobjPlaneMesh = Nothing
+        If Not mobjGame Is Nothing Then mobjGame.Meshes.Remove(mstrPlane1x1)
 
         Meshes.RemoveMesh(mstrPlane1x1)
         Fonts.RemoveFont(My.Settings.DefaultRenderFont.ToString, True)

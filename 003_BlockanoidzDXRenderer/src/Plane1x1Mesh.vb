@@ -22,7 +22,7 @@ Public Class Plane1x1Mesh
         objDataStream.Write(Data, 0, Data.Length)
         ' Writing leaves the position at the end, so rewind or LoadMesh reads nothing.
         objDataStream.Seek(0, IO.SeekOrigin.Begin)
-        If Not DXTools.GeoHelpers.LoadMesh(Device, ID, objDataStream, DXRenderer.DratevanVertex.Format, Microsoft.DirectX.Direct3D.MeshFlags.Dynamic Or Microsoft.DirectX.Direct3D.MeshFlags.Managed) Then
+        If Not DXTools.GeoHelpers.LoadMesh(Device, ID, objDataStream, DXRenderer.ZiderVertex.Format, Microsoft.DirectX.Direct3D.MeshFlags.Dynamic Or Microsoft.DirectX.Direct3D.MeshFlags.Managed) Then
             objDataStream.Dispose()
             ' The message swaps the StringReplacer placeholder for Filename. The exception is
             ' logged before it is thrown.

@@ -126,11 +126,10 @@ Public Module Cameras
             Dim blnFovW As Single
             Dim objCamera As Camera
             Dim objViewport As Viewport
-            ' Passing this value resolves to the camera stored under the name held in
-            ' mstrCurrentViewport. Every name-taking method below does the same swap before
-            ' looking the name up.
+            ' Passing this value resolves to the current camera. Every name-taking method below
+            ' does the same swap before looking the name up.
             If Name = CURRENTCAMERA Then
-                Name = mstrCurrentViewport
+                Name = mstrCurrentCamera
             End If
             If Not DXTools.Cameras.mobjCameras.ContainsKey(Name) Then
                 Return False
@@ -143,7 +142,7 @@ Public Module Cameras
             ' VB's / operator divides as Double, so integer viewport sizes keep their
             ' fraction: 800 / 600 gives about 1.333. A zero height gives infinity here rather
             ' than an exception.
-            blnFovW = objViewport.d3dVP.Width / objViewport.d3dVP.Height
+            blnFovW = objViewport.Viewport.Width / objViewport.Viewport.Height
             objDevice.mobjDevice.Transform.Projection = Matrix.PerspectiveFovLH(objCamera.FieldOfView, blnFovW, objCamera.NearPlane, objCamera.FarPlane)
             Return True
         End If
@@ -166,14 +165,14 @@ Public Module Cameras
             Dim objCamera As Camera
             Dim objViewport As Viewport
             If Name = CURRENTCAMERA Then
-                Name = mstrCurrentViewport
+                Name = mstrCurrentCamera
             End If
             If Not DXTools.Cameras.mobjCameras.ContainsKey(Name) Then
                 Return False
             End If
             objCamera = mobjCameras(Name)
             objViewport = mobjViewports(mstrCurrentViewport)
-            blnFovW = objViewport.d3dVP.Width / objViewport.d3dVP.Height
+            blnFovW = objViewport.Viewport.Width / objViewport.Viewport.Height
             M = Matrix.PerspectiveFovLH(objCamera.FieldOfView, blnFovW, objCamera.NearPlane, objCamera.FarPlane)
             Return True
         End If
@@ -194,7 +193,7 @@ Public Module Cameras
             End If
             Dim objCamera As Camera
             If Name = CURRENTCAMERA Then
-                Name = mstrCurrentViewport
+                Name = mstrCurrentCamera
             End If
             If Not DXTools.Cameras.mobjCameras.ContainsKey(Name) Then
                 Return False
@@ -211,7 +210,7 @@ Public Module Cameras
     ''' </summary>
     Public Function ChangeCameraName(ByRef Name As String, ByVal Value As String) As Boolean
         If Name = CURRENTCAMERA Then
-            Name = mstrCurrentViewport
+            Name = mstrCurrentCamera
         End If
         If Not mobjCameras.ContainsKey(Name) Then
             Return False
@@ -251,7 +250,7 @@ Public Module Cameras
 
     Public Function SetCurrentCamera(ByVal Name As String, Optional ByVal ApplyCamera As Boolean = True) As Boolean
         If Name = CURRENTCAMERA Then
-            Name = mstrCurrentViewport
+            Name = mstrCurrentCamera
         End If
         If Not DXTools.Cameras.mobjCameras.ContainsKey(Name) Then
             Return False
@@ -288,7 +287,7 @@ Public Module Cameras
                               ByVal FOV As Single, ByVal NearPlane As Single, ByVal FarPlane As Single, _
                               Optional ByVal SetAsCurrent As Boolean = False) As Boolean
         If Name = CURRENTCAMERA Then
-            Name = mstrCurrentViewport
+            Name = mstrCurrentCamera
         End If
         If mobjCameras.ContainsKey(Name) Then
             Return False
@@ -461,7 +460,7 @@ Public Module Cameras
     End Function
     Public Function SetCameraOrientation(ByVal Name As String, ByVal X As Single, ByVal Y As Single, ByVal Z As Single) As Boolean
         If Name = CURRENTCAMERA Then
-            Name = mstrCurrentViewport
+            Name = mstrCurrentCamera
         End If
         If Not mobjCameras.ContainsKey(Name) Then
             Return False
@@ -479,7 +478,7 @@ Public Module Cameras
     End Function
     Public Function GetCameraOrientation(ByVal Name As String, ByRef X As Single, ByRef Y As Single, ByRef Z As Single) As Boolean
         If Name = CURRENTCAMERA Then
-            Name = mstrCurrentViewport
+            Name = mstrCurrentCamera
         End If
         If Not mobjCameras.ContainsKey(Name) Then
             Return False
@@ -498,7 +497,7 @@ Public Module Cameras
     End Function
     Public Function SetCameraLookAt(ByVal Name As String, ByVal X As Single, ByVal Y As Single, ByVal Z As Single) As Boolean
         If Name = CURRENTCAMERA Then
-            Name = mstrCurrentViewport
+            Name = mstrCurrentCamera
         End If
         If Not mobjCameras.ContainsKey(Name) Then
             Return False
@@ -514,7 +513,7 @@ Public Module Cameras
     End Function
     Public Function GetCameraLookAt(ByVal Name As String, ByRef X As Single, ByRef Y As Single, ByRef Z As Single) As Boolean
         If Name = CURRENTCAMERA Then
-            Name = mstrCurrentViewport
+            Name = mstrCurrentCamera
         End If
         If Not mobjCameras.ContainsKey(Name) Then
             Return False
@@ -533,7 +532,7 @@ Public Module Cameras
     End Function
     Public Function SetCameraPosition(ByVal Name As String, ByVal X As Single, ByVal Y As Single, ByVal Z As Single) As Boolean
         If Name = CURRENTCAMERA Then
-            Name = mstrCurrentViewport
+            Name = mstrCurrentCamera
         End If
         If Not mobjCameras.ContainsKey(Name) Then
             Return False
@@ -549,7 +548,7 @@ Public Module Cameras
     End Function
     Public Function GetCameraPosition(ByVal Name As String, ByRef X As Single, ByRef Y As Single, ByRef Z As Single) As Boolean
         If Name = CURRENTCAMERA Then
-            Name = mstrCurrentViewport
+            Name = mstrCurrentCamera
         End If
         If Not mobjCameras.ContainsKey(Name) Then
             Return False
@@ -571,7 +570,7 @@ Public Module Cameras
     End Function
     Public Function SetCameraFOV(ByVal Name As String, ByVal Value As Single) As Boolean
         If Name = CURRENTCAMERA Then
-            Name = mstrCurrentViewport
+            Name = mstrCurrentCamera
         End If
         If Not mobjCameras.ContainsKey(Name) Then
             Return False
@@ -584,7 +583,7 @@ Public Module Cameras
     End Function
     Public Function SetCameraFieldOfView(ByVal Name As String, ByVal Value As Single) As Boolean
         If Name = CURRENTCAMERA Then
-            Name = mstrCurrentViewport
+            Name = mstrCurrentCamera
         End If
         If Not mobjCameras.ContainsKey(Name) Then
             Return False
@@ -597,7 +596,7 @@ Public Module Cameras
     End Function
     Public Function GetCameraFieldOfView(ByVal Name As String, ByRef Value As Single) As Boolean
         If Name = CURRENTCAMERA Then
-            Name = mstrCurrentViewport
+            Name = mstrCurrentCamera
         End If
         If Not mobjCameras.ContainsKey(Name) Then
             Return False
@@ -610,7 +609,7 @@ Public Module Cameras
     End Function
     Public Function GetCameraFOV(ByVal Name As String, ByRef Value As Single) As Boolean
         If Name = CURRENTCAMERA Then
-            Name = mstrCurrentViewport
+            Name = mstrCurrentCamera
         End If
         If Not mobjCameras.ContainsKey(Name) Then
             Return False
@@ -624,7 +623,7 @@ Public Module Cameras
     End Function
     Public Function SetCameraNearPlane(ByVal Name As String, ByVal Value As Single) As Boolean
         If Name = CURRENTCAMERA Then
-            Name = mstrCurrentViewport
+            Name = mstrCurrentCamera
         End If
         If Not mobjCameras.ContainsKey(Name) Then
             Return False
@@ -639,7 +638,7 @@ Public Module Cameras
     End Function
     Public Function GetCameraNearPlane(ByVal Name As String, ByRef Value As Single) As Boolean
         If Name = CURRENTCAMERA Then
-            Name = mstrCurrentViewport
+            Name = mstrCurrentCamera
         End If
         If Not mobjCameras.ContainsKey(Name) Then
             Return False
@@ -653,7 +652,7 @@ Public Module Cameras
     End Function
     Public Function SetCameraFarPlane(ByVal Name As String, ByVal Value As Single) As Boolean
         If Name = CURRENTCAMERA Then
-            Name = mstrCurrentViewport
+            Name = mstrCurrentCamera
         End If
         If Not mobjCameras.ContainsKey(Name) Then
             Return False
@@ -666,7 +665,7 @@ Public Module Cameras
     End Function
     Public Function GetCameraFarPlane(ByVal Name As String, ByRef Value As Single) As Boolean
         If Name = CURRENTCAMERA Then
-            Name = mstrCurrentViewport
+            Name = mstrCurrentCamera
         End If
         If Not mobjCameras.ContainsKey(Name) Then
             Return False
@@ -681,7 +680,7 @@ Public Module Cameras
     End Function
     Public Function RotateCamera(ByVal Name As String, ByVal Yaw As Single, ByVal Pitch As Single, ByVal Roll As Single, Optional ByVal Absolute As Boolean = True, Optional ByVal Distance As Single = 1.0F) As Boolean
         If Name = CURRENTCAMERA Then
-            Name = mstrCurrentViewport
+            Name = mstrCurrentCamera
         End If
         If Not mobjCameras.ContainsKey(Name) Then
             Return False
@@ -703,7 +702,7 @@ Public Module Cameras
     End Function
     Public Function PanCameraVertically(ByVal Name As String, ByVal Distance As Single) As Boolean
         If Name = CURRENTCAMERA Then
-            Name = mstrCurrentViewport
+            Name = mstrCurrentCamera
         End If
         If Not mobjCameras.ContainsKey(Name) Then
             Return False
@@ -725,7 +724,7 @@ Public Module Cameras
     End Function
     Public Function PanCameraHorizontally(ByVal Name As String, ByVal Distance As Single) As Boolean
         If Name = CURRENTCAMERA Then
-            Name = mstrCurrentViewport
+            Name = mstrCurrentCamera
         End If
         If Not mobjCameras.ContainsKey(Name) Then
             Return False
@@ -748,14 +747,14 @@ Public Module Cameras
     End Function
     Public Function MoveCameraBackward(ByVal Name As String, ByVal Distance As Single) As Boolean
         If Name = CURRENTCAMERA Then
-            Name = mstrCurrentViewport
+            Name = mstrCurrentCamera
         End If
         If Not mobjCameras.ContainsKey(Name) Then
             Return False
         End If
         With mobjCameras(Name)
             Dim objValue As Vector3 = Vector3.Subtract(.Position, .LookAt)
-            objValue = Vector3.Multiply(objValue, Distance - objValue.Length)
+            objValue = Vector3.Multiply(objValue, Distance / objValue.Length)
             ' Position and LookAt move by the same vector, so the viewing direction and the
             ' distance between them are kept.
             .Position = Vector3.Add(.Position, objValue)
@@ -768,14 +767,14 @@ Public Module Cameras
     End Function
     Public Function MoveCameraForward(ByVal Name As String, ByVal Distance As Single) As Boolean
         If Name = CURRENTCAMERA Then
-            Name = mstrCurrentViewport
+            Name = mstrCurrentCamera
         End If
         If Not mobjCameras.ContainsKey(Name) Then
             Return False
         End If
         With mobjCameras(Name)
             Dim objValue As Vector3 = Vector3.Subtract(.Position, .LookAt)
-            objValue = Vector3.Multiply(objValue, Distance - objValue.Length)
+            objValue = Vector3.Multiply(objValue, Distance / objValue.Length)
             ' Both points are shifted by the same vector, so the camera keeps its heading.
             .Position = Vector3.Subtract(.Position, objValue)
             .LookAt = Vector3.Subtract(.LookAt, objValue)

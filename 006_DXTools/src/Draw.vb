@@ -225,6 +225,30 @@ Partial Public Module DrawingHelpers
 
 #Region "FillRectangle"
 
+  ''' <summary>
+  ''' Fills the rectangle from (X1, Y1) to (X2, Y2) with one colour, as a strip of two triangles.
+  ''' </summary>
+  Public Function FillRectangle(ByVal X1 As Single, ByVal Y1 As Single, ByVal X2 As Single, ByVal Y2 As Single, ByVal Color As System.Drawing.Color) As Boolean
+    'Check for device
+    If Not Graphics.mobjDevices.ContainsKey(Graphics.mstrCurrentDevice) Then
+      SpecifyError("DXTools.DrawingHelpers.FillRectangle", "A device with that name has not been initilized yet!")
+      Return False
+    End If
+    Dim objDevice As GraphicsDevice = Graphics.mobjDevices(Graphics.mstrCurrentDevice)
+    If Not objDevice.mblnBeginScene Then Return False
+    'Draw
+    mobjFillVerts(0) = New CustomVertex.PositionColored(X1, Y1, 0, Color.ToArgb)
+    mobjFillVerts(1) = New CustomVertex.PositionColored(X2, Y1, 0, Color.ToArgb)
+    mobjFillVerts(2) = New CustomVertex.PositionColored(X1, Y2, 0, Color.ToArgb)
+    mobjFillVerts(3) = New CustomVertex.PositionColored(X2, Y2, 0, Color.ToArgb)
+    With objDevice.mobjDevice
+      .VertexFormat = CustomVertex.PositionColored.Format
+      .DrawUserPrimitives(PrimitiveType.TriangleStrip, 2, mobjFillVerts)
+    End With
+    Return True
+
+  End Function
+
   Public Function FillRectangle(ByVal X1 As Single, ByVal Y1 As Single, ByVal X2 As Single, ByVal Y2 As Single) As Boolean
     Return FillRectangle(X1, Y1, X2, Y2, Graphics.mobjDrawColor)
 

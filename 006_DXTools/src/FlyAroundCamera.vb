@@ -202,6 +202,28 @@ Partial Public Class FlyAroundCamera
     End Sub
 
 
+    Private Sub mobjControl_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+
+        ' A drag starts from where the button went down.
+        If e.Button = mintMouseButton Then
+            PrevMousePos = New Vector3(e.X, e.Y, 0)
+        End If
+
+    End Sub
+
+    Private Sub mobjControl_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+
+        ' Dragging with the look button turns the camera: one degree of yaw per pixel across and
+        ' one degree of pitch per pixel down, kept in Rotation and applied from the camera's
+        ' position.
+        If e.Button <> mintMouseButton Then Return
+        Rotation.X += Direct3D.Geometry.DegreeToRadian(e.X - PrevMousePos.X)
+        Rotation.Y += Direct3D.Geometry.DegreeToRadian(e.Y - PrevMousePos.Y)
+        PrevMousePos = New Vector3(e.X, e.Y, 0)
+        Cameras.RotateCamera(mstrCamera, Rotation.X, Rotation.Y, Rotation.Z, True)
+
+    End Sub
+
 #Region " IDisposable Support "
     Private disposedValue As Boolean = False        ' To detect redundant calls
 

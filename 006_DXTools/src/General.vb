@@ -29,6 +29,19 @@ Public Module General
         Return objGCaps.VertexShaderVersion.CompareTo(sReqVersion) >= 0 And objGCaps.PixelShaderVersion.CompareTo(sReqVersion) >= 0
     End Function
 
+    ''' <summary>
+    ''' True when the default adapter's vertex and pixel shaders are at least version 1.MinorVersion,
+    ''' so 0 asks for 1.0 shaders (as SupportsShaders does) and 1 for 1.1.
+    ''' </summary>
+    Public Function CheckForShaderSupport(ByVal DevType As Microsoft.DirectX.Direct3D.DeviceType, ByVal MinorVersion As Integer) As Boolean
+        Dim objGCaps As Microsoft.DirectX.Direct3D.Caps
+        Dim sReqVersion As New Version(1, MinorVersion)
+
+        objGCaps = Microsoft.DirectX.Direct3D.Manager.GetDeviceCaps(Microsoft.DirectX.Direct3D.Manager.Adapters.Default.Adapter, DevType)
+
+        Return objGCaps.VertexShaderVersion.CompareTo(sReqVersion) >= 0 And objGCaps.PixelShaderVersion.CompareTo(sReqVersion) >= 0
+    End Function
+
     'get the vertex shader version
     Public Function GetVertexShaderVersion(Optional ByVal DevType As Microsoft.DirectX.Direct3D.DeviceType = Microsoft.DirectX.Direct3D.DeviceType.Hardware, Optional ByVal Adapter As Integer = 0) As Version
         Dim objGCaps As Microsoft.DirectX.Direct3D.Caps

@@ -726,9 +726,9 @@ Public Module GeneralHelpers
     ''' <summary>
     ''' Viewport is a structure, so any field not set stays 0.
     ''' </summary>
-    Public Function CreateViewport(ByVal X As Integer, ByVal Y As Integer, ByVal Width As Integer, ByVal Height As Integer, ByVal MinZ As Single, ByVal MaxZ As Single) As Viewport
+    Public Function CreateViewport(ByVal X As Integer, ByVal Y As Integer, ByVal Width As Integer, ByVal Height As Integer, ByVal MinZ As Single, ByVal MaxZ As Single) As Direct3D.Viewport
 
-        CreateViewport = New Viewport
+        CreateViewport = New Direct3D.Viewport
         CreateViewport.X = X
         CreateViewport.Y = Y
         CreateViewport.Width = Width
@@ -742,9 +742,9 @@ Public Module GeneralHelpers
     ''' Among the overloads without MinZ and MaxZ, only this one sets the depth range to 0..1.
     ''' The others leave both values at 0.
     ''' </summary>
-    Public Function CreateViewport(ByVal X As Integer, ByVal Y As Integer, ByVal Width As Integer, ByVal Height As Integer) As Viewport
+    Public Function CreateViewport(ByVal X As Integer, ByVal Y As Integer, ByVal Width As Integer, ByVal Height As Integer) As Direct3D.Viewport
 
-        CreateViewport = New Viewport
+        CreateViewport = New Direct3D.Viewport
         CreateViewport.X = X
         CreateViewport.Y = Y
         CreateViewport.Width = Width
@@ -754,9 +754,9 @@ Public Module GeneralHelpers
 
     End Function
 
-    Public Function CreateViewport(ByVal R As Rectangle) As Viewport
+    Public Function CreateViewport(ByVal R As Rectangle) As Direct3D.Viewport
 
-        Dim VP As Viewport
+        Dim VP As Direct3D.Viewport
 
         VP.X = R.X
         VP.Y = R.Y
@@ -766,9 +766,9 @@ Public Module GeneralHelpers
         Return VP
     End Function
 
-    Public Function CreateViewport(ByVal R As RectangleF) As Viewport
+    Public Function CreateViewport(ByVal R As RectangleF) As Direct3D.Viewport
 
-        Dim VP As Viewport
+        Dim VP As Direct3D.Viewport
         ' Convert.ToInt32 rounds to nearest with halves to even, so 2.5 becomes 2 and 3.5
         ' becomes 4. A value outside the Int32 range throws an OverflowException.
         VP.X = Convert.ToInt32(R.X)
@@ -778,9 +778,9 @@ Public Module GeneralHelpers
         Return VP
     End Function
 
-    Public Function CreateViewport(ByVal P As Point, ByVal S As Size) As Viewport
+    Public Function CreateViewport(ByVal P As Point, ByVal S As Size) As Direct3D.Viewport
 
-        Dim VP As Viewport
+        Dim VP As Direct3D.Viewport
         VP.X = P.X
         VP.Y = P.Y
         VP.Width = S.Width
@@ -788,9 +788,9 @@ Public Module GeneralHelpers
         Return VP
     End Function
 
-    Public Function CreateViewport(ByVal P As PointF, ByVal S As Size) As Viewport
+    Public Function CreateViewport(ByVal P As PointF, ByVal S As Size) As Direct3D.Viewport
 
-        Dim VP As Viewport
+        Dim VP As Direct3D.Viewport
         VP.X = Convert.ToInt32(P.X)
         VP.Y = Convert.ToInt32(P.Y)
         VP.Width = S.Width
@@ -798,8 +798,8 @@ Public Module GeneralHelpers
         Return VP
     End Function
 
-    Public Function CreateViewport(ByVal P As PointF, ByVal S As SizeF) As Viewport
-        Dim VP As Viewport
+    Public Function CreateViewport(ByVal P As PointF, ByVal S As SizeF) As Direct3D.Viewport
+        Dim VP As Direct3D.Viewport
         VP.X = Convert.ToInt32(P.X)
         VP.Y = Convert.ToInt32(P.Y)
         VP.Width = Convert.ToInt32(S.Width)
@@ -807,8 +807,8 @@ Public Module GeneralHelpers
         Return VP
     End Function
 
-    Public Function CreateViewport(ByVal P As Point, ByVal S As SizeF) As Viewport
-        Dim VP As Viewport
+    Public Function CreateViewport(ByVal P As Point, ByVal S As SizeF) As Direct3D.Viewport
+        Dim VP As Direct3D.Viewport
         VP.X = P.X
         VP.Y = P.Y
         VP.Width = Convert.ToInt32(S.Width)
@@ -820,17 +820,17 @@ Public Module GeneralHelpers
     ''' <summary>
     ''' Only the origin is set; Width, Height, MinZ and MaxZ stay 0.
     ''' </summary>
-    Public Function CreateViewport(ByVal P As Point) As Viewport
+    Public Function CreateViewport(ByVal P As Point) As Direct3D.Viewport
 
-        Dim VP As Viewport
+        Dim VP As Direct3D.Viewport
         VP.X = P.X
         VP.Y = P.Y
         Return VP
     End Function
 
-    Public Function CreateViewport(ByVal P As PointF) As Viewport
+    Public Function CreateViewport(ByVal P As PointF) As Direct3D.Viewport
 
-        Dim VP As Viewport
+        Dim VP As Direct3D.Viewport
         VP.X = Convert.ToInt32(P.X)
         VP.Y = Convert.ToInt32(P.Y)
         Return VP
@@ -839,25 +839,25 @@ Public Module GeneralHelpers
     ''' <summary>
     ''' Only the size is set; X, Y, MinZ and MaxZ stay 0.
     ''' </summary>
-    Public Function CreateViewport(ByVal S As Size) As Viewport
+    Public Function CreateViewport(ByVal S As Size) As Direct3D.Viewport
 
-        Dim VP As Viewport
+        Dim VP As Direct3D.Viewport
         VP.Width = S.Width
         VP.Height = S.Height
         Return VP
     End Function
 
-    Public Function CreateViewport(ByVal S As SizeF) As Viewport
+    Public Function CreateViewport(ByVal S As SizeF) As Direct3D.Viewport
 
-        Dim VP As Viewport
+        Dim VP As Direct3D.Viewport
         VP.Width = Convert.ToInt32(S.Width)
         VP.Height = Convert.ToInt32(S.Height)
         Return VP
     End Function
 
-    Public Function CreateViewport(ByVal P As Vector2) As Viewport
+    Public Function CreateViewport(ByVal P As Vector2) As Direct3D.Viewport
 
-        Dim VP As Viewport
+        Dim VP As Direct3D.Viewport
         VP.X = Convert.ToInt32(P.X)
         VP.Y = Convert.ToInt32(P.Y)
         Return VP
@@ -866,25 +866,15 @@ Public Module GeneralHelpers
     ''' <summary>
     ''' The vector's Z is ignored.
     ''' </summary>
-    Public Function CreateViewport(ByVal P As Vector3) As Viewport
-        Dim VP As Viewport
+    Public Function CreateViewport(ByVal P As Vector3) As Direct3D.Viewport
+        Dim VP As Direct3D.Viewport
         VP.X = Convert.ToInt32(P.X)
         VP.Y = Convert.ToInt32(P.Y)
         Return VP
     End Function
 
-    Public Function CreateViewport(ByVal P As Vector2, ByVal S As Size) As Viewport
-        Dim VP As Viewport
-        VP.X = Convert.ToInt32(P.X)
-        VP.Y = Convert.ToInt32(P.Y)
-        VP.Width = S.Width
-        VP.Height = S.Height
-        Return VP
-    End Function
-
-    Public Function CreateViewport(ByVal P As Vector3, ByVal S As Size) As Viewport
-
-        Dim VP As Viewport
+    Public Function CreateViewport(ByVal P As Vector2, ByVal S As Size) As Direct3D.Viewport
+        Dim VP As Direct3D.Viewport
         VP.X = Convert.ToInt32(P.X)
         VP.Y = Convert.ToInt32(P.Y)
         VP.Width = S.Width
@@ -892,9 +882,19 @@ Public Module GeneralHelpers
         Return VP
     End Function
 
-    Public Function CreateViewport(ByVal P As Vector2, ByVal S As SizeF) As Viewport
+    Public Function CreateViewport(ByVal P As Vector3, ByVal S As Size) As Direct3D.Viewport
 
-        Dim VP As Viewport
+        Dim VP As Direct3D.Viewport
+        VP.X = Convert.ToInt32(P.X)
+        VP.Y = Convert.ToInt32(P.Y)
+        VP.Width = S.Width
+        VP.Height = S.Height
+        Return VP
+    End Function
+
+    Public Function CreateViewport(ByVal P As Vector2, ByVal S As SizeF) As Direct3D.Viewport
+
+        Dim VP As Direct3D.Viewport
         VP.X = Convert.ToInt32(P.X)
         VP.Y = Convert.ToInt32(P.Y)
         VP.Width = Convert.ToInt32(S.Width)
@@ -903,9 +903,9 @@ Public Module GeneralHelpers
 
     End Function
 
-    Public Function CreateViewport(ByVal P As Vector3, ByVal S As SizeF) As Viewport
+    Public Function CreateViewport(ByVal P As Vector3, ByVal S As SizeF) As Direct3D.Viewport
 
-        Dim VP As Viewport
+        Dim VP As Direct3D.Viewport
         VP.X = Convert.ToInt32(P.X)
         VP.Y = Convert.ToInt32(P.Y)
         VP.Width = Convert.ToInt32(S.Width)
@@ -913,8 +913,8 @@ Public Module GeneralHelpers
         Return VP
     End Function
 
-    Public Function CreateViewport(ByVal R As Rectangle, ByVal MinZ As Single, ByVal MaxZ As Single) As Viewport
-        Dim VP As Viewport
+    Public Function CreateViewport(ByVal R As Rectangle, ByVal MinZ As Single, ByVal MaxZ As Single) As Direct3D.Viewport
+        Dim VP As Direct3D.Viewport
         VP.X = R.X
         VP.Y = R.Y
         VP.Width = R.Width
@@ -924,9 +924,9 @@ Public Module GeneralHelpers
         Return VP
     End Function
 
-    Public Function CreateViewport(ByVal R As RectangleF, ByVal MinZ As Single, ByVal MaxZ As Single) As Viewport
+    Public Function CreateViewport(ByVal R As RectangleF, ByVal MinZ As Single, ByVal MaxZ As Single) As Direct3D.Viewport
 
-        Dim VP As Viewport
+        Dim VP As Direct3D.Viewport
         VP.X = Convert.ToInt32(R.X)
         VP.Y = Convert.ToInt32(R.Y)
         VP.Width = Convert.ToInt32(R.Width)
@@ -936,9 +936,9 @@ Public Module GeneralHelpers
         Return VP
     End Function
 
-    Public Function CreateViewport(ByVal P As Point, ByVal S As Size, ByVal MinZ As Single, ByVal MaxZ As Single) As Viewport
+    Public Function CreateViewport(ByVal P As Point, ByVal S As Size, ByVal MinZ As Single, ByVal MaxZ As Single) As Direct3D.Viewport
 
-        Dim VP As Viewport
+        Dim VP As Direct3D.Viewport
         VP.X = P.X
         VP.Y = P.Y
         VP.Width = S.Width
@@ -948,9 +948,9 @@ Public Module GeneralHelpers
         Return VP
     End Function
 
-    Public Function CreateViewport(ByVal P As PointF, ByVal S As Size, ByVal MinZ As Single, ByVal MaxZ As Single) As Viewport
+    Public Function CreateViewport(ByVal P As PointF, ByVal S As Size, ByVal MinZ As Single, ByVal MaxZ As Single) As Direct3D.Viewport
 
-        Dim VP As Viewport
+        Dim VP As Direct3D.Viewport
         VP.X = Convert.ToInt32(P.X)
         VP.Y = Convert.ToInt32(P.Y)
         VP.Width = S.Width
@@ -960,9 +960,9 @@ Public Module GeneralHelpers
         Return VP
     End Function
 
-    Public Function CreateViewport(ByVal P As PointF, ByVal S As SizeF, ByVal MinZ As Single, ByVal MaxZ As Single) As Viewport
+    Public Function CreateViewport(ByVal P As PointF, ByVal S As SizeF, ByVal MinZ As Single, ByVal MaxZ As Single) As Direct3D.Viewport
 
-        Dim VP As Viewport
+        Dim VP As Direct3D.Viewport
         VP.X = Convert.ToInt32(P.X)
         VP.Y = Convert.ToInt32(P.Y)
         VP.Width = Convert.ToInt32(S.Width)
@@ -972,9 +972,9 @@ Public Module GeneralHelpers
         Return VP
     End Function
 
-    Public Function CreateViewport(ByVal P As Point, ByVal S As SizeF, ByVal MinZ As Single, ByVal MaxZ As Single) As Viewport
+    Public Function CreateViewport(ByVal P As Point, ByVal S As SizeF, ByVal MinZ As Single, ByVal MaxZ As Single) As Direct3D.Viewport
 
-        Dim VP As Viewport
+        Dim VP As Direct3D.Viewport
         VP.X = P.X
         VP.Y = P.Y
         VP.Width = Convert.ToInt32(S.Width)
@@ -984,9 +984,9 @@ Public Module GeneralHelpers
         Return VP
     End Function
 
-    Public Function CreateViewport(ByVal P As Point, ByVal MinZ As Single, ByVal MaxZ As Single) As Viewport
+    Public Function CreateViewport(ByVal P As Point, ByVal MinZ As Single, ByVal MaxZ As Single) As Direct3D.Viewport
 
-        Dim VP As Viewport
+        Dim VP As Direct3D.Viewport
         VP.X = P.X
         VP.Y = P.Y
         VP.MinZ = MinZ
@@ -994,9 +994,9 @@ Public Module GeneralHelpers
         Return VP
     End Function
 
-    Public Function CreateViewport(ByVal P As PointF, ByVal MinZ As Single, ByVal MaxZ As Single) As Viewport
+    Public Function CreateViewport(ByVal P As PointF, ByVal MinZ As Single, ByVal MaxZ As Single) As Direct3D.Viewport
 
-        Dim VP As Viewport
+        Dim VP As Direct3D.Viewport
         VP.X = Convert.ToInt32(P.X)
         VP.Y = Convert.ToInt32(P.Y)
         VP.MinZ = MinZ
@@ -1004,9 +1004,9 @@ Public Module GeneralHelpers
         Return VP
     End Function
 
-    Public Function CreateViewport(ByVal S As Size, ByVal MinZ As Single, ByVal MaxZ As Single) As Viewport
+    Public Function CreateViewport(ByVal S As Size, ByVal MinZ As Single, ByVal MaxZ As Single) As Direct3D.Viewport
 
-        Dim VP As Viewport
+        Dim VP As Direct3D.Viewport
         VP.Width = S.Width
         VP.Height = S.Height
         VP.MinZ = MinZ
@@ -1014,9 +1014,9 @@ Public Module GeneralHelpers
         Return VP
     End Function
 
-    Public Function CreateViewport(ByVal S As SizeF, ByVal MinZ As Single, ByVal MaxZ As Single) As Viewport
+    Public Function CreateViewport(ByVal S As SizeF, ByVal MinZ As Single, ByVal MaxZ As Single) As Direct3D.Viewport
 
-        Dim VP As Viewport
+        Dim VP As Direct3D.Viewport
         VP.Width = Convert.ToInt32(S.Width)
         VP.Height = Convert.ToInt32(S.Height)
         VP.MinZ = MinZ
@@ -1024,9 +1024,9 @@ Public Module GeneralHelpers
         Return VP
     End Function
 
-    Public Function CreateViewport(ByVal P As Vector2, ByVal MinZ As Single, ByVal MaxZ As Single) As Viewport
+    Public Function CreateViewport(ByVal P As Vector2, ByVal MinZ As Single, ByVal MaxZ As Single) As Direct3D.Viewport
 
-        Dim VP As Viewport
+        Dim VP As Direct3D.Viewport
         VP.X = Convert.ToInt32(P.X)
         VP.Y = Convert.ToInt32(P.Y)
         VP.MinZ = MinZ
@@ -1034,8 +1034,8 @@ Public Module GeneralHelpers
         Return VP
     End Function
 
-    Public Function CreateViewport(ByVal P As Vector3, ByVal MinZ As Single, ByVal MaxZ As Single) As Viewport
-        Dim VP As Viewport
+    Public Function CreateViewport(ByVal P As Vector3, ByVal MinZ As Single, ByVal MaxZ As Single) As Direct3D.Viewport
+        Dim VP As Direct3D.Viewport
         VP.X = Convert.ToInt32(P.X)
         VP.Y = Convert.ToInt32(P.Y)
         VP.MinZ = MinZ
@@ -1043,8 +1043,8 @@ Public Module GeneralHelpers
         Return VP
     End Function
 
-    Public Function CreateViewport(ByVal P As Vector2, ByVal S As Size, ByVal MinZ As Single, ByVal MaxZ As Single) As Viewport
-        Dim VP As Viewport
+    Public Function CreateViewport(ByVal P As Vector2, ByVal S As Size, ByVal MinZ As Single, ByVal MaxZ As Single) As Direct3D.Viewport
+        Dim VP As Direct3D.Viewport
         VP.X = Convert.ToInt32(P.X)
         VP.Y = Convert.ToInt32(P.Y)
         VP.Width = S.Width
@@ -1054,8 +1054,8 @@ Public Module GeneralHelpers
         Return VP
     End Function
 
-    Public Function CreateViewport(ByVal P As Vector3, ByVal S As Size, ByVal MinZ As Single, ByVal MaxZ As Single) As Viewport
-        Dim V As Viewport
+    Public Function CreateViewport(ByVal P As Vector3, ByVal S As Size, ByVal MinZ As Single, ByVal MaxZ As Single) As Direct3D.Viewport
+        Dim V As Direct3D.Viewport
         V.X = Convert.ToInt32(P.X)
         V.Y = Convert.ToInt32(P.Y)
         V.Width = S.Width
@@ -1065,8 +1065,8 @@ Public Module GeneralHelpers
         Return V
     End Function
 
-    Public Function CreateViewport(ByVal P As Vector2, ByVal S As SizeF, ByVal MinZ As Single, ByVal MaxZ As Single) As Viewport
-        Dim VP As Viewport
+    Public Function CreateViewport(ByVal P As Vector2, ByVal S As SizeF, ByVal MinZ As Single, ByVal MaxZ As Single) As Direct3D.Viewport
+        Dim VP As Direct3D.Viewport
         VP.X = Convert.ToInt32(P.X)
         VP.Y = Convert.ToInt32(P.Y)
         VP.Width = Convert.ToInt32(S.Width)
@@ -1076,8 +1076,8 @@ Public Module GeneralHelpers
         Return VP
     End Function
 
-    Public Function CreateViewport(ByVal P As Vector3, ByVal S As SizeF, ByVal MinZ As Single, ByVal MaxZ As Single) As Viewport
-        Dim VP As Viewport
+    Public Function CreateViewport(ByVal P As Vector3, ByVal S As SizeF, ByVal MinZ As Single, ByVal MaxZ As Single) As Direct3D.Viewport
+        Dim VP As Direct3D.Viewport
         VP.X = Convert.ToInt32(P.X)
         VP.Y = Convert.ToInt32(P.Y)
         VP.Width = Convert.ToInt32(S.Width)
@@ -1091,9 +1091,9 @@ Public Module GeneralHelpers
     ''' Integer MinZ and MaxZ widen to Single. Within Direct3D's 0..1 depth range, only 0 and 1
     ''' can be given this way.
     ''' </summary>
-    Public Function CreateViewport(ByVal R As Rectangle, ByVal MinZ As Integer, ByVal MaxZ As Integer) As Viewport
+    Public Function CreateViewport(ByVal R As Rectangle, ByVal MinZ As Integer, ByVal MaxZ As Integer) As Direct3D.Viewport
 
-        Dim VP As Viewport
+        Dim VP As Direct3D.Viewport
         VP.X = R.X
         VP.Y = R.Y
         VP.Width = R.Width
@@ -1103,9 +1103,9 @@ Public Module GeneralHelpers
         Return VP
     End Function
 
-    Public Function CreateViewport(ByVal R As RectangleF, ByVal MinZ As Integer, ByVal MaxZ As Integer) As Viewport
+    Public Function CreateViewport(ByVal R As RectangleF, ByVal MinZ As Integer, ByVal MaxZ As Integer) As Direct3D.Viewport
 
-        Dim VP As Viewport
+        Dim VP As Direct3D.Viewport
         VP.X = Convert.ToInt32(R.X)
         VP.Y = Convert.ToInt32(R.Y)
         VP.Width = Convert.ToInt32(R.Width)
@@ -1115,9 +1115,9 @@ Public Module GeneralHelpers
         Return VP
     End Function
 
-    Public Function CreateViewport(ByVal P As Point, ByVal S As Size, ByVal MinZ As Integer, ByVal MaxZ As Integer) As Viewport
+    Public Function CreateViewport(ByVal P As Point, ByVal S As Size, ByVal MinZ As Integer, ByVal MaxZ As Integer) As Direct3D.Viewport
 
-        Dim VP As Viewport
+        Dim VP As Direct3D.Viewport
         VP.X = P.X
         VP.Y = P.Y
         VP.Width = S.Width
@@ -1127,9 +1127,9 @@ Public Module GeneralHelpers
         Return VP
     End Function
 
-    Public Function CreateViewport(ByVal P As PointF, ByVal S As Size, ByVal MinZ As Integer, ByVal MaxZ As Integer) As Viewport
+    Public Function CreateViewport(ByVal P As PointF, ByVal S As Size, ByVal MinZ As Integer, ByVal MaxZ As Integer) As Direct3D.Viewport
 
-        Dim VP As Viewport
+        Dim VP As Direct3D.Viewport
         VP.X = Convert.ToInt32(P.X)
         VP.Y = Convert.ToInt32(P.Y)
         VP.Width = S.Width
@@ -1139,9 +1139,9 @@ Public Module GeneralHelpers
         Return VP
     End Function
 
-    Public Function CreateViewport(ByVal P As PointF, ByVal S As SizeF, ByVal MinZ As Integer, ByVal MaxZ As Integer) As Viewport
+    Public Function CreateViewport(ByVal P As PointF, ByVal S As SizeF, ByVal MinZ As Integer, ByVal MaxZ As Integer) As Direct3D.Viewport
 
-        Dim VP As Viewport
+        Dim VP As Direct3D.Viewport
         VP.X = Convert.ToInt32(P.X)
         VP.Y = Convert.ToInt32(P.Y)
         VP.Width = Convert.ToInt32(S.Width)
@@ -1152,9 +1152,9 @@ Public Module GeneralHelpers
         Return VP
     End Function
 
-    Public Function CreateViewport(ByVal P As Point, ByVal S As SizeF, ByVal MinZ As Integer, ByVal MaxZ As Integer) As Viewport
+    Public Function CreateViewport(ByVal P As Point, ByVal S As SizeF, ByVal MinZ As Integer, ByVal MaxZ As Integer) As Direct3D.Viewport
 
-        Dim VP As Viewport
+        Dim VP As Direct3D.Viewport
         VP.X = P.X
         VP.Y = P.Y
         VP.Width = Convert.ToInt32(S.Width)
@@ -1164,8 +1164,8 @@ Public Module GeneralHelpers
         Return VP
     End Function
 
-    Public Function CreateViewport(ByVal P As Point, ByVal MinZ As Integer, ByVal MaxZ As Integer) As Viewport
-        Dim VP As Viewport
+    Public Function CreateViewport(ByVal P As Point, ByVal MinZ As Integer, ByVal MaxZ As Integer) As Direct3D.Viewport
+        Dim VP As Direct3D.Viewport
         VP.X = P.X
         VP.Y = P.Y
         VP.MinZ = MinZ
@@ -1173,8 +1173,8 @@ Public Module GeneralHelpers
         Return VP
     End Function
 
-    Public Function CreateViewport(ByVal P As PointF, ByVal MinZ As Integer, ByVal MaxZ As Integer) As Viewport
-        Dim VP As Viewport
+    Public Function CreateViewport(ByVal P As PointF, ByVal MinZ As Integer, ByVal MaxZ As Integer) As Direct3D.Viewport
+        Dim VP As Direct3D.Viewport
         VP.X = Convert.ToInt32(P.X)
         VP.Y = Convert.ToInt32(P.Y)
         VP.MinZ = MinZ
@@ -1182,8 +1182,8 @@ Public Module GeneralHelpers
         Return VP
     End Function
 
-    Public Function CreateViewport(ByVal S As Size, ByVal MinZ As Integer, ByVal MaxZ As Integer) As Viewport
-        Dim VP As Viewport
+    Public Function CreateViewport(ByVal S As Size, ByVal MinZ As Integer, ByVal MaxZ As Integer) As Direct3D.Viewport
+        Dim VP As Direct3D.Viewport
         VP.Width = S.Width
         VP.Height = S.Height
         VP.MinZ = MinZ
@@ -1191,8 +1191,8 @@ Public Module GeneralHelpers
         Return VP
     End Function
 
-    Public Function CreateViewport(ByVal S As SizeF, ByVal MinZ As Integer, ByVal MaxZ As Integer) As Viewport
-        Dim VP As Viewport
+    Public Function CreateViewport(ByVal S As SizeF, ByVal MinZ As Integer, ByVal MaxZ As Integer) As Direct3D.Viewport
+        Dim VP As Direct3D.Viewport
         VP.Width = Convert.ToInt32(S.Width)
         VP.Height = Convert.ToInt32(S.Height)
         VP.MinZ = MinZ
@@ -1200,8 +1200,8 @@ Public Module GeneralHelpers
         Return VP
     End Function
 
-    Public Function CreateViewport(ByVal P As Vector2, ByVal MinZ As Integer, ByVal MaxZ As Integer) As Viewport
-        Dim VP As Viewport
+    Public Function CreateViewport(ByVal P As Vector2, ByVal MinZ As Integer, ByVal MaxZ As Integer) As Direct3D.Viewport
+        Dim VP As Direct3D.Viewport
         VP.X = Convert.ToInt32(P.X)
         VP.Y = Convert.ToInt32(P.Y)
         VP.MinZ = MinZ
@@ -1209,8 +1209,8 @@ Public Module GeneralHelpers
         Return VP
     End Function
 
-    Public Function CreateViewport(ByVal P As Vector3, ByVal MinZ As Integer, ByVal MaxZ As Integer) As Viewport
-        Dim VP As Viewport
+    Public Function CreateViewport(ByVal P As Vector3, ByVal MinZ As Integer, ByVal MaxZ As Integer) As Direct3D.Viewport
+        Dim VP As Direct3D.Viewport
         VP.X = Convert.ToInt32(P.X)
         VP.Y = Convert.ToInt32(P.Y)
         VP.MinZ = MinZ
@@ -1218,19 +1218,8 @@ Public Module GeneralHelpers
         Return VP
     End Function
 
-    Public Function CreateViewport(ByVal P As Vector2, ByVal S As Size, ByVal MinZ As Integer, ByVal MaxZ As Integer) As Viewport
-        Dim VP As Viewport
-        VP.X = Convert.ToInt32(P.X)
-        VP.Y = Convert.ToInt32(P.Y)
-        VP.Width = S.Width
-        VP.Height = S.Height
-        VP.MinZ = MinZ
-        VP.MaxZ = MaxZ
-        Return VP
-    End Function
-
-    Public Function CreateViewport(ByVal P As Vector3, ByVal S As Size, ByVal MinZ As Integer, ByVal MaxZ As Integer) As Viewport
-        Dim VP As Viewport
+    Public Function CreateViewport(ByVal P As Vector2, ByVal S As Size, ByVal MinZ As Integer, ByVal MaxZ As Integer) As Direct3D.Viewport
+        Dim VP As Direct3D.Viewport
         VP.X = Convert.ToInt32(P.X)
         VP.Y = Convert.ToInt32(P.Y)
         VP.Width = S.Width
@@ -1240,8 +1229,19 @@ Public Module GeneralHelpers
         Return VP
     End Function
 
-    Public Function CreateViewport(ByVal P As Vector2, ByVal S As SizeF, ByVal MinZ As Integer, ByVal MaxZ As Integer) As Viewport
-        Dim VP As Viewport
+    Public Function CreateViewport(ByVal P As Vector3, ByVal S As Size, ByVal MinZ As Integer, ByVal MaxZ As Integer) As Direct3D.Viewport
+        Dim VP As Direct3D.Viewport
+        VP.X = Convert.ToInt32(P.X)
+        VP.Y = Convert.ToInt32(P.Y)
+        VP.Width = S.Width
+        VP.Height = S.Height
+        VP.MinZ = MinZ
+        VP.MaxZ = MaxZ
+        Return VP
+    End Function
+
+    Public Function CreateViewport(ByVal P As Vector2, ByVal S As SizeF, ByVal MinZ As Integer, ByVal MaxZ As Integer) As Direct3D.Viewport
+        Dim VP As Direct3D.Viewport
         VP.X = Convert.ToInt32(P.X)
         VP.Y = Convert.ToInt32(P.Y)
         VP.Width = Convert.ToInt32(S.Width)
@@ -1251,8 +1251,8 @@ Public Module GeneralHelpers
         Return VP
     End Function
 
-    Public Function CreateViewport(ByVal P As Vector3, ByVal S As SizeF, ByVal MinZ As Integer, ByVal MaxZ As Integer) As Viewport
-        Dim VP As Viewport
+    Public Function CreateViewport(ByVal P As Vector3, ByVal S As SizeF, ByVal MinZ As Integer, ByVal MaxZ As Integer) As Direct3D.Viewport
+        Dim VP As Direct3D.Viewport
         VP.X = Convert.ToInt32(P.X)
         VP.Y = Convert.ToInt32(P.Y)
         VP.Width = Convert.ToInt32(S.Width)
@@ -1265,16 +1265,16 @@ Public Module GeneralHelpers
     ''' <summary>
     ''' Only the depth range is set; position and size stay 0.
     ''' </summary>
-    Public Function CreateViewport(ByVal MinZ As Single, ByVal MaxZ As Single) As Viewport
-        Dim VP As Viewport
+    Public Function CreateViewport(ByVal MinZ As Single, ByVal MaxZ As Single) As Direct3D.Viewport
+        Dim VP As Direct3D.Viewport
         VP.MinZ = MinZ
         VP.MaxZ = MaxZ
         Return VP
     End Function
 
-    Public Function CreateViewport(ByVal MinZ As Integer, ByVal MaxZ As Integer) As Viewport
+    Public Function CreateViewport(ByVal MinZ As Integer, ByVal MaxZ As Integer) As Direct3D.Viewport
 
-        Dim VP As Viewport
+        Dim VP As Direct3D.Viewport
         VP.MinZ = MinZ
         VP.MaxZ = MaxZ
         Return VP

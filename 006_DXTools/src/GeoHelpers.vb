@@ -407,7 +407,7 @@ Public Module GeoHelpers
 
         ' The stored mesh is a clone in the requested Format; the loaded original is disposed
         ' right after.
-        tstMesh.Value = tmpMesh.Clone(MeshFlags, Format, mobjGraphicsDevice.mobjDevice)
+        tstMesh.Mesh = tmpMesh.Clone(MeshFlags, Format, mobjGraphicsDevice.mobjDevice)
 
         tmpMesh.Dispose()
         tmpMesh = Nothing
@@ -471,19 +471,19 @@ Public Module GeoHelpers
 
     Public Function BuildVertRectangleStrip(ByVal Rect As Drawing.Rectangle, ByVal StripCount As Integer) As Vector3()
 
-        Return BuildHorizRectangleStrip(New Drawing.RectangleF(Rect.Left, Rect.Top, Rect.Width, Rect.Height), StripCount, Nothing)
+        Return BuildVertRectangleStrip(New Drawing.RectangleF(Rect.Left, Rect.Top, Rect.Width, Rect.Height), StripCount, Nothing)
 
     End Function
 
     Public Function BuildVertRectangleStrip(ByVal Rect As Drawing.Rectangle, ByVal StripCount As Integer, ByRef tVerts As Vector2()) As Vector3()
 
-        Return BuildHorizRectangleStrip(New Drawing.RectangleF(Rect.Left, Rect.Top, Rect.Width, Rect.Height), StripCount, tVerts)
+        Return BuildVertRectangleStrip(New Drawing.RectangleF(Rect.Left, Rect.Top, Rect.Width, Rect.Height), StripCount, tVerts)
 
     End Function
 
     Public Function BuildVertRectangleStrip(ByVal Rect As Drawing.RectangleF, ByVal StripCount As Integer) As Vector3()
 
-        Return BuildHorizRectangleStrip(Rect, StripCount, Nothing)
+        Return BuildVertRectangleStrip(Rect, StripCount, Nothing)
 
     End Function
 
@@ -501,7 +501,7 @@ Public Module GeoHelpers
 
     Public Function BuildHorizRectangleStrip(ByVal Rect As Drawing.RectangleF, ByVal StripCount As Integer) As Vector3()
 
-        Return BuildVertRectangleStrip(Rect, StripCount, Nothing)
+        Return BuildHorizRectangleStrip(Rect, StripCount, Nothing)
 
     End Function
 
@@ -568,6 +568,168 @@ Public Module GeoHelpers
     Public Function BuildCylinderStrip(ByVal Position As Vector3, ByVal Radius As Single, ByVal StripCount As Integer, ByVal Height As Single) As Vector3()
 
         Return BuildCylinderStrip(Position, Radius, StripCount, Height, Nothing)
+
+    End Function
+
+    ''' <summary>
+    ''' Reads the first level of the texture as a height map: every PixelSkipX-th pixel of every
+    ''' PixelSkipY-th row becomes a point (column, brightness, row) times Scaling, row by row.
+    ''' Width and Height return the number of points across and down.
+    ''' </summary>
+    Public Function GenerateHeightMap(ByVal HeightMap As Managed.Texture, ByVal Scaling As Vector3, ByVal PixelSkipX As Integer, ByVal PixelSkipY As Integer, ByRef Width As Integer, ByRef Height As Integer) As Vector3()
+
+        If HeightMap Is Nothing Then Throw New ArgumentNullException("HeightMap")
+        If PixelSkipX < 1 Then Throw New ArgumentOutOfRangeException("PixelSkipX")
+        If PixelSkipY < 1 Then Throw New ArgumentOutOfRangeException("PixelSkipY")
+
+        Dim Desc As SurfaceDescription = HeightMap.GetLevelDescription(0)
+        Dim Pixels() As Integer = CType(HeightMap.LockRectangle(GetType(Integer), 0, LockFlags.ReadOnly, Desc.Width * Desc.Height), Integer())
+        Dim Verts() As Vector3
+        Dim Pixel As Drawing.Color
+        Dim n As Integer
+
+        Width = (Desc.Width - 1) \ PixelSkipX + 1
+        Height = (Desc.Height - 1) \ PixelSkipY + 1
+        Verts = New Vector3(Width * Height - 1) {}
+
+        For Y As Integer = 0 To Desc.Height - 1 Step PixelSkipY
+            For X As Integer = 0 To Desc.Width - 1 Step PixelSkipX
+                Pixel = Drawing.Color.FromArgb(Pixels(Y * Desc.Width + X))
+                Verts(n) = New Vector3(X * Scaling.X, (CInt(Pixel.R) + Pixel.G + Pixel.B) / 3.0F * Scaling.Y, Y * Scaling.Z)
+                n += 1
+            Next
+        Next
+
+        HeightMap.UnlockRectangle(0)
+        Return Verts
+
+    End Function
+
+    ''' <summary>
+    ''' Builds a flat grid as a triangle list at Z = Depth: Rows by Columns cells across Rect, two
+    ''' clockwise triangles (six vertices) per cell.
+    ''' </summary>
+    Public Function CreatePlane(ByVal Rect As Drawing.RectangleF, ByVal Rows As Integer, ByVal Columns As Integer, Optional ByVal Depth As Single = 0) As Vector3()
+
+        If Rows < 1 Then Throw New ArgumentOutOfRangeException("Rows", Rows, "Rows parameter must be 1 or heigher.")
+        If Columns < 1 Then Throw New ArgumentOutOfRangeException("Columns", Columns, "Columns parameter must be 1 or heigher.")
+
+        Dim VertArr(Rows * Columns * 6 - 1) As Vector3
+        Dim CellW As Single = Rect.Width / Columns
+        Dim CellH As Single = Rect.Height / Rows
+        Dim X0, Y0, X1, Y1 As Single
+        Dim n As Integer
+
+        For R As Integer = 0 To Rows - 1
+            For C As Integer = 0 To Columns - 1
+                X0 = Rect.Left + C * CellW : X1 = X0 + CellW
+                Y0 = Rect.Top + R * CellH : Y1 = Y0 + CellH
+                VertArr(n) = New Vector3(X0, Y0, Depth)
+                VertArr(n + 1) = New Vector3(X0, Y1, Depth)
+                VertArr(n + 2) = New Vector3(X1, Y0, Depth)
+                VertArr(n + 3) = New Vector3(X1, Y0, Depth)
+                VertArr(n + 4) = New Vector3(X0, Y1, Depth)
+                VertArr(n + 5) = New Vector3(X1, Y1, Depth)
+                n += 6
+            Next
+        Next
+
+        Return VertArr
+
+    End Function
+
+    ''' <summary>
+    ''' NumPoints points on the ellipse inside R, the first at angle StartDeg and each next one
+    ''' DegPerPoint further on; both angles are in radians, as the short overload passes them.
+    ''' </summary>
+    Public Function GenerateEllipsePoints(ByVal R As Drawing.RectangleF, ByVal NumPoints As Integer, ByVal DegPerPoint As Single, ByVal StartDeg As Single) As Vector2()
+
+        If NumPoints < 1 Then Throw New ArgumentOutOfRangeException("NumPoints")
+
+        Dim Pts(NumPoints - 1) As Vector2
+        Dim CenterX As Single = R.Left + R.Width / 2
+        Dim CenterY As Single = R.Top + R.Height / 2
+        Dim Angle As Double
+
+        For i As Integer = 0 To NumPoints - 1
+            Angle = StartDeg + i * DegPerPoint
+            Pts(i) = New Vector2(CSng(CenterX + R.Width / 2 * Math.Cos(Angle)), CSng(CenterY + R.Height / 2 * Math.Sin(Angle)))
+        Next
+
+        Return Pts
+
+    End Function
+
+    ''' <summary>
+    ''' Cuts Rect into StripCount vertical slices and returns a triangle strip over them: a top and a
+    ''' bottom vertex at each slice edge, left to right. tVerts gets the matching texture coordinates.
+    ''' </summary>
+    Public Function BuildVertRectangleStrip(ByVal Rect As Drawing.RectangleF, ByVal StripCount As Integer, ByRef tVerts As Vector2()) As Vector3()
+
+        If StripCount < 1 Then Throw New ArgumentOutOfRangeException("StripCount")
+
+        Dim Verts((StripCount + 1) * 2 - 1) As Vector3
+        Dim X As Single
+
+        tVerts = New Vector2(Verts.Length - 1) {}
+        For i As Integer = 0 To StripCount
+            X = Rect.Left + Rect.Width * i / StripCount
+            Verts(i * 2) = New Vector3(X, Rect.Top, 0)
+            Verts(i * 2 + 1) = New Vector3(X, Rect.Bottom, 0)
+            tVerts(i * 2) = New Vector2(CSng(i / StripCount), 0)
+            tVerts(i * 2 + 1) = New Vector2(CSng(i / StripCount), 1)
+        Next
+
+        Return Verts
+
+    End Function
+
+    ''' <summary>
+    ''' Cuts Rect into StripCount horizontal slices and returns a triangle strip over them: a left
+    ''' and a right vertex at each slice edge, top to bottom. tVerts gets the texture coordinates.
+    ''' </summary>
+    Public Function BuildHorizRectangleStrip(ByVal Rect As Drawing.RectangleF, ByVal StripCount As Integer, ByRef tVerts As Vector2()) As Vector3()
+
+        If StripCount < 1 Then Throw New ArgumentOutOfRangeException("StripCount")
+
+        Dim Verts((StripCount + 1) * 2 - 1) As Vector3
+        Dim Y As Single
+
+        tVerts = New Vector2(Verts.Length - 1) {}
+        For i As Integer = 0 To StripCount
+            Y = Rect.Top + Rect.Height * i / StripCount
+            Verts(i * 2) = New Vector3(Rect.Left, Y, 0)
+            Verts(i * 2 + 1) = New Vector3(Rect.Right, Y, 0)
+            tVerts(i * 2) = New Vector2(0, CSng(i / StripCount))
+            tVerts(i * 2 + 1) = New Vector2(1, CSng(i / StripCount))
+        Next
+
+        Return Verts
+
+    End Function
+
+    ''' <summary>
+    ''' A triangle strip around an upright cylinder standing on Position: a bottom and a top vertex
+    ''' at each of StripCount + 1 steps round the circle (the last closes it). tVerts gets the
+    ''' texture coordinates.
+    ''' </summary>
+    Public Function BuildCylinderStrip(ByVal Position As Vector3, ByVal Radius As Single, ByVal StripCount As Integer, ByVal Height As Single, ByRef tVerts As Vector2()) As Vector3()
+
+        If StripCount < 3 Then Throw New ArgumentOutOfRangeException("StripCount")
+
+        Dim Verts((StripCount + 1) * 2 - 1) As Vector3
+        Dim Angle As Double
+
+        tVerts = New Vector2(Verts.Length - 1) {}
+        For i As Integer = 0 To StripCount
+            Angle = 2 * Math.PI * i / StripCount
+            Verts(i * 2) = New Vector3(CSng(Position.X + Radius * Math.Cos(Angle)), Position.Y, CSng(Position.Z + Radius * Math.Sin(Angle)))
+            Verts(i * 2 + 1) = New Vector3(Verts(i * 2).X, Position.Y + Height, Verts(i * 2).Z)
+            tVerts(i * 2) = New Vector2(CSng(i / StripCount), 1)
+            tVerts(i * 2 + 1) = New Vector2(CSng(i / StripCount), 0)
+        Next
+
+        Return Verts
 
     End Function
 

@@ -171,7 +171,7 @@ Public Module Graphics
        ''' <param name="Value">Valid values range between 0.0 and 1.0</param>
        ''' <returns>True if the value was set, false otherwise.</returns>
        ''' <remarks></remarks>
-	Public Function SetZDepthClear(ByVal Value As Integer) As Boolean
+	Public Function SetZDepthClear(ByVal Value As Single) As Boolean
 		If Not mobjDevices.ContainsKey(mstrCurrentDevice) Then
 			SpecifyError("DXTools.Graphics.SetZDepthClear", "A device with that name has not been initilized yet!")
 			Return False
@@ -994,8 +994,8 @@ Public Module Graphics
 	''' </summary>
 	''' <returns></returns>
 	''' <remarks></remarks>
-	Public Function ReturnCullMode() As FillMode
-		Return ReturnFillMode(mstrCurrentDevice)
+	Public Function ReturnCullMode() As Cull
+		Return ReturnCullMode(mstrCurrentDevice)
 	End Function
        ''' <summary>
        ''' Returns the current cull mode.
@@ -1361,7 +1361,7 @@ Public Module Graphics
                ' reuse it.
                objViewport = New Viewport
                objViewport.BackgroundColor = Color.Black
-               objViewport.ae = GFX.mobjDevice.Viewport
+               objViewport.Viewport = GFX.mobjDevice.Viewport
                objViewport.mstrName = "{58A6DD2B-BFBF-4542-B931-9FF95A82F0B9}"
                Viewports.mobjViewports.Add("{58A6DD2B-BFBF-4542-B931-9FF95A82F0B9}", objViewport)
            End If
@@ -1988,7 +1988,7 @@ Public Module Graphics
 
 
 		' The viewport's stored Direct3D viewport is handed to the render-to-surface scene.
-		objRTS.BeginScene(objSurface, objViewport.ae)
+		objRTS.BeginScene(objSurface, objViewport.Viewport)
 		' The surface is kept so EndScene can dispose it once the scene is finished.
 		mobjTempSurfaces.Add(objSurface)
 
@@ -2064,7 +2064,7 @@ Public Module Graphics
 		If Viewport = "{88CCE316-DCB1-4bc7-81C8-54649F8755A4}" Then
 			' The sentinel applies the current viewport directly. A named viewport goes
 			' through Viewports.ApplyViewport, whose False aborts before any scene is begun.
-			objDevice.mobjDevice.Viewport = Viewports.mobjViewports(Viewports.mstrCurrentViewport).ae
+			objDevice.mobjDevice.Viewport = Viewports.mobjViewports(Viewports.mstrCurrentViewport).Viewport
 		Else
 			If Not Viewports.ApplyViewport(Viewport) Then
 				Return False

@@ -112,8 +112,8 @@ Public Class GraphicsDevice
             ' Only when the resize stands is the viewport stored under this fixed key resized
             ' to match the client area.
             With Viewports.mobjViewports("{58A6DD2B-BFBF-4542-B931-9FF95A82F0B9}")
-                .mobjViewport.Width = mobjRenderTargetControl.ClientSize.Width
-                .mobjViewport.Height = mobjRenderTargetControl.ClientSize.Height
+                .Viewport.Width = mobjRenderTargetControl.ClientSize.Width
+                .Viewport.Height = mobjRenderTargetControl.ClientSize.Height
             End With
         End If
     End Sub

@@ -2,7 +2,7 @@ Imports Microsoft.DirectX
 Imports Microsoft.DirectX.Direct3D
 
 ''' <summary>
-''' Wraps a Direct3D light in ad together with the name it is registered under in the Lights module
+''' Wraps a Direct3D light in Light together with the name it is registered under in the Lights module
 ''' and an enabled flag. Lights keeps it in its dictionaries by that name.
 ''' </summary>
 Public Class Light
@@ -16,7 +16,7 @@ Public Class Light
 
 
     'This is the DX light
-    Public ad As New Microsoft.DirectX.Direct3D.Light()
+    Public Light As New Microsoft.DirectX.Direct3D.Light()
 
     'Internal
     Friend mstrName As String
@@ -214,19 +214,19 @@ Public Module Lights
 
             ' Each field is copied one at a time into the device's own light object for this slot.
             mobjLight = mydevice.mobjDevice.Lights.Item(ioffset)
-            mobjLight.Ambient = alight.ad.Ambient
-            mobjLight.Attenuation0 = alight.ad.Attenuation0
-            mobjLight.Attenuation1 = alight.ad.Attenuation1
-            mobjLight.Attenuation2 = alight.ad.Attenuation2
-            mobjLight.Diffuse = alight.ad.Diffuse
-            mobjLight.Direction = alight.ad.Direction
-            mobjLight.Falloff = alight.ad.Falloff
-            mobjLight.InnerConeAngle = alight.ad.InnerConeAngle
-            mobjLight.OuterConeAngle = alight.ad.OuterConeAngle
-            mobjLight.Position = alight.ad.Position
-            mobjLight.Range = alight.ad.Range
-            mobjLight.Specular = alight.ad.Specular
-            mobjLight.Type = alight.ad.Type
+            mobjLight.Ambient = alight.Light.Ambient
+            mobjLight.Attenuation0 = alight.Light.Attenuation0
+            mobjLight.Attenuation1 = alight.Light.Attenuation1
+            mobjLight.Attenuation2 = alight.Light.Attenuation2
+            mobjLight.Diffuse = alight.Light.Diffuse
+            mobjLight.Direction = alight.Light.Direction
+            mobjLight.Falloff = alight.Light.Falloff
+            mobjLight.InnerConeAngle = alight.Light.InnerConeAngle
+            mobjLight.OuterConeAngle = alight.Light.OuterConeAngle
+            mobjLight.Position = alight.Light.Position
+            mobjLight.Range = alight.Light.Range
+            mobjLight.Specular = alight.Light.Specular
+            mobjLight.Type = alight.Light.Type
             ' Every light written here is switched on, whatever its stored Enabled value.
             mobjLight.Enabled = True
             ' Update pushes the values set above to the device. Without it the property changes do
@@ -350,7 +350,7 @@ Public Module Lights
         ' The fields are set directly rather than through the Name property. The setter would
         ' register the light itself, and the Add calls below would then throw on a duplicate key.
         olightitem.mstrName = Name
-        olightitem.ad = Value
+        olightitem.Light = Value
         olightitem.mblnEnabled = Enabled
         If olightitem.mblnEnabled = True Then
             mobjEnabledLights.Add(Name, olightitem)
@@ -392,63 +392,63 @@ Public Module Lights
 
         ' The setters edit only the stored light. Changes reach the device on the next
         ' ApplyEnabledLights.
-        mobjLights.Item(Name).ad.Position = Value
+        mobjLights.Item(Name).Light.Position = Value
         Return True
     End Function
     Public Function SetLightDirection(ByVal Name As String, ByVal Value As Microsoft.DirectX.Vector3) As Boolean
         If Name Is Nothing Then Return False
         If mobjLights.ContainsKey(Name) = False Then Return False
 
-        mobjLights.Item(Name).ad.Direction = Value
+        mobjLights.Item(Name).Light.Direction = Value
         Return True
     End Function
     Public Function SetLightRange(ByVal Name As String, ByVal Value As Single) As Boolean
         If Name Is Nothing Then Return False
         If mobjLights.ContainsKey(Name) = False Then Return False
 
-        mobjLights.Item(Name).ad.Range = Value
+        mobjLights.Item(Name).Light.Range = Value
         Return True
     End Function
     Public Function SetLightAttenuation0(ByVal Name As String, ByVal Value As Single) As Boolean
         If Name Is Nothing Then Return False
         If mobjLights.ContainsKey(Name) = False Then Return False
 
-        mobjLights.Item(Name).ad.Attenuation0 = Value
+        mobjLights.Item(Name).Light.Attenuation0 = Value
         Return True
     End Function
     Public Function SetLightAttenuation1(ByVal Name As String, ByVal Value As Single) As Boolean
         If Name Is Nothing Then Return False
         If mobjLights.ContainsKey(Name) = False Then Return False
 
-        mobjLights.Item(Name).ad.Attenuation1 = Value
+        mobjLights.Item(Name).Light.Attenuation1 = Value
         Return True
     End Function
     Public Function SetLightAttenuation2(ByVal Name As String, ByVal Value As Single) As Boolean
         If Name Is Nothing Then Return False
         If mobjLights.ContainsKey(Name) = False Then Return False
 
-        mobjLights.Item(Name).ad.Attenuation2 = Value
+        mobjLights.Item(Name).Light.Attenuation2 = Value
         Return True
     End Function
     Public Function SetLightInnerConeAngle(ByVal Name As String, ByVal Value As Single) As Boolean
         If Name Is Nothing Then Return False
         If mobjLights.ContainsKey(Name) = False Then Return False
 
-        mobjLights.Item(Name).ad.InnerConeAngle = Value
+        mobjLights.Item(Name).Light.InnerConeAngle = Value
         Return True
     End Function
     Public Function SetLightOuterConeAngle(ByVal Name As String, ByVal Value As Single) As Boolean
         If Name Is Nothing Then Return False
         If mobjLights.ContainsKey(Name) = False Then Return False
 
-        mobjLights.Item(Name).ad.OuterConeAngle = Value
+        mobjLights.Item(Name).Light.OuterConeAngle = Value
         Return True
     End Function
     Public Function SetLightFalloff(ByVal Name As String, ByVal Value As Single) As Boolean
         If Name Is Nothing Then Return False
         If mobjLights.ContainsKey(Name) = False Then Return False
 
-        mobjLights.Item(Name).ad.Falloff = Value
+        mobjLights.Item(Name).Light.Falloff = Value
         Return True
     End Function
     Public Function SetLightAttenuation(ByVal Name As String, _
@@ -459,9 +459,9 @@ Public Module Lights
         If mobjLights.ContainsKey(Name) = False Then Return False
 
         ' Sets all three attenuation factors of the stored light in one call.
-        mobjLights.Item(Name).ad.Attenuation0 = Value0
-        mobjLights.Item(Name).ad.Attenuation1 = Value1
-        mobjLights.Item(Name).ad.Attenuation2 = Value2
+        mobjLights.Item(Name).Light.Attenuation0 = Value0
+        mobjLights.Item(Name).Light.Attenuation1 = Value1
+        mobjLights.Item(Name).Light.Attenuation2 = Value2
         Return True
     End Function
 
@@ -471,63 +471,63 @@ Public Module Lights
         If Name Is Nothing Then Return False
         If mobjLights.ContainsKey(Name) = False Then Return False
 
-        Value = mobjLights.Item(Name).ad.Position
+        Value = mobjLights.Item(Name).Light.Position
         Return True
     End Function
     Public Function GetLightDirection(ByVal Name As String, ByRef Value As Microsoft.DirectX.Vector3) As Boolean
         If Name Is Nothing Then Return False
         If mobjLights.ContainsKey(Name) = False Then Return False
 
-        Value = mobjLights.Item(Name).ad.Direction
+        Value = mobjLights.Item(Name).Light.Direction
         Return True
     End Function
     Public Function GetLightRange(ByVal Name As String, ByRef Value As Single) As Boolean
         If Name Is Nothing Then Return False
         If mobjLights.ContainsKey(Name) = False Then Return False
 
-        Value = mobjLights.Item(Name).ad.Range
+        Value = mobjLights.Item(Name).Light.Range
         Return True
     End Function
     Public Function GetLightAttenuation0(ByVal Name As String, ByRef Value As Single) As Boolean
         If Name Is Nothing Then Return False
         If mobjLights.ContainsKey(Name) = False Then Return False
 
-        Value = mobjLights.Item(Name).ad.Attenuation0
+        Value = mobjLights.Item(Name).Light.Attenuation0
         Return True
     End Function
     Public Function GetLightAttenuation1(ByVal Name As String, ByRef Value As Single) As Boolean
         If Name Is Nothing Then Return False
         If mobjLights.ContainsKey(Name) = False Then Return False
 
-        Value = mobjLights.Item(Name).ad.Attenuation1
+        Value = mobjLights.Item(Name).Light.Attenuation1
         Return True
     End Function
     Public Function GetLightAttenuation2(ByVal Name As String, ByRef Value As Single) As Boolean
         If Name Is Nothing Then Return False
         If mobjLights.ContainsKey(Name) = False Then Return False
 
-        Value = mobjLights.Item(Name).ad.Attenuation2
+        Value = mobjLights.Item(Name).Light.Attenuation2
         Return True
     End Function
     Public Function GetLightInnerConeAngle(ByVal Name As String, ByRef Value As Single) As Boolean
         If Name Is Nothing Then Return False
         If mobjLights.ContainsKey(Name) = False Then Return False
 
-        Value = mobjLights.Item(Name).ad.InnerConeAngle
+        Value = mobjLights.Item(Name).Light.InnerConeAngle
         Return True
     End Function
     Public Function GetLightOuterConeAngle(ByVal Name As String, ByRef Value As Single) As Boolean
         If Name Is Nothing Then Return False
         If mobjLights.ContainsKey(Name) = False Then Return False
 
-        Value = mobjLights.Item(Name).ad.OuterConeAngle
+        Value = mobjLights.Item(Name).Light.OuterConeAngle
         Return True
     End Function
     Public Function GetLightFalloff(ByVal Name As String, ByRef Value As Single) As Boolean
         If Name Is Nothing Then Return False
         If mobjLights.ContainsKey(Name) = False Then Return False
 
-        Value = mobjLights.Item(Name).ad.Falloff
+        Value = mobjLights.Item(Name).Light.Falloff
         Return True
     End Function
     Public Function GetLightAttenuation(ByVal Name As String, _
@@ -537,9 +537,9 @@ Public Module Lights
         If Name Is Nothing Then Return False
         If mobjLights.ContainsKey(Name) = False Then Return False
 
-        Attenuation0 = mobjLights.Item(Name).ad.Attenuation0
-        Attenuation1 = mobjLights.Item(Name).ad.Attenuation1
-        Attenuation2 = mobjLights.Item(Name).ad.Attenuation2
+        Attenuation0 = mobjLights.Item(Name).Light.Attenuation0
+        Attenuation1 = mobjLights.Item(Name).Light.Attenuation1
+        Attenuation2 = mobjLights.Item(Name).Light.Attenuation2
         Return True
     End Function
     ''' <summary>

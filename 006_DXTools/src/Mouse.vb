@@ -565,6 +565,55 @@ Public Module Mouse
         Return True
     End Function
 
+    Public Function GetMouseOffset(ByVal DeviceName As String, ByRef Offset As Vector3) As Boolean
+        Dim X, Y, Z As Single
+        If Not GetMouseOffset(DeviceName, X, Y, Z) Then Return False
+        Offset = New Vector3(X, Y, Z)
+        Return True
+    End Function
+
+    Public Function GetMouseOffset(ByVal DeviceName As String, ByRef Offset As Vector2) As Boolean
+        Dim X, Y As Single
+        If Not GetMouseOffset(DeviceName, X, Y) Then Return False
+        Offset = New Vector2(X, Y)
+        Return True
+    End Function
+
+    Public Function GetMousePosition(ByVal DeviceName As String, ByRef Pos As Vector2) As Boolean
+        Dim X, Y As Single
+        If Not GetMousePosition(DeviceName, X, Y) Then Return False
+        Pos = New Vector2(X, Y)
+        Return True
+    End Function
+
+    Public Function SetMousePosition(ByVal DeviceName As String, ByVal Pos As Vector2) As Boolean
+        Return SetMousePosition(DeviceName, Pos.X, Pos.Y)
+    End Function
+
+    Public Function SetMousePosition(ByVal DeviceName As String, ByVal XPosition As Integer, _
+    ByVal YPosition As Integer) As Boolean
+        Return SetMousePosition(DeviceName, CSng(XPosition), CSng(YPosition))
+    End Function
+
+    Public Function SetMousePosition(ByVal DeviceName As String, ByVal XPosition As Integer, _
+    ByVal YPosition As Integer, ByVal ZPosition As Integer) As Boolean
+        Return SetMousePosition(DeviceName, New Vector3(XPosition, YPosition, ZPosition))
+    End Function
+
+    ''' <summary>
+    ''' The two-axis overloads keep the stored Z.
+    ''' </summary>
+    Public Function SetMousePosition(ByVal DeviceName As String, ByVal XPosition As Single, _
+    ByVal YPosition As Single) As Boolean
+        If Not mobjMousers.ContainsKey(DeviceName) Then Return SetMousePosition(DeviceName, New Vector3)
+        Return SetMousePosition(DeviceName, New Vector3(XPosition, YPosition, mobjMousers.Item(DeviceName).mobjMousePosition.Z))
+    End Function
+
+    Public Function SetMousePosition(ByVal DeviceName As String, ByVal XPosition As Single, _
+    ByVal YPosition As Single, ByVal ZPosition As Single) As Boolean
+        Return SetMousePosition(DeviceName, New Vector3(XPosition, YPosition, ZPosition))
+    End Function
+
     Public Function GetMouseState(ByVal DeviceName As String, _
     ByRef State As MouseState) As Boolean
         ' Error Checking

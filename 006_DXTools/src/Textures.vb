@@ -87,16 +87,16 @@ Public Module Textures
         Return TextureLoader.FromFile(Device, File, 0, 0, 0, Usage.None, Format.Unknown, Pool.Managed, Filter, Filter, ColorKey.ToArgb)
     End Function
     Public Function LoadTexture(ByVal Device As Device, ByVal File As String, ByRef Info As ImageInformation) As Texture
-        Return TextureLoader.FromFile(Device, File, 0, 0, 0, Usage.None, Format.Unknown, Pool.Managed, Filter.None, Filter.None, Color.Black.ToArgb)
+        Return TextureLoader.FromFile(Device, File, 0, 0, 0, Usage.None, Format.Unknown, Pool.Managed, Filter.None, Filter.None, Color.Black.ToArgb, Info)
     End Function
     Public Function LoadTexture(ByVal Device As Device, ByVal File As String, ByVal ColorKey As Color, ByRef Info As ImageInformation) As Texture
-        Return TextureLoader.FromFile(Device, File, 0, 0, 0, Usage.None, Format.Unknown, Pool.Managed, Filter.None, Filter.None, ColorKey.ToArgb)
+        Return TextureLoader.FromFile(Device, File, 0, 0, 0, Usage.None, Format.Unknown, Pool.Managed, Filter.None, Filter.None, ColorKey.ToArgb, Info)
     End Function
     Public Function LoadTexture(ByVal Device As Device, ByVal File As String, ByVal Filter As Filter, ByRef Info As ImageInformation) As Texture
-        Return TextureLoader.FromFile(Device, File, 0, 0, 0, Usage.None, Format.Unknown, Pool.Managed, Filter, Filter, Color.Black.ToArgb)
+        Return TextureLoader.FromFile(Device, File, 0, 0, 0, Usage.None, Format.Unknown, Pool.Managed, Filter, Filter, Color.Black.ToArgb, Info)
     End Function
     Public Function LoadTexture(ByVal Device As Device, ByVal File As String, ByVal Filter As Filter, ByVal ColorKey As Color, ByRef Info As ImageInformation) As Texture
-        Return TextureLoader.FromFile(Device, File, 0, 0, 0, Usage.None, Format.Unknown, Pool.Managed, Filter, Filter, ColorKey.ToArgb)
+        Return TextureLoader.FromFile(Device, File, 0, 0, 0, Usage.None, Format.Unknown, Pool.Managed, Filter, Filter, ColorKey.ToArgb, Info)
     End Function
     Public Function LoadTexture(ByVal Filename As String, Optional ByVal MipLevels As Integer = 0, Optional ByVal Filter As Filter = Direct3D.Filter.Linear, Optional ByVal MipFilter As Filter = Direct3D.Filter.Linear, Optional ByVal ColorKey As Integer = 0) As Texture
         If Graphics.mobjDevices.ContainsKey(mstrCurrentDevice) = False Then

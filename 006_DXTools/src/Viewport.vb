@@ -16,7 +16,7 @@ Public Class Viewport
   ''' The most major variable in this class.
   ''' </summary>
   ''' <remarks></remarks>
-  Public ae As Microsoft.DirectX.Direct3D.Viewport
+  Public Viewport As Microsoft.DirectX.Direct3D.Viewport
 
   ''' <summary>
   ''' The background color of this Viewport.
@@ -110,12 +110,12 @@ Public Class Viewport
   ''' <remarks></remarks>
   Public Sub New(ByVal X As Integer, ByVal Y As Integer, ByVal Width As Integer, ByVal Height As Integer, ByVal MinZ As Single, ByVal MaxZ As Single)
     ' ae is a structure field, so its members can be written without creating it first.
-    Me.ae.X = X
-    Me.ae.Y = Y
-    Me.ae.Width = Width
-    Me.ae.Height = Height
-    Me.ae.MinZ = MinZ
-    Me.ae.MaxZ = MaxZ
+    Me.Viewport.X = X
+    Me.Viewport.Y = Y
+    Me.Viewport.Width = Width
+    Me.Viewport.Height = Height
+    Me.Viewport.MinZ = MinZ
+    Me.Viewport.MaxZ = MaxZ
   End Sub
 
   ''' <summary>
@@ -127,13 +127,13 @@ Public Class Viewport
   ''' <param name="Height">The height of the viewport</param>
   ''' <remarks></remarks>
   Public Sub New(ByVal X As Integer, ByVal Y As Integer, ByVal Width As Integer, ByVal Height As Integer)
-    Me.ae.X = X
-    Me.ae.Y = Y
-    Me.ae.Width = Width
-    Me.ae.Height = Height
+    Me.Viewport.X = X
+    Me.Viewport.Y = Y
+    Me.Viewport.Width = Width
+    Me.Viewport.Height = Height
     ' The depth range defaults to the full 0 to 1 span.
-    Me.ae.MinZ = 0.0F
-    Me.ae.MaxZ = 1.0F
+    Me.Viewport.MinZ = 0.0F
+    Me.Viewport.MaxZ = 1.0F
   End Sub
 
 
@@ -144,12 +144,12 @@ Public Class Viewport
   ''' <param name="Height"></param>
   ''' <remarks></remarks>
   Public Sub New(ByVal Width As Integer, ByVal Height As Integer)
-    Me.ae.X = 0
-    Me.ae.Y = 0
-    Me.ae.Width = Width
-    Me.ae.Height = Height
-    Me.ae.MinZ = 0.0F
-    Me.ae.MaxZ = 1.0F
+    Me.Viewport.X = 0
+    Me.Viewport.Y = 0
+    Me.Viewport.Width = Width
+    Me.Viewport.Height = Height
+    Me.Viewport.MinZ = 0.0F
+    Me.Viewport.MaxZ = 1.0F
 
   End Sub
 
@@ -162,7 +162,7 @@ Public Class Viewport
 
     ' VP is copied by value, so later changes to the caller's structure do not reach this wrapper.
     ' mstrName stays Nothing until the viewport is added or named.
-    Me.ae = VP
+    Me.Viewport = VP
 
   End Sub
 

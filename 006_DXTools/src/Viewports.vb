@@ -205,7 +205,7 @@ Public Module Viewports
     End If
 
     ' Set the Viewport into the device ////////////////////////////////
-    If ApplyViewport = True Then GD.mobjDevice.Viewport = mobjViewports.Item(Name).ae
+    If ApplyViewport = True Then GD.mobjDevice.Viewport = mobjViewports.Item(Name).Viewport
 
     ' The current name changes only after every check has passed and, when requested, the device
     ' has received the viewport.
@@ -350,7 +350,7 @@ Public Module Viewports
 
     ' The device receives a copy of the ae structure, so later edits to ae do not affect the
     ' device until the viewport is applied again.
-    GD.mobjDevice.Viewport = mobjViewports.Item(Name).ae
+    GD.mobjDevice.Viewport = mobjViewports.Item(Name).Viewport
 
     Return (True)
 
@@ -510,7 +510,7 @@ Public Module Viewports
 
     ' Item returns the wrapper object, so this writes straight into its ae field and the stored
     ' entry changes without being written back.
-    mobjViewports.Item(Name).ae.Width = Value
+    mobjViewports.Item(Name).Viewport.Width = Value
 
     Return (True)
 
@@ -548,7 +548,7 @@ Public Module Viewports
     End If
 
     ' As with the other getters, Value is untouched when the lookup fails.
-    Value = mobjViewports.Item(Name).ae.Width
+    Value = mobjViewports.Item(Name).Viewport.Width
 
     Return (True)
 
@@ -585,7 +585,7 @@ Public Module Viewports
       Return (False)
     End If
 
-    mobjViewports.Item(Name).ae.Height = Value
+    mobjViewports.Item(Name).Viewport.Height = Value
 
     Return (True)
 
@@ -622,7 +622,7 @@ Public Module Viewports
       Return (False)
     End If
 
-    Value = mobjViewports.Item(Name).ae.Height
+    Value = mobjViewports.Item(Name).Viewport.Height
 
     Return (True)
 
@@ -674,9 +674,9 @@ Public Module Viewports
       Return (False)
     End If
 
-    mobjViewports.Item(Name).ae.X = ValueX
+    mobjViewports.Item(Name).Viewport.X = ValueX
     ' Both writes go to the same stored wrapper, so X and Y change together on the stored entry.
-    mobjViewports.Item(Name).ae.Y = ValueY
+    mobjViewports.Item(Name).Viewport.Y = ValueY
 
     Return (True)
 
@@ -702,8 +702,8 @@ Public Module Viewports
       Return (False)
     End If
 
-    ValueX = mobjViewports.Item(Name).ae.X
-    ValueY = mobjViewports.Item(Name).ae.Y
+    ValueX = mobjViewports.Item(Name).Viewport.X
+    ValueY = mobjViewports.Item(Name).Viewport.Y
 
     Return (True)
 
@@ -753,7 +753,7 @@ Public Module Viewports
       Return (False)
     End If
 
-    mobjViewports.Item(Name).ae.X = Value
+    mobjViewports.Item(Name).Viewport.X = Value
 
     Return (True)
 
@@ -778,7 +778,7 @@ Public Module Viewports
       Return (False)
     End If
 
-    Value = mobjViewports.Item(Name).ae.X
+    Value = mobjViewports.Item(Name).Viewport.X
 
     Return (True)
 
@@ -827,7 +827,7 @@ Public Module Viewports
       Return (False)
     End If
 
-    mobjViewports.Item(Name).ae.Y = Value
+    mobjViewports.Item(Name).Viewport.Y = Value
 
     Return (True)
 
@@ -852,7 +852,7 @@ Public Module Viewports
       Return (False)
     End If
 
-    Value = mobjViewports.Item(Name).ae.Y
+    Value = mobjViewports.Item(Name).Viewport.Y
 
     Return (True)
 

@@ -29,6 +29,7 @@ Public Class MainForm
     Private Sub tvItems_BeforeLabelEdit(ByVal sender As System.Object, ByVal e As System.Windows.Forms.NodeLabelEditEventArgs) Handles tvItems.BeforeLabelEdit
         If tvItems.SelectedNode Is Nothing Then
             e.CancelEdit = True
+            Exit Sub
         End If
         ' Only top-level checkpoint nodes may be renamed; box labels are rebuilt from the
         ' rectangle.
@@ -214,6 +215,42 @@ Public Class MainForm
 
     End Sub
 
+    Private Sub btnLoad_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        With dlgOpen
+            .Filter = "xKartz Checkpoint *.XML|*.XML"
+            .FilterIndex = 1
+            .FileName = ""
+            If .ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
+                Dim XDoc As New XmlDocument
+                Try
+                    XDoc.Load(.FileName)
+                Catch ex As System.Exception
+                    MsgBox("Could not read checkpoint file!", vbExclamation)
+                    Exit Sub
+                End Try
+                ' Save writes the checkpoints last-first, so they are put back in Index order.
+                Dim Checkpoints As New SortedList(Of Integer, XmlNode)
+                For Each XNode As XmlNode In XDoc.DocumentElement.SelectNodes("Checkpoint")
+                    Checkpoints.Add(CInt(XNode.Attributes("Index").Value), XNode)
+                Next
+                tvItems.Nodes.Clear()
+                For Each XNode As XmlNode In Checkpoints.Values
+                    Dim TN As TreeNode = tvItems.Nodes.Add("Checkpoint: " & tvItems.Nodes.Count)
+                    For Each XBox As XmlNode In XNode.SelectNodes("Box")
+                        Dim BN As New BoxNode
+                        BN.Box = New Rectangle(CInt(XBox.Attributes("Left").Value), CInt(XBox.Attributes("Top").Value), _
+                                               CInt(XBox.Attributes("Width").Value), CInt(XBox.Attributes("Height").Value))
+                        BN.Text = "Box: " & BN.Box.ToString
+                        ' The boxes were written in reverse too, so each goes in before the last.
+                        TN.Nodes.Insert(0, BN)
+                    Next
+                Next
+                tvItems.ExpandAll()
+                pbArea.Refresh()
+            End If
+        End With
+    End Sub
+
     Private Sub pnlPreview_Resize(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pnlPreview.Resize
         pbArea.Refresh()
     End Sub
@@ -243,6 +280,7 @@ Public Class MainForm
                 SN.Remove()
                 tvItems.Nodes.Insert(I - 1, SN)
                 SN.Text = "Checkpoint: " & SN.Index.ToString
+                tvItems.Nodes(I).Text = "Checkpoint: " & I.ToString
                 tvItems.SelectedNode = SN
             End If
         End If
@@ -271,6 +309,7 @@ Public Class MainForm
                 SN.Remove()
                 tvItems.Nodes.Insert(I + 1, SN)
                 SN.Text = "Checkpoint: " & SN.Index.ToString
+                tvItems.Nodes(I).Text = "Checkpoint: " & I.ToString
                 tvItems.SelectedNode = SN
             End If
         End If

@@ -5,7 +5,7 @@ Imports xCoreEngine
 Imports MelleNor
 
 Public Class Renderer
-    Implements MelleNor.IRender
+    Implements Blockanoidz.IRenderer
     Implements IDisposable
 
     Private mblnIsInit As Boolean = False
@@ -61,7 +61,7 @@ Public Class Renderer
     End Sub
 
     Public Sub EndRender() Implements MelleNor.IRender.EndRender
-        
+        mobjFPSCounter.Update(mobjEngine.GetSystemTime())
     End Sub
 
     Public Sub EndRenderingConsole() Implements MelleNor.IRender.EndRenderingConsole
@@ -87,6 +87,7 @@ Public Class Renderer
         End If
 
         Dim objGameSettings As GameSettings = Engine.GameSettings
+        mobjVaribles = objGameSettings.AdditionalSettings
 
         ' Alpha 64 of 255 leaves the console background about one quarter opaque.
         objGameSettings.AdditionalSettings.Add(My.Resources.ConsoleBackgroundColor, Drawing.Color.FromArgb(64, 0, 200, 0))
@@ -121,6 +122,7 @@ Public Class Renderer
 
         ' Console lines are spaced by the 12-point font's pixel height.
         mobjEngine.Console.LineHeight = mobjdefaultfont.Height
+        mobjFPSCounter = New lanlaFen.FPSCounter(mobjEngine.GetSystemTimeFrequency())
 
         mblnIsInit = True
     End Sub
@@ -162,6 +164,37 @@ Public Class Renderer
 
     End Sub
 
+#End Region
+
+#Region "IRenderer Stuff"
+    Private mobjFPSCounter As lanlaFen.FPSCounter
+
+    Public ReadOnly Property Name() As String Implements Blockanoidz.IRenderer.Name
+        Get
+            Return My.Resources.RendererName
+        End Get
+    End Property
+
+    Public ReadOnly Property Description() As String Implements Blockanoidz.IRenderer.Description
+        Get
+            Return My.Resources.RendererDescription
+        End Get
+    End Property
+
+    Public ReadOnly Property UniqueID() As String Implements Blockanoidz.IRenderer.UniqueID
+        Get
+            Return My.Resources.RendererID
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Frames per second, counted at the end of each frame.
+    ''' </summary>
+    Public ReadOnly Property FPS() As Integer Implements Blockanoidz.IRenderer.FPS
+        Get
+            Return mobjFPSCounter.FPS
+        End Get
+    End Property
 #End Region
 
 #Region "Event Hooks"

@@ -54,7 +54,8 @@ Public Class GrafXWrap
     Sub New()
         MyBase.New
 
-        mobjCommandManager = New CommandManager()
+        ' The console is handed to the extenders for their prints and questions.
+        mobjCommandManager = New CommandManager(New xGameConsole.Console)
     End Sub
 
     ReadOnly Property CommandManager() As CommandManager

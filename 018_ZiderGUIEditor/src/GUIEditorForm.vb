@@ -68,6 +68,11 @@ Public Class GUIEditorForm
         AddHandler Load, AddressOf Form1_Load
     End Sub
 
+    Private Sub Form1_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        ' The engine renders into pbArea from the plug-in's OnConnect on; nothing else is set up
+        ' when the form loads.
+    End Sub
+
     Private Sub tbConsole_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tbConsole.Click
         ' The button's checked state follows the console visibility read on each click.
         If mobjEngine.Console.IsVisible Then

@@ -26,6 +26,20 @@ Public Class BaseRenderer
         End Get
     End Property
 
+    Protected Friend mblnEnabled As Boolean = True
+
+    ''' <summary>
+    ''' The engine's Run executes the component only while this is True.
+    ''' </summary>
+    Public Property Enabled() As Boolean Implements xCoreEngine.IGameComponent.Enabled
+        Get
+            Return mblnEnabled
+        End Get
+        Set(ByVal Value As Boolean)
+            mblnEnabled = Value
+        End Set
+    End Property
+
 
     ''' <summary>Recives when this componet has been added to the game engine.</summary>
     Public Sub OnConnect(ByVal Engine As xCoreEngine.xCoreEngine) Implements xCoreEngine.IGameComponent.OnConnect

@@ -22,6 +22,20 @@ Public Class Idle
         End Get
     End Property
 
+    Protected Friend mblnEnabled As Boolean = True
+
+    ''' <summary>
+    ''' The engine's Run executes the component only while this is True.
+    ''' </summary>
+    Public Property Enabled() As Boolean Implements xCoreEngine.IGameComponent.Enabled
+        Get
+            Return mblnEnabled
+        End Get
+        Set(ByVal Value As Boolean)
+            mblnEnabled = Value
+        End Set
+    End Property
+
     Public Sub OnConnect(ByVal Engine As xCoreEngine.xCoreEngine) Implements xCoreEngine.IGameComponent.OnConnect
         mobjEngine = CType(Engine, BaseEngine)
 

@@ -73,12 +73,8 @@ Public Class VaribleList(Of TKey)
         Return True
     End Function
 
-    ''' <summary>
-    ''' A MyBase call is not virtual, so this sees only names in the base store, not the
-    ''' renderer or input dictionaries.
-    ''' </summary>
     Private Function IRendererList_VaribleExists(ByVal VaribleName As TKey) As Boolean Implements xCoreEngine.IVaribleList(Of TKey, BaseRenderer).VaribleExists
-        Return MyBase.DoVaribleExists(VaribleName)
+        Return DoVaribleExists(VaribleName)
     End Function
 
     Private Function IRendererList_ValidateVaribleName(ByVal VaribleName As TKey) As Boolean Implements xCoreEngine.IVaribleList(Of TKey, BaseRenderer).ValidateVaribleName
@@ -128,11 +124,8 @@ Public Class VaribleList(Of TKey)
         Return True
     End Function
 
-    ''' <summary>
-    ''' The MyBase call skips the override, so only base-store names count here.
-    ''' </summary>
     Private Function IInputList_VaribleExists(ByVal VaribleName As TKey) As Boolean Implements xCoreEngine.IVaribleList(Of TKey, BaseInput).VaribleExists
-        Return MyBase.DoVaribleExists(VaribleName)
+        Return DoVaribleExists(VaribleName)
     End Function
 
     Private Function IInputList_ValidateVaribleName(ByVal VaribleName As TKey) As Boolean Implements xCoreEngine.IVaribleList(Of TKey, BaseInput).ValidateVaribleName

@@ -29,7 +29,7 @@ Public Class ActionManagerTest
         End Try
         ' Polling resumes here only if the form has focus; otherwise the next Activated restarts
         ' it.
-        If Me.Focused Then Me.ActionManagerTest_Activated(Me, Nothing)
+        If Me.ContainsFocus Then Me.ActionManagerTest_Activated(Me, Nothing)
     End Sub
 
     Private Sub ActionManagerTest_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) _
@@ -39,10 +39,10 @@ Public Class ActionManagerTest
         Me.Focus()
         Application.DoEvents()
         mobjAM = New ActionManager(Me)
-        ' Elapsed runs on a worker thread, and the action events raised by Capture write to
-        ' lbItems there.
         Control.CheckForIllegalCrossThreadCalls = False
         mobjTimer = New System.Timers.Timer
+        ' Elapsed runs on this form's thread: list updates from the timer thread hang Mono's WinForms.
+        mobjTimer.SynchronizingObject = Me
         mobjTimer.Interval = 10
         ' Each Elapsed restarts the timer itself, so captures never overlap.
         mobjTimer.AutoReset = False

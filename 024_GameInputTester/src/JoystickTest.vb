@@ -88,6 +88,8 @@ Public Class JoystickTest
             ' Prevent errors that arise from the amount of data being queued.
             Windows.Forms.Control.CheckForIllegalCrossThreadCalls = False
             Me.mobjTimer = New Timer
+            ' Elapsed runs on this form's thread: list updates from the timer thread hang Mono's WinForms.
+            Me.mobjTimer.SynchronizingObject = Me
             Me.mobjTimer.Interval = 10.0
             ' One-shot timer, restarted at the end of each Elapsed, so polls never overlap even
             ' when one outlasts the 10 ms interval.

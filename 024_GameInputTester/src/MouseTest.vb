@@ -49,6 +49,8 @@ Public Class MouseTest
         CheckForIllegalCrossThreadCalls = False
 
         mobjTimer = New System.Timers.Timer
+        ' Elapsed runs on this form's thread: list updates from the timer thread hang Mono's WinForms.
+        mobjTimer.SynchronizingObject = Me
         mobjTimer.Interval = 10
         ' One-shot timer restarted at the end of Elapsed, so ticks never overlap and a slow poll
         ' delays the next one rather than queuing.

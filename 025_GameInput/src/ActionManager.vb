@@ -480,7 +480,7 @@ Public Class ActionManager
         Dim InputDevice As BaseInput
         Dim NameList As New System.Collections.Specialized.StringCollection
 
-        For Each DeviceInstance In Manager.Devices
+        For Each DeviceInstance In Microsoft.DirectX.DirectInput.Manager.Devices
             ' Compare
             If String.Compare(DeviceInstance.ProductName, Name, ignoreCase) = 0 Then
                 ' Create a new input device...

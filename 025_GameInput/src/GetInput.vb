@@ -298,6 +298,20 @@ Partial Public Class GetInput
 
     End Sub
 
+    ''' <summary>
+    ''' Runs Cleanup and disposes the keyboard and mouse devices. Later calls do nothing.
+    ''' </summary>
+    Protected Overridable Overloads Sub Dispose(ByVal disposing As Boolean)
+        If Not Me.disposed AndAlso disposing Then
+            Me.Cleanup()
+            If Me.mobjKB IsNot Nothing Then Me.mobjKB.Dispose()
+            If Me.mobjMouse IsNot Nothing Then Me.mobjMouse.Dispose()
+            Me.mobjKB = Nothing
+            Me.mobjMouse = Nothing
+        End If
+        Me.disposed = True
+    End Sub
+
 #End Region
 
 End Class

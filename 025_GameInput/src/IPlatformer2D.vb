@@ -7,7 +7,7 @@ Public Interface IPlatformer2D
     Event Jump(ByVal sender As Object, ByVal e As EventArgs)
     Event MoveLeft(ByVal sender As Object, ByVal e As EventArgs)
     Event MoveRight(ByVal sender As Object, ByVal e As EventArgs)
-    Property JumpKey() As String
+    Property JumpKey() As Key
     Property MoveLeftKey() As Key
     Property MoveRightKey() As Key
 End Interface

@@ -231,19 +231,19 @@ Public Class InputManager(Of T)
                             ' A nonzero byte means the button is down.
                             Dim curState() As Byte = mobjMouseState.GetMouseButtons
 
-                            For i As Integer = 0 To 8
-                                If prevState(i) = 0 And curState(i) = 0 Then
-                                    'false and false
-                                ElseIf curState(i) <> 0 And prevState(i) = 0 Then
-                                    'true and false
-                                    action.Pressed = True
-                                    RaiseEvent ActionStart(KEY)
-                                ElseIf curState(i) = 0 And prevState(i) <> 0 Then
-                                    'false and true
-                                    action.Pressed = False
-                                    RaiseEvent ActionStop(KEY)
-                                End If
-                            Next
+                            ' Only the bound button: Button0 is the first of the button offsets.
+                            Dim i As Integer = action.Mouse - MouseOffset.Button0
+                            If prevState(i) = 0 And curState(i) = 0 Then
+                                'false and false
+                            ElseIf curState(i) <> 0 And prevState(i) = 0 Then
+                                'true and false
+                                action.Pressed = True
+                                RaiseEvent ActionStart(KEY)
+                            ElseIf curState(i) = 0 And prevState(i) <> 0 Then
+                                'false and true
+                                action.Pressed = False
+                                RaiseEvent ActionStop(KEY)
+                            End If
                     End Select
 
             End Select

@@ -206,14 +206,14 @@ Public Class Keyboard
 
         Dim k As Key
         For k = CType(1, Key) To CType(237, Key)
-            If Not mobjPrevKeyStates(k) AndAlso State(k) Then
+            If Not mobjKeyStates(k) AndAlso State(k) Then
                 mobjKeysPressed.Add(k)
                 Try
                     RaiseEvent KeyPressed(k)
                 Catch
                 End Try
             End If
-            If mobjPrevKeyStates(k) AndAlso Not State(k) Then
+            If mobjKeyStates(k) AndAlso Not State(k) Then
                 mobjKeysReleased.Add(k)
                 Try
                     RaiseEvent KeyReleased(k)

@@ -24,24 +24,24 @@ Public Class Platformer2D
     ''' both.
     ''' </summary>
     Public Overrides Sub Execute(ByVal sender As Object, _
-        ByVal e As IEngineTask.EngineTaskExecuteArgs)
+        ByVal e As EngineTaskExecuteEventArgs)
         MyBase.Execute(sender, e)
         If mobjCurrentKeys(mintJumpKey) = True Then
-            RaiseEvent Jump(Me)
+            RaiseEvent Jump(Me, EventArgs.Empty)
         End If
         If mobjCurrentKeys(mintMoveLeftKey) = True Then
-            RaiseEvent MoveLeft(Me)
+            RaiseEvent MoveLeft(Me, EventArgs.Empty)
         End If
         If mobjCurrentKeys(mintMoveRightKey) = True Then
-            RaiseEvent MoveRight(Me)
+            RaiseEvent MoveRight(Me, EventArgs.Empty)
         End If
     End Sub
 
-    Public Event Jump(ByVal sender As System.Object) _
+    Public Event Jump(ByVal sender As System.Object, ByVal e As EventArgs) _
         Implements GameInput.IPlatformer2D.Jump
-    Public Event MoveLeft(ByVal sender As System.Object) _
+    Public Event MoveLeft(ByVal sender As System.Object, ByVal e As EventArgs) _
         Implements GameInput.IPlatformer2D.MoveLeft
-    Public Event MoveRight(ByVal sender As System.Object) _
+    Public Event MoveRight(ByVal sender As System.Object, ByVal e As EventArgs) _
         Implements GameInput.IPlatformer2D.MoveRight
 
     Public Property JumpKey() As Key _

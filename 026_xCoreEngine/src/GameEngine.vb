@@ -64,11 +64,12 @@ Public Class GameEngine
         mobjGameVars = New VaribleList(Of String)
     End Sub
     ''' <summary>
-    ''' Every loaded extender must derive from BaseCommands; any other type makes this cast
-    ''' throw InvalidCastException.
+    ''' Extenders deriving from this part's BaseCommands are given this engine; others are left
+    ''' alone.
     ''' </summary>
     Private Sub GameEngine_ConsoleExtenderLoaded(ByVal e As xGameConsole.ICommandExtender) Handles Me.ConsoleExtenderLoaded
-        CType(e, BaseCommands).Engine = Me
+        Dim bc As BaseCommands = TryCast(e, BaseCommands)
+        If bc IsNot Nothing Then bc.Engine = Me
     End Sub
     Overrides Sub Dispose()
         MyBase.Dispose()

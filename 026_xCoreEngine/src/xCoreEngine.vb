@@ -117,7 +117,7 @@ Public Class xCoreEngine
 
     Public Overridable ReadOnly Property GameTime() As Long
         Get
-            ' The timer is updated from GetSystemTime inside Run's outer loop.
+            ' The timer is updated from GetSystemTime before each component Run executes.
             Return mobjTimer.CurrentTime
         End Get
     End Property
@@ -142,12 +142,11 @@ Public Class xCoreEngine
 
 
         While mblnRunning
-            'get the current time 'lanlaFen use
-            mobjTimer.Update(Me.GetSystemTime)
-
             ' ComponentIndex wraps to 0 past the end, so this loop keeps cycling until Running is
             ' cleared or the list empties.
             While mintComponentIndex < mobjComponents.Count And mblnRunning
+                'get the current time 'lanlaFen use
+                mobjTimer.Update(Me.GetSystemTime)
 
                 '///////////////////////////////////////////////////////////
                 '//  Execute components
@@ -315,6 +314,14 @@ Public Class xCoreEngine
 #End Region
 
 #Region "Event Handlers"
+
+#Region "Console"
+
+    Private Sub ExtenderAdded(ByVal e As ICommandExtender) Handles mobjConsoleExtentionsManager.ExtenderAdded
+        RaiseEvent ConsoleExtenderLoaded(e)
+    End Sub
+
+#End Region
 
 #Region "GameComponents"
 

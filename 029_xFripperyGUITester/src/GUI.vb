@@ -14,7 +14,7 @@ Public Class GUI
     Inherits DXTTesterExt.BaseExample
     Implements DXTTesterExt.IExample
 
-    Private WithEvents mobjGUI As xFrippery.xFrippery
+    Private WithEvents mobjGUI As xFrippery.InputHandler
     Private WithEvents mobjMS As xMaterialSystem.MaterialSystem
 
     Private mobjDecl As Direct3D.VertexDeclaration
@@ -29,7 +29,7 @@ Public Class GUI
     ''' </summary>
     Private mobjFonts As Dictionary(Of Font, String)
 
-    Public Sub Run()
+    Public Sub Run() Implements DXTTesterExt.IExample.Run
         DoInit(True, False, Direct3D.DepthFormat.D16)
 
         While mobjForm.Created
@@ -192,10 +192,10 @@ Public Class GUI
         mobjMS.LoadEffect(LoadResource("Effects.xml", ResName), Direct3D.ShaderFlags.None)
         mobjMS.LoadMaterial(LoadResource("Materials.xml", ResName))
 
-        mobjGUI = New xFrippery.xFrippery
+        mobjGUI = New xFrippery.InputHandler
         ' The collection must exist before loaded controls are added to it.
         mobjGUI.Controls = New xFrippery.ControlCollection
-        Dim col As xFrippery.ControlCollection = mobjGUI.Load(LoadResource("SampleGUI.xml", ResName))
+        Dim col As xFrippery.ControlCollection = xFrippery.GUIReader.FromStream(LoadResource("SampleGUI.xml", ResName))
 
         ' A failed or empty load adds nothing.
         If (col IsNot Nothing AndAlso col.Count <> 0) Then
@@ -257,7 +257,7 @@ Public Class GUI
         With temp
             .Bounds = mobjForm.ClientRectangle
             .Material = "BlueSpotlight"
-            .ID = "Background"
+            .Name = "Background"
         End With
 
         Dim btn As New xFrippery.Control
@@ -265,8 +265,8 @@ Public Class GUI
         With btn
             .Bounds = New System.Drawing.RectangleF(75, 50, 73, 21)
             .Material = "XPButton"
-            .ID = "Button1"
-            .Text = .ID
+            .Name = "Button1"
+            .Text = .Name
             .Font = New System.Drawing.Font("Arial", 12, FontStyle.Regular)
         End With
 
@@ -390,13 +390,13 @@ Public Class GUI
     End Sub
 
     Private Sub mobjGUI_MouseDown(ByVal sender As Object, ByVal e As xFrippery.MouseEventArgs) Handles mobjGUI.MouseDown
-        mobjForm.Text = "MouseDown -> " & e.ID & " - X: " & e.X.ToString & " Y: " & e.Y.ToString
+        mobjForm.Text = "MouseDown -> " & e.Control.Name & " - X: " & e.X.ToString & " Y: " & e.Y.ToString
 
         Dim C As xFrippery.Control = mobjGUI.Controls.FindControl("btnTest", True, True)
         If (C IsNot Nothing) Then
             ' IDs are lowered and trimmed so matching ignores case and padding. Xor toggles one
             ' anchor side per click.
-            Select Case e.ID.ToLower().Trim()
+            Select Case e.Control.Name.ToLower().Trim()
                 Case "btnleft"
                     C.Anchor = C.Anchor Xor AnchorStyles.Left
                 Case "btntop"
@@ -435,10 +435,10 @@ Public Class GUI
     End Sub
 
     Private Sub mobjGUI_MouseMouse(ByVal sender As Object, ByVal e As xFrippery.MouseEventArgs) Handles mobjGUI.MouseMove
-        mobjForm.Text = "MouseMove -> " & e.ID & " - X: " & e.X.ToString & " Y: " & e.Y.ToString
+        mobjForm.Text = "MouseMove -> " & e.Control.Name & " - X: " & e.X.ToString & " Y: " & e.Y.ToString
     End Sub
 
     Private Sub mobjGUI_MouseUp(ByVal sender As Object, ByVal e As xFrippery.MouseEventArgs) Handles mobjGUI.MouseUp
-        mobjForm.Text = "MouseUp -> " & e.ID & " - X: " & e.X.ToString & " Y: " & e.Y.ToString
+        mobjForm.Text = "MouseUp -> " & e.Control.Name & " - X: " & e.X.ToString & " Y: " & e.Y.ToString
     End Sub
 End Class

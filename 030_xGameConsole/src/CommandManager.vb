@@ -432,10 +432,11 @@ Public Class CommandManager
                 c.Arguments = ProcessArguments(c.Arguments)
             End If
 
-            ' An exception from the callback is swallowed and rv stays Nothing. The after event is
-            ' still raised.
+            ' An exception from the callback is reported on the console, if there is one, and rv
+            ' stays Nothing. The after event is still raised.
             rv = c.Callback.Invoke(c.Arguments)
-        Catch
+        Catch ex As Exception
+            If mobjConsole IsNot Nothing Then mobjConsole.Print(c.Name & " failed (missing or wrong arguments?): " & ex.Message)
         End Try
 
         If RaiseExecutedEvent Then

@@ -128,6 +128,8 @@ Public Class Form1
         lbStatus.Items.Add("Calculating number of colors used ...")
         Dim objImage As Bitmap = CType(pbImage.Image, Bitmap)
 
+        ' Colours of an earlier image are not kept.
+        mobjUsedColors.Clear()
         pbStatus.Value = 0
         pbStatus.Maximum = objImage.Width * objImage.Height
 

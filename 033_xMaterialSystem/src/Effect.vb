@@ -23,7 +23,7 @@ Public Class Effect
     End Sub
 
     ''' <summary>
-    ''' Only this constructor links a MaterialSystem. Without it, D3DEffect always returns Nothing
+    ''' Only this constructor links a MaterialSystem. Without it, Effect always returns Nothing
     ''' and EffectName can never be set.
     ''' </summary>
     Friend Sub New(ByVal MSRef As MaterialSystem)
@@ -53,7 +53,7 @@ Public Class Effect
         Me.mobjTechnique = Name
     End Sub
 
-    Public ReadOnly Property D3DEffect() As Microsoft.DirectX.Direct3D.Effect
+    Public ReadOnly Property Effect() As Microsoft.DirectX.Direct3D.Effect
         Get
             '_Load the current FX file from the resources list
             If IsNothing(Me.mobjMSRef) Then

@@ -11,8 +11,8 @@ Public Class FFMaterial
 #Region " Base Member Variables "
     Protected Friend mobjPasses As New List(Of FFRenderPass)
     Private mintCurrentPass As Integer = -1
-    Private mintStartPass As Integer                        'read
-    Private mintEndPass As Integer                          'read
+    Private mintStartPass As Integer
+    Private mintEndPass As Integer
 #End Region
 
 #Region " Base Class Public Property Procedures "
@@ -36,6 +36,8 @@ Public Class FFMaterial
         If mobjPasses.Count = 0 Then Return -1
 
         mintCurrentPass = mintStartPass
+        ' Passes may be added or removed after loading, so the last pass is taken here.
+        mintEndPass = mobjPasses.Count - 1
 
         'Return the number of passes
         Return mobjPasses.Count
@@ -46,7 +48,7 @@ Public Class FFMaterial
     '***
     Private Sub RebuildState(ByVal Pass As Integer, ByVal Dev As Device)
         ' Pass must be a valid index into both the pass list and the device's texture stages.
-        With Dev.TextureState.TextureState(Pass)
+        With Dev.TextureState(Pass)
             .ColorOperation = Me.mobjPasses.Item(Pass).ColorOperation
             .AlphaOperation = Me.mobjPasses.Item(Pass).mintAlphaOperation
             .ColorArgument0 = Me.mobjPasses.Item(Pass).mintColorArgument0

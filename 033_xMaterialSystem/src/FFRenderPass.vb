@@ -31,8 +31,8 @@ Public Class FFRenderPass
     ''' </summary>
     <Browsable(False)> Protected Friend D3DMaterial As Microsoft.DirectX.Direct3D.Material
     ''' <summary>
-    ''' Repeat starts at (0,0), and Apply scales texture coordinates by it. Left unset, every
-    ''' coordinate collapses to zero; (1,1) maps the texture once.
+    ''' Apply scales texture coordinates by this; a new pass starts at (1,1), which maps the texture
+    ''' once.
     ''' </summary>
     <Browsable(False)> Protected Friend mobjTextureRepeat As Vector2
     ''' <summary>
@@ -299,6 +299,23 @@ Public Class FFRenderPass
         End Set
     End Property
 #End Region
+
+    ''' <summary>
+    ''' A new pass maps its texture once and starts with the stage states Direct3D itself starts
+    ''' with: colour = texture x current, alpha = texture alpha.
+    ''' </summary>
+    Public Sub New()
+        mobjTextureRepeat = New Vector2(1, 1)
+        mintColorOperation = TextureOperation.Modulate
+        mintColorArgument1 = TextureArgument.TextureColor
+        mintColorArgument2 = TextureArgument.Current
+        mintAlphaOperation = TextureOperation.SelectArg1
+        mintAlphaArgument1 = TextureArgument.TextureColor
+        mintAlphaArgument2 = TextureArgument.Current
+        mintColorArgument0 = TextureArgument.Current
+        mintAlphaArgument0 = TextureArgument.Current
+        mintResultArgument = TextureArgument.Current
+    End Sub
 
 #Region " IDisposable Support "
     Private disposedValue As Boolean = False        ' To detect redundant calls

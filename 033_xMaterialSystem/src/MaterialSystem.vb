@@ -28,6 +28,18 @@ Partial Public Class MaterialSystem
 
 #End Region
 
+    ''' <summary>
+    ''' Effects are compiled and textures created on this device.
+    ''' </summary>
+    Public Sub New(ByVal Device As Direct3D.Device)
+        mobjDevice = Device
+        mobjPools = New Dictionary(Of String, Direct3D.EffectPool)
+        mobjEffects = New Dictionary(Of String, Effect)
+        mobjD3DEffects = New Dictionary(Of String, Direct3D.Effect)
+        mobjMaterials = New Dictionary(Of String, BaseMaterial)
+        mobjIncLoader = New IncludeLoader
+    End Sub
+
 #Region "Functions"
     Protected Friend Sub ParsePasses(ByVal Node As XmlNode, ByVal Mat As BaseMaterial, ByVal Path As String)
 
@@ -91,6 +103,104 @@ Partial Public Class MaterialSystem
         Return True
     End Function
 
+
+    ''' <summary>
+    ''' Reads the attributes r, g, b and a (or red, green, blue, alpha) on a 0 to 255 scale, as
+    ''' xFrippery layouts write colours; a missing channel is 0 and a missing alpha is opaque.
+    ''' Returns False when the element has none of them.
+    ''' </summary>
+    Protected Friend Function ParseColorAttributes(ByVal Node As XmlNode, ByRef Value As ColorValue) As Boolean
+        Dim R, G, B As Single
+        Dim A As Single = 255
+        Dim Found As Boolean = False
+
+        Found = ParseForAttributeValue(Node, "r", R) Or ParseForAttributeValue(Node, "red", R) Or Found
+        Found = ParseForAttributeValue(Node, "g", G) Or ParseForAttributeValue(Node, "green", G) Or Found
+        Found = ParseForAttributeValue(Node, "b", B) Or ParseForAttributeValue(Node, "blue", B) Or Found
+        Found = ParseForAttributeValue(Node, "a", A) Or ParseForAttributeValue(Node, "alpha", A) Or Found
+
+        If Found Then Value = New ColorValue(R / 255.0F, G / 255.0F, B / 255.0F, A / 255.0F)
+        Return Found
+    End Function
+
+    ''' <summary>
+    ''' Reads one fixed-function pass. Its index is its texture stage, so passes are numbered 0, 1,
+    ''' 2... in order. Child elements carry the names of the FFRenderPass properties: the stage
+    ''' operations and arguments as TextureOperation/TextureArgument names or numbers, the colours
+    ''' Diffuse/Ambient/Emissive/Specular as colour attributes, SpecularSharpness value="",
+    ''' TextureRepeat and TextureOffset u="" v="", and Texture with a file name. The texture comes
+    ''' from the LoadTexture event; when no handler supplies one, a file of that name beside the
+    ''' material file (Path) is loaded.
+    ''' </summary>
+    Protected Friend Sub ParsePass(ByVal Node As XmlNode, ByVal Mat As FFMaterial, ByVal Path As String)
+        If Not Node.Name.ToLower.Trim = "pass" Then Exit Sub
+
+        Dim Index As Integer = -1
+        If Not ParseForAttributeValue(Node, "index", Index) Then
+            Throw New ArgumentNullException("index", "No index attribute could be aquired from the pass element.")
+        ElseIf Index < 0 Then
+            Throw New ArgumentOutOfRangeException("index", "The index value for the pass was less then 0. Pass indexes need to be greater than or equal to zero.")
+        ElseIf Index < Mat.Passes.Count Then
+            Throw New ArgumentException("A pass with the same index has already been added.", "Index")
+        ElseIf Index > Mat.Passes.Count Then
+            Throw New ArgumentOutOfRangeException("index", "Fixed function passes are texture stages and need to be numbered 0, 1, 2... in order.")
+        End If
+
+        Dim FFPass As New FFRenderPass
+        For Each Child As XmlNode In Node.ChildNodes
+            Dim Val As String = Child.InnerText.Trim
+            Dim CVal As ColorValue
+            Dim U, V As Single
+
+            Select Case Child.Name.ToLower.Trim
+                Case "coloroperation" : SetTextureOp(FFPass.mintColorOperation, Val)
+                Case "alphaoperation" : SetTextureOp(FFPass.mintAlphaOperation, Val)
+                Case "colorargument0" : SetTextureArg(FFPass.mintColorArgument0, Val)
+                Case "colorargument1" : SetTextureArg(FFPass.mintColorArgument1, Val)
+                Case "colorargument2" : SetTextureArg(FFPass.mintColorArgument2, Val)
+                Case "alphaargument0" : SetTextureArg(FFPass.mintAlphaArgument0, Val)
+                Case "alphaargument1" : SetTextureArg(FFPass.mintAlphaArgument1, Val)
+                Case "alphaargument2" : SetTextureArg(FFPass.mintAlphaArgument2, Val)
+                Case "resultargument" : SetTextureArg(FFPass.mintResultArgument, Val)
+                Case "diffuse" : If ParseColorAttributes(Child, CVal) Then FFPass.D3DMaterial.DiffuseColor = CVal
+                Case "ambient" : If ParseColorAttributes(Child, CVal) Then FFPass.D3DMaterial.AmbientColor = CVal
+                Case "emissive" : If ParseColorAttributes(Child, CVal) Then FFPass.D3DMaterial.EmissiveColor = CVal
+                Case "specular" : If ParseColorAttributes(Child, CVal) Then FFPass.D3DMaterial.SpecularColor = CVal
+                Case "specularsharpness"
+                    Dim S As Single = FFPass.SpecularSharpness
+                    If ParseForAttributeValue(Child, "value", S) Then FFPass.SpecularSharpness = S
+                Case "texturerepeat"
+                    U = FFPass.mobjTextureRepeat.X : V = FFPass.mobjTextureRepeat.Y
+                    ParseForAttributeValue(Child, "u", U)
+                    ParseForAttributeValue(Child, "v", V)
+                    FFPass.mobjTextureRepeat = New Vector2(U, V)
+                Case "textureoffset", "textureoffsett"
+                    U = FFPass.mobjTextureOffset.X : V = FFPass.mobjTextureOffset.Y
+                    ParseForAttributeValue(Child, "u", U)
+                    ParseForAttributeValue(Child, "v", V)
+                    FFPass.mobjTextureOffset = New Vector2(U, V)
+                Case "texture"
+                    Dim T As BaseTexture = Nothing
+                    Dim Cancel As Boolean = False
+
+                    ' As for shader passes, exceptions from the host's handler are swallowed and
+                    ' Cancel leaves the pass without a texture.
+                    Try
+                        RaiseEvent LoadTexture(Val, T, Cancel)
+                    Catch
+                    End Try
+
+                    If Not Cancel Then
+                        If T Is Nothing AndAlso System.IO.File.Exists(System.IO.Path.Combine(Path, Val)) Then
+                            T = TextureLoader.FromFile(mobjDevice, System.IO.Path.Combine(Path, Val))
+                        End If
+                        FFPass.mobjTexture = T
+                    End If
+            End Select
+        Next Child
+
+        Mat.Passes.Add(FFPass)
+    End Sub
 
     Protected Friend Sub ParsePass(ByVal Node As XmlNode, ByVal Mat As Material)
         If Not Node.Name.ToLower.Trim = "pass" Then Exit Sub
@@ -315,7 +425,7 @@ Partial Public Class MaterialSystem
     ''' <summary>
     ''' Only the underlying stream is passed on; closing the reader afterwards also closes the file.
     ''' </summary>
-    Public Sub LoadEffect(ByVal FXFile As String, Optional ByVal Flags As Direct3D.ShaderFlags = _
+    Public Overloads Sub LoadEffect(ByVal FXFile As String, Optional ByVal Flags As Direct3D.ShaderFlags = _
                           Direct3D.ShaderFlags.None)
         Dim SR As StreamReader = New StreamReader(FXFile)
 
@@ -326,7 +436,7 @@ Partial Public Class MaterialSystem
         SR = Nothing
     End Sub
 
-    Public Sub LoadEffect(ByVal FileStream As System.IO.Stream, Optional ByVal Flags As Direct3D.ShaderFlags = _
+    Public Overloads Sub LoadEffect(ByVal FileStream As System.IO.Stream, Optional ByVal Flags As Direct3D.ShaderFlags = _
                           Direct3D.ShaderFlags.None)
         Dim Doc As New XmlDocument
         ' With no resolver, external DTDs and entities in the XML are never fetched.
@@ -349,7 +459,7 @@ Partial Public Class MaterialSystem
         Doc = Nothing
     End Sub
 
-    Protected Friend Sub LoadEffect(ByVal Node As XmlNode, Optional ByVal Flags As Direct3D.ShaderFlags = _
+    Protected Friend Overloads Sub LoadEffect(ByVal Node As XmlNode, Optional ByVal Flags As Direct3D.ShaderFlags = _
                                     Direct3D.ShaderFlags.None)
         If Not Node.Name.ToLower.Trim = "effect" Then Exit Sub
 
@@ -485,6 +595,12 @@ Partial Public Class MaterialSystem
     ''' <remarks></remarks>
     Public Sub LoadMaterial(ByVal MaterialStream As System.IO.Stream, ByVal Path As String)
         DoLoadMaterial(MaterialStream, Path)
+    End Sub
+
+    ''' <summary>Loads materials from a stream; texture files they name are looked for in the
+    ''' current directory.</summary>
+    Public Sub LoadMaterial(ByVal MaterialStream As System.IO.Stream)
+        DoLoadMaterial(MaterialStream, String.Empty)
     End Sub
 
 
@@ -717,17 +833,18 @@ Partial Public Class MaterialSystem
         Dim Passes As Integer = Mat.Begin
         For i As Integer = 0 To Passes - 1
             Mat.Apply(i, mobjDevice)
+
+            ' The host draws once for each pass applied. Handler exceptions are swallowed.
+            Dim ea As New FFRenderPassEventArgs(Mat)
+            Try
+                RaiseEvent BeginFFRenderingPass(sender, ea)
+            Catch
+            End Try
+
             ' The loop stops early once the material reports no further pass.
-            If Not Mat.MoveNext() Then Exit For ' Temp test only since there is no code to affect this control
+            If Not Mat.MoveNext() Then Exit For
         Next i
         Mat.End()
-
-        ' The event fires once, after Mat.End, not per pass. Handler exceptions are swallowed.
-        Dim ea As New FFRenderPassEventArgs(Mat)
-        Try
-            RaiseEvent BeginFFRenderingPass(sender, ea)
-        Catch
-        End Try
     End Sub
 
     Public Overloads Sub RenderEffect(ByVal sender As Object, ByVal Mat As Material, ByVal Flags As Direct3D.FX)

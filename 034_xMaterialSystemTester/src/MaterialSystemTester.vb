@@ -14,11 +14,10 @@ Public Class MaterialSystemTester
     Private Const STR_XMaterialSystem_Tester As String = "xMaterialSystem_Tester."
 
     '-- Public Methods
-    Public Sub Run()
-        mobjForm.Show()
-
+    Public Sub Run() Implements DXTTesterExt.IExample.Run
         '-- Initialize
         DoInit()
+        mobjForm.Show()
 
         '-- Render
         Dim tstWaitToExit As Long

@@ -139,12 +139,12 @@ Partial Public Class Blockanoidz
         mobjMaterials = Nothing
         '-------------------------------------
         MenuEvents = Nothing
-        mobjGameSettings.AdditionalSettings.Add(My.Resources.Setting_MainMenuFile, My.Settings.MainMenuFile)
-        mobjGameSettings.AdditionalSettings.Add(My.Resources.Setting_OptionsMenuFile, My.Settings.OptionsMenuFile)
-        mobjGameSettings.AdditionalSettings.Add(My.Resources.Setting_QuitMenuFile, My.Settings.QuitMenuFile)
+        mobjGameSettings.AdditionalSettings.Remove(My.Resources.Setting_MainMenuFile)
+        mobjGameSettings.AdditionalSettings.Remove(My.Resources.Setting_OptionsMenuFile)
+        mobjGameSettings.AdditionalSettings.Remove(My.Resources.Setting_QuitMenuFile)
         mobjGameSettings = Nothing
         '-------------------------------------
-        mobjRenderer.Terminate()
+        If mobjRenderer IsNot Nothing Then mobjRenderer.Terminate()
         ' The engine's reference is cleared along with this one, so the engine is not left holding
         ' the terminated renderer.
         mobjEngine.Renderer = Nothing

@@ -88,6 +88,24 @@ Public Class DXRenderer
 	End Property
 
 	''' <summary>
+	''' Creates the game window, sized so its client area is the screen size; closing it stops
+	''' the engine.
+	''' </summary>
+	Private Sub CreateRenderForm()
+		If mobjControl Is Nothing Then
+			Dim objSettings As MelleNor.GameSettings = mobjEngine.GameSettings
+			Dim frmRender As New Form
+			frmRender.FormBorderStyle = CType(IIf(objSettings.StartWindowed, FormBorderStyle.Sizable, FormBorderStyle.None), FormBorderStyle)
+			frmRender.Size = objSettings.ScreenSize + (frmRender.Size - frmRender.ClientSize)
+			frmRender.Text = objSettings.GameTitle
+			frmRender.StartPosition = FormStartPosition.CenterScreen
+			AddHandler frmRender.FormClosing, AddressOf FormClosing
+			frmRender.Show()
+			mobjControl = frmRender
+		End If
+	End Sub
+
+	''' <summary>
 	''' Does nothing while the engine has no control to draw on.
 	''' </summary>
 	Private Sub DoInit()
@@ -113,7 +131,7 @@ Public Class DXRenderer
 
 					Select Case objFormat
 						Case DirectX.Direct3D.Format.X8R8G8B8
-							objFormat = DirectX.Direct3D.Format.A8B8G8R8
+							objFormat = DirectX.Direct3D.Format.A8R8G8B8
 						Case DirectX.Direct3D.Format.A8R8G8B8
 							objFormat = DirectX.Direct3D.Format.R8G8B8
 						Case DirectX.Direct3D.Format.R8G8B8
@@ -166,7 +184,7 @@ Public Class DXRenderer
 		End If
 	End Sub
 
-	Public Sub Initilize() Implements MelleNor.IRender.Initilize
+	Public Sub Initilize(ByVal Engine As MelleNor.ZiderGameEngine) Implements MelleNor.IRender.Initilize
 		If Me.mblnIsInit = False Then
 			With Me.mobjEngine.GameSettings
 				' Default console colours. DoRenderConsole reads them through mobjVaribles.
@@ -175,12 +193,14 @@ Public Class DXRenderer
 				.AdditionalSettings.Add(My.Resources.ConsoleFontColor, Color.White)
 			End With
 
-			DoInit()
+			' Giving the engine the window runs DoInit through the ControlChanged handler.
+			CreateRenderForm()
+			mobjEngine.Control = mobjControl
 			Me.mblnIsInit = True
 		End If
 	End Sub
 
-	Public ReadOnly Property IsInitilized() As Boolean Implements MelleNor.IRender.Initilized
+	Public ReadOnly Property IsInitilized() As Boolean Implements MelleNor.IRender.IsInitilized
 		Get
 			Return Me.mblnIsInit
 		End Get

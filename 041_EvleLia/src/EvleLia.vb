@@ -61,8 +61,6 @@ Public Class EvleLia
 	End Sub
 
 	Public Overrides Sub Terminate()
-		MyBase.Terminate()
-
 		' The renderer is stopped before the engine's reference is cleared.
 		mobjRenderer.Terminate()
 		mobjEngine.Renderer = Nothing
@@ -71,6 +69,9 @@ Public Class EvleLia
 		mobjMap.Dispose()
 		' After Terminate, Map returns Nothing, and Dispose's null check skips a second disposal.
 		mobjMap = Nothing
+
+		' Last, because it clears the engine reference used above.
+		MyBase.Terminate()
 	End Sub
 
 	Public ReadOnly Property Map() As Map

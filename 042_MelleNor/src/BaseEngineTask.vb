@@ -10,11 +10,11 @@ Public MustInherit Class BaseEngineTask
 
     Protected Friend mblnIsConnected As Boolean = False
 #Region "Variables"
-    Protected Friend WithEvents mobjEngine As DratevanGameEngine
+    Protected Friend WithEvents mobjEngine As ZiderGameEngine
     Protected Friend mblnEnabled As Boolean = True
 #End Region
 #Region "Constructor"
-    Public Sub New(ByVal Engine As DratevanGameEngine)
+    Public Sub New(ByVal Engine As ZiderGameEngine)
         Me.mobjEngine = Engine
     End Sub
 #End Region
@@ -67,6 +67,6 @@ Public MustInherit Class BaseEngineTask
         End Set
     End Property
 #End Region
-    Public MustOverride Sub Execute()
+    Public MustOverride Sub Execute() Implements IGameComponent.Execute
 
 End Class

@@ -4,7 +4,7 @@
 Public MustInherit Class BasePlugin
     Implements IPlugin, System.IDisposable
 
-    Protected Friend WithEvents mobjEngine As MelleNor.DratevanGameEngine
+    Protected Friend WithEvents mobjEngine As MelleNor.ZiderGameEngine
     Protected Friend mblnConnected As Boolean = False
 
 
@@ -34,7 +34,7 @@ Public MustInherit Class BasePlugin
 #End Region
 
 #Region "Methods"
-    Public Overridable Sub OnConnect(ByVal Engine As MelleNor.DratevanGameEngine) Implements IPlugin.OnConnect
+    Public Overridable Sub OnConnect(ByVal Engine As MelleNor.ZiderGameEngine) Implements IPlugin.OnConnect
         ' Connecting twice is ignored, and the first engine stays.
         If mblnConnected Then Return
         mobjEngine = Engine

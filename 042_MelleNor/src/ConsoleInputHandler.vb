@@ -216,7 +216,7 @@ Public Class ConsoleInputHandler
     ''' <summary>
     ''' Creates a new handler with a custom toggle key.
     ''' </summary>
-    Public Sub New(ByVal Engine As DratevanGameEngine, ByVal ToggleKey As Windows.Forms.Keys)
+    Public Sub New(ByVal Engine As ZiderGameEngine, ByVal ToggleKey As Windows.Forms.Keys)
         ' The engine check in the other constructor runs first, and only then is the default
         ' toggle key replaced.
         Me.New(Engine)
@@ -226,7 +226,7 @@ Public Class ConsoleInputHandler
     ''' <summary>
     ''' Creates a new handler with an empy console reference and the toggle key set to OemTilde.
     ''' </summary>
-    Public Sub New(ByVal Engine As DratevanGameEngine)
+    Public Sub New(ByVal Engine As ZiderGameEngine)
         MyBase.New()
         If Engine Is Nothing Then
             ' The message is built from the resources, with the parameter name substituted for the

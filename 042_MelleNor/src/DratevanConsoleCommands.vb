@@ -11,13 +11,13 @@ Public Class DratevanConsoleCommands
     ''' Engine whose console and render target control these commands act on. It is never Nothing
     ''' once the constructor returns.
     ''' </summary>
-    Protected Friend mobjEngine As DratevanGameEngine
+    Protected Friend mobjEngine As ZiderGameEngine
 
 #Region "Initilize"
     ''' <summary>
     ''' Creates a new extender command extender linked to the provided game engine.
     ''' </summary>
-    Public Sub New(ByVal Engine As DratevanGameEngine)
+    Public Sub New(ByVal Engine As ZiderGameEngine)
         MyBase.New()
         If Engine Is Nothing Then Throw New ArgumentNullException("Engine")
         mobjEngine = Engine
@@ -76,6 +76,7 @@ Public Class DratevanConsoleCommands
         If Not System.IO.File.Exists(Filename) Then Return Nothing
 
         Objects = xGameConsole.CommandExtenderManager.LoadExtenderObjects(Filename, Nothing, Nothing)
+        mobjEngine.ConsoleExtentionsManager.AddRange(Objects, True)
 
         Return Nothing
     End Function

@@ -10,13 +10,13 @@ Public Class DratevanGameCommands
     ''' <summary>
     ''' Engine that owns the menu stack and the run loop these commands drive.
     ''' </summary>
-    Protected Friend mobjEngine As DratevanGameEngine
+    Protected Friend mobjEngine As ZiderGameEngine
 
 #Region "Initilize"
     ''' <summary>
     ''' Creates a new command extender linked to the provided game engine.
     ''' </summary>
-    Public Sub New(ByVal Engine As DratevanGameEngine)
+    Public Sub New(ByVal Engine As ZiderGameEngine)
         MyBase.New()
         If Engine Is Nothing Then Throw New ArgumentNullException("Engine")
         mobjEngine = Engine

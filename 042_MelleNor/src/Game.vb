@@ -69,12 +69,12 @@ Public MustInherit Class BaseGame
     ''' Set by Initilize and cleared by Terminate, or by Dispose when disposing is True. It is
     ''' Nothing while not initialized.
     ''' </summary>
-    Protected Friend WithEvents mobjEngine As DratevanGameEngine
+    Protected Friend WithEvents mobjEngine As ZiderGameEngine
     Protected Friend mblnIsInitilized As Boolean = False
 
 #Region "Properties"
 
-    Public ReadOnly Property Engine() As DratevanGameEngine
+    Public ReadOnly Property Engine() As ZiderGameEngine
         Get
             Return mobjEngine
         End Get
@@ -106,7 +106,7 @@ Public MustInherit Class BaseGame
 #End Region
 
 #Region "Methods"
-    Public Overridable Sub Initilize(ByVal Engine As DratevanGameEngine) Implements IGame.Initilize
+    Public Overridable Sub Initilize(ByVal Engine As ZiderGameEngine) Implements IGame.Initilize
         ' A second call is ignored, so the engine cannot be swapped without calling Terminate
         ' first.
         If mblnIsInitilized Then Return

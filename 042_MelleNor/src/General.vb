@@ -9,7 +9,7 @@ Public Module General
     <STAThread()> _
     Public Sub Main()
         Try
-            Dim objEngine As New DratevanGameEngine
+            Dim objEngine As New ZiderGameEngine
             Dim blnSuccess As Boolean = ProcessCommandLine(objEngine)
             ' The engine runs only if command-line processing succeeded. When no exception occurs,
             ' it is disposed whether or not it ran.
@@ -31,7 +31,7 @@ Public Module General
     ''' <summary>
     ''' Loads the commandline argument to see if we should load an extender.
     ''' </summary>
-    Private Function ProcessCommandLine(ByVal e As DratevanGameEngine) As Boolean
+    Private Function ProcessCommandLine(ByVal e As ZiderGameEngine) As Boolean
         If My.Application.CommandLineArgs.Count = 0 Then
             'there are no commandline arguments, this is normally how it should be.
             Return True

@@ -21,7 +21,7 @@ Public Class GetStandardInput : Implements IDisposable, IPlugin
     ''' These three fields are WithEvents, so assigning a new object moves their Handles clauses
     ''' to it and assigning Nothing detaches them.
     ''' </summary>
-    Protected Friend WithEvents mobjEngine As DratevanGameEngine
+    Protected Friend WithEvents mobjEngine As ZiderGameEngine
     Protected Friend mblnConnected As Boolean = False
     Protected Friend WithEvents mobjInputHandler As xFrippery.InputHandler
     Protected Friend WithEvents mobjControl As System.Windows.Forms.Control
@@ -41,7 +41,7 @@ Public Class GetStandardInput : Implements IDisposable, IPlugin
     #Region " OnConnect "
 
 
-    Public Overridable Sub OnConnect(ByVal Engine As DratevanGameEngine) Implements IPlugin.OnConnect
+    Public Overridable Sub OnConnect(ByVal Engine As ZiderGameEngine) Implements IPlugin.OnConnect
         ' A disposed plugin ignores OnConnect without throwing, and IsConnected stays False.
         If disposedValue Then
         Else
@@ -69,7 +69,6 @@ Public Class GetStandardInput : Implements IDisposable, IPlugin
             AddHandler mobjEngine.MenuStack.AfterClear, AddressOf mobjStack_AfterClear
             AddHandler mobjEngine.MenuStack.AfterInsert, AddressOf mobjStack_AfterInsert
             AddHandler mobjEngine.MenuStack.AfterRemove, AddressOf mobjStack_AfterRemove
-            AddHandler mobjEngine.MenuStack.AfterRemoveAt, AddressOf mobjStack_AfterRemoveAt
 
             ' Set last, so the input handlers only forward input once the engine, control and
             ' input handler are all in place.
@@ -93,7 +92,6 @@ Public Class GetStandardInput : Implements IDisposable, IPlugin
         RemoveHandler mobjEngine.MenuStack.AfterClear, AddressOf mobjStack_AfterClear
         RemoveHandler mobjEngine.MenuStack.AfterInsert, AddressOf mobjStack_AfterInsert
         RemoveHandler mobjEngine.MenuStack.AfterRemove, AddressOf mobjStack_AfterRemove
-        RemoveHandler mobjEngine.MenuStack.AfterRemoveAt, AddressOf mobjStack_AfterRemoveAt
 
         mblnConnected = False
 
@@ -202,12 +200,12 @@ Public Class GetStandardInput : Implements IDisposable, IPlugin
     End Sub
 
 
-    Private Sub mobjStack_AfterAdded(ByVal sender As Object, ByVal Value As Menu)
+    Private Sub mobjStack_AfterAdded(ByVal sender As Object, ByVal e As CommonEventArgs.ValueEventArgs(Of Menu))
         HandleStackEvents()
     End Sub
 
 
-    Private Sub mobjStack_AfterChange(ByVal sender As Object, ByVal Index As Integer, ByVal Value As Menu)
+    Private Sub mobjStack_AfterChange(ByVal sender As Object, ByVal e As CommonEventArgs.IndexValueChangeEventArgs(Of Menu))
         HandleStackEvents()
     End Sub
 
@@ -217,12 +215,12 @@ Public Class GetStandardInput : Implements IDisposable, IPlugin
     End Sub
 
 
-    Private Sub mobjStack_AfterInsert(ByVal sender As Object, ByVal Index As Integer, ByVal Value As Menu)
+    Private Sub mobjStack_AfterInsert(ByVal sender As Object, ByVal e As CommonEventArgs.IndexValueEventArgs(Of Menu))
         HandleStackEvents()
     End Sub
 
 
-    Private Sub mobjStack_AfterRemove(ByVal sender As Object, ByVal Value As Menu)
+    Private Sub mobjStack_AfterRemove(ByVal sender As Object, ByVal e As CommonEventArgs.IndexValueEventArgs(Of Menu))
         HandleStackEvents()
     End Sub
 

@@ -25,7 +25,7 @@ Public Class GetUserInputTask
     End Sub
 #End Region
 #Region "Constructor"
-    Public Sub New(ByVal Engine As DratevanGameEngine)
+    Public Sub New(ByVal Engine As ZiderGameEngine)
         MyBase.New(Engine)
 
         Me.mobjAM = New ActionManager

@@ -6,7 +6,7 @@ Imports IxdaTra.Rendering
 
 Public Class GetVisibleScreenItemsTask
     Inherits BaseEngineTask
-    Private mobjEngine As DratevanGameEngine
+    Private mobjEngine As ZiderGameEngine
 
     Public Overrides Sub Execute(ByVal sender As Object, ByVal e As IxdaTra.EngineTaskExecuteEventArgs)
         mobjEngine.Renderer.RenderItems.Clear()
@@ -21,7 +21,7 @@ Public Class GetVisibleScreenItemsTask
             mobjEngine.Renderer.RenderItems.AddRange(objListItems.Take(lst.Count))
         Next
     End Sub
-    Public Sub New(ByVal Engine As DratevanGameEngine)
+    Public Sub New(ByVal Engine As ZiderGameEngine)
         mobjEngine = Engine
     End Sub
 End Class

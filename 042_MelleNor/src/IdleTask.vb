@@ -29,13 +29,15 @@ Public Class IdleTask
         DoNothing
         CallDoEvents
         CallSleep
+        LetSystemSleep
+        onRender
     End Enum
-    Public Sub New(ByVal Engine As DratevanGameEngine, ByVal IFunc As IdleFunction)
+    Public Sub New(ByVal Engine As ZiderGameEngine, ByVal IFunc As IdleFunction)
         MyBase.New(Engine)
 
         Me.mintIF = IFunc
     End Sub
-    Public Sub New(ByVal Engine As DratevanGameEngine, ByVal IFunc As IdleFunction, ByVal Sleep As Integer)
+    Public Sub New(ByVal Engine As ZiderGameEngine, ByVal IFunc As IdleFunction, ByVal Sleep As Integer)
         Me.New(Engine, IFunc)
 
         Me.mintSleep = Sleep
@@ -44,9 +46,13 @@ Public Class IdleTask
 #Region "Methods"
     Public Overrides Sub Execute()
         Select Case Me.mintIF
-            Case IdleFunction.CallDoEvents
+            Case IdleFunction.CallDoEvents, IdleFunction.onRender
                 ' Processes pending window messages so the form stays responsive between frames.
                 Application.DoEvents()
+            Case IdleFunction.LetSystemSleep
+                ' Pumps the window messages, then gives the rest of the time slice to the system.
+                Application.DoEvents()
+                System.Threading.Thread.Sleep(1)
             Case IdleFunction.CallSleep
                 ' Blocks the engine's calling thread for the whole interval.
                 System.Threading.Thread.Sleep(Me.mintSleep)

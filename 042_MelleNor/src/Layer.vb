@@ -21,14 +21,14 @@ Public Class Layer
     Protected Friend mstrName As String = String.Empty
     Protected Friend WithEvents mobjPosition As New VectorObject
 
-    Protected Friend mobjEngine As DratevanGameEngine
+    Protected Friend mobjEngine As ZiderGameEngine
     Protected Friend mobjSceneManager As xSceneLookUp.xSceneLookUp
     Protected Friend mobjOrganizer As IOrganizer
 
     ''' <summary>
     ''' The constructor is Friend, so layers can only be created from within this assembly.
     ''' </summary>
-    Friend Sub New(ByVal Engine As DratevanGameEngine)
+    Friend Sub New(ByVal Engine As ZiderGameEngine)
         mobjEngine = Engine
     End Sub
 

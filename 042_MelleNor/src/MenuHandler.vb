@@ -141,7 +141,7 @@ Public Class MenuHandler
     ''' <summary>
     ''' Only delegates to the base class. Subclass setup would go around this call.
     ''' </summary>
-    Public Overrides Sub OnConnect(ByVal Engine As MelleNor.DratevanGameEngine)
+    Public Overrides Sub OnConnect(ByVal Engine As MelleNor.ZiderGameEngine)
 
         MyBase.OnConnect(Engine)
 

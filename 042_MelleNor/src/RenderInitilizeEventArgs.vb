@@ -13,7 +13,7 @@ Public Class RenderInitilizeEventArgs
     Private mintWidth As Integer = 640
     Private mintHeight As Integer = 480
     Private mintColorDepth As Integer = 32
-    Private mobjEngine As DratevanGameEngine
+    Private mobjEngine As ZiderGameEngine
     Private mblnSuccess As Boolean = False
 
     Public Property Successfull() As Boolean
@@ -61,7 +61,7 @@ Public Class RenderInitilizeEventArgs
         End Set
     End Property
 
-    Public ReadOnly Property Engine() As DratevanGameEngine
+    Public ReadOnly Property Engine() As ZiderGameEngine
         Get
             Return mobjEngine
         End Get

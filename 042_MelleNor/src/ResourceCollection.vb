@@ -264,7 +264,7 @@ Public Class ResourceCollection(Of TKey, TValue, TSource)
     ''' <remarks>Although this property appears to be tampering
     ''' with indexes directly, in reality this is a safe function
     ''' that is truly meant to be used.</remarks>
-    Public Property Item(ByVal key As TKey) As TValue Implements System.Collections.Generic.IDictionary(Of TKey, TValue).Item
+    Default Public Property Item(ByVal key As TKey) As TValue Implements System.Collections.Generic.IDictionary(Of TKey, TValue).Item
         Get
             Return mobjItems.Item(key)
         End Get

@@ -625,8 +625,8 @@ Public Class StartupTask
         CommandManager.Add(New xGameConsole.GenericCommands.LogicCommands(Console), True)
         CommandManager.Add(New xGameConsole.GenericCommands.CommandLogger(Console), True)
         CommandManager.Add(New xGameConsole.GenericCommands.SimpleScripting(Console), True)
-        CommandManager.Add(New ZiderGameCommands(mobjEngine), True)
-        CommandManager.Add(New ZiderConsoleCommands(mobjEngine), True)
+        CommandManager.Add(New DratevanGameCommands(mobjEngine), True)
+        CommandManager.Add(New DratevanConsoleCommands(mobjEngine), True)
 
         ' Only the local reference is cleared; the manager stays with the engine.
         CommandManager = Nothing
@@ -1022,7 +1022,7 @@ Public Class StartupTask
         ParseGameFileForPlugins(N)
     End Sub
     ''' <summary>
-    ''' Returns through File and Name. The file text is trimmed and lowercased, while the name
+    ''' Returns through File and Name. The file text is trimmed, while the name
     ''' attribute is kept as written. A relative file is made absolute against GamePath.
     ''' </summary>
     Private Sub ReadXMLPluginData(ByVal item As XmlNode, ByVal SourceFile As String, ByRef File As String, ByRef Name As String)
@@ -1041,7 +1041,7 @@ Public Class StartupTask
         End If
 
         'Get the plugin name from the inner text of the node
-        strPluginFile = item.InnerText.Trim.ToLower
+        strPluginFile = item.InnerText.Trim
 
         'Get the name of the plugin from the attribute
         strPluginName = Attr.InnerText

@@ -103,14 +103,14 @@
             Dim strReturn As String = My.Settings.GamePath
 
             Select Case Store
-                Case DataPaths.Map
+                Case DataPaths.Maps
                     strReturn = System.IO.Path.Combine(strReturn, My.Settings.MapPath)
-                Case DataPaths.Material
+                Case DataPaths.Materials
                     strReturn = System.IO.Path.Combine(strReturn, My.Settings.MaterialPath)
-                Case DataPaths.Mesh
-                    strReturn = System.IO.Path.Combine(strReturn, My.Settings.MenuPath)
-                Case DataPaths.Menu
+                Case DataPaths.Meshes
                     strReturn = System.IO.Path.Combine(strReturn, My.Settings.MeshPath)
+                Case DataPaths.Menus
+                    strReturn = System.IO.Path.Combine(strReturn, My.Settings.MenuPath)
                 Case DataPaths.Scripts
                     strReturn = System.IO.Path.Combine(strReturn, My.Settings.ScriptPath)
                 Case DataPaths.Textures

@@ -226,7 +226,7 @@ Namespace Microsoft.DirectX.Direct3D
         None = 0
         RenderTarget = &H1
         DepthStencil = &H2
-        WriteOnly = &H8
+        [WriteOnly] = &H8
         SoftwareProcessing = &H10
         DoNotClip = &H20
         Points = &H40
@@ -425,6 +425,7 @@ Namespace Microsoft.DirectX.Direct3D
         Top = &H0
         Left = &H0
         Center = &H1
+        HorizontalCenter = &H1
         Right = &H2
         VerticalCenter = &H4
         Bottom = &H8
@@ -456,7 +457,7 @@ Namespace Microsoft.DirectX.Direct3D
         UseHardwareOnly = &H2000
         SystemMemory = &H110
         Managed = &H220
-        WriteOnly = &H440
+        [WriteOnly] = &H440
         Dynamic = &H880
         SoftwareProcessing = &H18000
         OptimizeCompact = &H1000000

@@ -2,7 +2,7 @@
 ' Quaternion, Plane and Matrix, with the members the project calls. The math is real and follows
 ' D3DX: left-handed, row vectors (v * M), Multiply(a, b) = a x b, RotationYawPitchRoll = roll (Z),
 ' then pitch (X), then yaw (Y). Instance methods change the value in place; the instance builders of
-' Matrix (Translate, Scale, RotateX/Y/Z …) replace the matrix as D3DX's builders do.
+' Matrix (Translate, Scale, RotateZ, RotateYawPitchRoll, Shadow) replace the matrix as D3DX's builders do.
 Imports System.Runtime.InteropServices
 
 Namespace Microsoft.DirectX
@@ -17,54 +17,8 @@ Namespace Microsoft.DirectX
             Y = valueY
         End Sub
 
-        Public Shared ReadOnly Property Empty() As Vector2
-            Get
-                Return New Vector2(0, 0)
-            End Get
-        End Property
-
-        Public Function Length() As Single
-            Return CSng(Math.Sqrt(X * X + Y * Y))
-        End Function
-
         Public Shared Function Lerp(ByVal left As Vector2, ByVal right As Vector2, ByVal interpolater As Single) As Vector2
             Return New Vector2(left.X + (right.X - left.X) * interpolater, left.Y + (right.Y - left.Y) * interpolater)
-        End Function
-
-        Public Shared Operator +(ByVal left As Vector2, ByVal right As Vector2) As Vector2
-            Return New Vector2(left.X + right.X, left.Y + right.Y)
-        End Operator
-
-        Public Shared Operator -(ByVal left As Vector2, ByVal right As Vector2) As Vector2
-            Return New Vector2(left.X - right.X, left.Y - right.Y)
-        End Operator
-
-        Public Shared Operator -(ByVal vec As Vector2) As Vector2
-            Return New Vector2(-vec.X, -vec.Y)
-        End Operator
-
-        Public Shared Operator *(ByVal left As Vector2, ByVal right As Single) As Vector2
-            Return New Vector2(left.X * right, left.Y * right)
-        End Operator
-
-        Public Shared Operator *(ByVal left As Single, ByVal right As Vector2) As Vector2
-            Return New Vector2(right.X * left, right.Y * left)
-        End Operator
-
-        Public Shared Operator =(ByVal left As Vector2, ByVal right As Vector2) As Boolean
-            Return left.X = right.X AndAlso left.Y = right.Y
-        End Operator
-
-        Public Shared Operator <>(ByVal left As Vector2, ByVal right As Vector2) As Boolean
-            Return Not (left = right)
-        End Operator
-
-        Public Overrides Function Equals(ByVal compare As Object) As Boolean
-            Return TypeOf compare Is Vector2 AndAlso Me = DirectCast(compare, Vector2)
-        End Function
-
-        Public Overrides Function GetHashCode() As Integer
-            Return X.GetHashCode() Xor (Y.GetHashCode() << 1)
         End Function
     End Structure
 
@@ -96,14 +50,6 @@ Namespace Microsoft.DirectX
             Return CSng(Math.Sqrt(X * X + Y * Y + Z * Z))
         End Function
 
-        Public Shared Function Length(ByVal source As Vector3) As Single
-            Return source.Length()
-        End Function
-
-        Public Function LengthSq() As Single
-            Return X * X + Y * Y + Z * Z
-        End Function
-
         ''' <summary>Scales the vector to length 1 in place (a zero vector stays zero).</summary>
         Public Sub Normalize()
             CopyFrom(Normalize(Me))
@@ -122,10 +68,6 @@ Namespace Microsoft.DirectX
         Public Shared Function Add(ByVal left As Vector3, ByVal right As Vector3) As Vector3
             Return New Vector3(left.X + right.X, left.Y + right.Y, left.Z + right.Z)
         End Function
-
-        Public Sub Subtract(ByVal source As Vector3)
-            CopyFrom(Subtract(Me, source))
-        End Sub
 
         Public Shared Function Subtract(ByVal left As Vector3, ByVal right As Vector3) As Vector3
             Return New Vector3(left.X - right.X, left.Y - right.Y, left.Z - right.Z)
@@ -166,18 +108,6 @@ Namespace Microsoft.DirectX
             Return vecOut
         End Function
 
-        Public Sub TransformCoordinate(ByVal sourceMatrix As Matrix)
-            CopyFrom(TransformCoordinate(Me, sourceMatrix))
-        End Sub
-
-        ''' <summary>(X, Y, Z, 0) * M: direction only, the translation row is left out.</summary>
-        Public Shared Function TransformNormal(ByVal source As Vector3, ByVal sourceMatrix As Matrix) As Vector3
-            Dim m As Matrix = sourceMatrix
-            Return New Vector3(source.X * m.M11 + source.Y * m.M21 + source.Z * m.M31, _
-                               source.X * m.M12 + source.Y * m.M22 + source.Z * m.M32, _
-                               source.X * m.M13 + source.Y * m.M23 + source.Z * m.M33)
-        End Function
-
         Public Shared Operator +(ByVal left As Vector3, ByVal right As Vector3) As Vector3
             Return Add(left, right)
         End Operator
@@ -185,34 +115,6 @@ Namespace Microsoft.DirectX
         Public Shared Operator -(ByVal left As Vector3, ByVal right As Vector3) As Vector3
             Return Subtract(left, right)
         End Operator
-
-        Public Shared Operator -(ByVal vec As Vector3) As Vector3
-            Return New Vector3(-vec.X, -vec.Y, -vec.Z)
-        End Operator
-
-        Public Shared Operator *(ByVal left As Vector3, ByVal right As Single) As Vector3
-            Return Multiply(left, right)
-        End Operator
-
-        Public Shared Operator *(ByVal left As Single, ByVal right As Vector3) As Vector3
-            Return Multiply(right, left)
-        End Operator
-
-        Public Shared Operator =(ByVal left As Vector3, ByVal right As Vector3) As Boolean
-            Return left.X = right.X AndAlso left.Y = right.Y AndAlso left.Z = right.Z
-        End Operator
-
-        Public Shared Operator <>(ByVal left As Vector3, ByVal right As Vector3) As Boolean
-            Return Not (left = right)
-        End Operator
-
-        Public Overrides Function Equals(ByVal compare As Object) As Boolean
-            Return TypeOf compare Is Vector3 AndAlso Me = DirectCast(compare, Vector3)
-        End Function
-
-        Public Overrides Function GetHashCode() As Integer
-            Return X.GetHashCode() Xor (Y.GetHashCode() << 1) Xor (Z.GetHashCode() << 2)
-        End Function
     End Structure
 
     <StructLayout(LayoutKind.Sequential)> _
@@ -244,12 +146,6 @@ Namespace Microsoft.DirectX
             W = valueW
         End Sub
 
-        Public Shared ReadOnly Property Identity() As Quaternion
-            Get
-                Return New Quaternion(0, 0, 0, 1)
-            End Get
-        End Property
-
         ''' <summary>The rotation roll (about Z), then pitch (about X), then yaw (about Y), as a unit quaternion.</summary>
         Public Shared Function RotationYawPitchRoll(ByVal yaw As Single, ByVal pitch As Single, ByVal roll As Single) As Quaternion
             Dim sy As Double = Math.Sin(yaw / 2), cy As Double = Math.Cos(yaw / 2)
@@ -259,36 +155,6 @@ Namespace Microsoft.DirectX
                                   CSng(sy * cp * cr - cy * sp * sr), _
                                   CSng(cy * cp * sr - sy * sp * cr), _
                                   CSng(cy * cp * cr + sy * sp * sr))
-        End Function
-
-        ''' <summary>The rotation of left followed by the rotation of right (D3DX order).</summary>
-        Public Shared Function Multiply(ByVal left As Quaternion, ByVal right As Quaternion) As Quaternion
-            ' D3DX's product q1 * q2 is the Hamilton product q2 q1.
-            Dim a As Quaternion = right, b As Quaternion = left
-            Return New Quaternion(a.W * b.X + a.X * b.W + a.Y * b.Z - a.Z * b.Y, _
-                                  a.W * b.Y - a.X * b.Z + a.Y * b.W + a.Z * b.X, _
-                                  a.W * b.Z + a.X * b.Y - a.Y * b.X + a.Z * b.W, _
-                                  a.W * b.W - a.X * b.X - a.Y * b.Y - a.Z * b.Z)
-        End Function
-
-        Public Shared Operator *(ByVal left As Quaternion, ByVal right As Quaternion) As Quaternion
-            Return Multiply(left, right)
-        End Operator
-
-        Public Shared Operator =(ByVal left As Quaternion, ByVal right As Quaternion) As Boolean
-            Return left.X = right.X AndAlso left.Y = right.Y AndAlso left.Z = right.Z AndAlso left.W = right.W
-        End Operator
-
-        Public Shared Operator <>(ByVal left As Quaternion, ByVal right As Quaternion) As Boolean
-            Return Not (left = right)
-        End Operator
-
-        Public Overrides Function Equals(ByVal compare As Object) As Boolean
-            Return TypeOf compare Is Quaternion AndAlso Me = DirectCast(compare, Quaternion)
-        End Function
-
-        Public Overrides Function GetHashCode() As Integer
-            Return X.GetHashCode() Xor (Y.GetHashCode() << 1) Xor (Z.GetHashCode() << 2) Xor (W.GetHashCode() << 3)
         End Function
     End Structure
 

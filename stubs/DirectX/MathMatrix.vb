@@ -57,26 +57,6 @@ Namespace Microsoft.DirectX
             Return Multiply(left, right)
         End Operator
 
-        Public Shared Operator =(ByVal left As Matrix, ByVal right As Matrix) As Boolean
-            Return left.M11 = right.M11 AndAlso left.M12 = right.M12 AndAlso left.M13 = right.M13 AndAlso left.M14 = right.M14 AndAlso _
-                   left.M21 = right.M21 AndAlso left.M22 = right.M22 AndAlso left.M23 = right.M23 AndAlso left.M24 = right.M24 AndAlso _
-                   left.M31 = right.M31 AndAlso left.M32 = right.M32 AndAlso left.M33 = right.M33 AndAlso left.M34 = right.M34 AndAlso _
-                   left.M41 = right.M41 AndAlso left.M42 = right.M42 AndAlso left.M43 = right.M43 AndAlso left.M44 = right.M44
-        End Operator
-
-        Public Shared Operator <>(ByVal left As Matrix, ByVal right As Matrix) As Boolean
-            Return Not (left = right)
-        End Operator
-
-        Public Overrides Function Equals(ByVal compare As Object) As Boolean
-            Return TypeOf compare Is Matrix AndAlso Me = DirectCast(compare, Matrix)
-        End Function
-
-        Public Overrides Function GetHashCode() As Integer
-            Return M11.GetHashCode() Xor M22.GetHashCode() Xor M33.GetHashCode() Xor M41.GetHashCode() Xor _
-                   M42.GetHashCode() Xor M43.GetHashCode() Xor M44.GetHashCode()
-        End Function
-
         Public Shared Function Translation(ByVal offsetX As Single, ByVal offsetY As Single, ByVal offsetZ As Single) As Matrix
             Dim m As Matrix = Matrix.Identity
             m.M41 = offsetX : m.M42 = offsetY : m.M43 = offsetZ
@@ -92,27 +72,15 @@ Namespace Microsoft.DirectX
             CopyFrom(Translation(x, y, z))
         End Sub
 
-        Public Sub Translate(ByVal v As Vector3)
-            CopyFrom(Translation(v))
-        End Sub
-
         Public Shared Function Scaling(ByVal x As Single, ByVal y As Single, ByVal z As Single) As Matrix
             Dim m As New Matrix
             m.M11 = x : m.M22 = y : m.M33 = z : m.M44 = 1
             Return m
         End Function
 
-        Public Shared Function Scaling(ByVal v As Vector3) As Matrix
-            Return Scaling(v.X, v.Y, v.Z)
-        End Function
-
         ''' <summary>Makes this matrix a scaling (the old value is replaced).</summary>
         Public Sub Scale(ByVal x As Single, ByVal y As Single, ByVal z As Single)
             CopyFrom(Scaling(x, y, z))
-        End Sub
-
-        Public Sub Scale(ByVal v As Vector3)
-            CopyFrom(Scaling(v))
         End Sub
 
         ''' <summary>Rotation about the X axis, clockwise looking along the axis toward the origin.</summary>
@@ -139,15 +107,6 @@ Namespace Microsoft.DirectX
             m.M21 = -s : m.M22 = c
             Return m
         End Function
-
-        ''' <summary>Makes this matrix a rotation about X (the old value is replaced).</summary>
-        Public Sub RotateX(ByVal angle As Single)
-            CopyFrom(RotationX(angle))
-        End Sub
-
-        Public Sub RotateY(ByVal angle As Single)
-            CopyFrom(RotationY(angle))
-        End Sub
 
         Public Sub RotateZ(ByVal angle As Single)
             CopyFrom(RotationZ(angle))
@@ -177,10 +136,6 @@ Namespace Microsoft.DirectX
             m.M33 = 1 - 2 * (q.X * q.X + q.Y * q.Y)
             Return m
         End Function
-
-        Public Sub RotateQuaternion(ByVal quat As Quaternion)
-            CopyFrom(RotationQuaternion(quat))
-        End Sub
 
         ''' <summary>Left-handed view matrix looking from cameraPosition at cameraTarget.</summary>
         Public Shared Function LookAtLH(ByVal cameraPosition As Vector3, ByVal cameraTarget As Vector3, ByVal cameraUpVector As Vector3) As Matrix

@@ -582,12 +582,13 @@ Namespace GenericCommands
 
                 ' Print the temp stringcollection
                 Me.Print(MyNewCollection)
+                Dim strTable As String = Helpers.StringCollectionToString(MyNewCollection, vbNewLine)
 
                 ' Cleanout the temp stringcollection
                 MyNewCollection.Clear()
                 MyNewCollection = Nothing
 
-                Return Helpers.StringCollectionToString(MyNewCollection, vbNewLine)
+                Return strTable
             End If
 
             Return Nothing

@@ -1,0 +1,18 @@
+Imports Microsoft.DirectX.Direct3D
+
+''' <summary>
+''' The textures the renderer has loaded, keyed by file name. Dispose disposes them; a texture that
+''' failed to load is kept as Nothing so it is not asked for again.
+''' </summary>
+Public Class TextureDictionary
+    Inherits System.Collections.Generic.Dictionary(Of String, BaseTexture)
+    Implements IDisposable
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        For Each T As BaseTexture In Me.Values
+            If T IsNot Nothing Then T.Dispose()
+        Next
+        Me.Clear()
+    End Sub
+
+End Class
