@@ -15,13 +15,24 @@ Public Class ToolsTests
         Form.GetType().GetMethod(Handler, Hidden).Invoke(Form, New Object() {Form, If(e, EventArgs.Empty)})
     End Sub
 
-    ' Types the file name into the next file dialog, as a user would, once it has opened.
+    ' Fills in the file name of the next file dialog and presses its Open/Save button, as a user
+    ' would, once the dialog has opened.
     Private Shared Sub AnswerNextFileDialog(Path As String)
-        Dim objTimer As New Timer With {.Interval = 500}
-        AddHandler objTimer.Tick, Sub()
-                                      objTimer.Stop()
-                                      SendKeys.SendWait(Path & "{ENTER}")
-                                  End Sub
+        Dim objTimer As New Timer With {.Interval = 300}
+        AddHandler objTimer.Tick,
+            Sub()
+                For Each objDialog As Form In Application.OpenForms
+                    If Not objDialog.Modal Then Continue For
+                    objTimer.Stop()
+                    For Each objControl As Control In objDialog.Controls
+                        If TypeOf objControl Is ComboBox AndAlso objControl.Focused Then objControl.Text = Path
+                    Next
+                    For Each objControl As Control In objDialog.Controls
+                        If TypeOf objControl Is Button AndAlso (objControl.Text = "Save" Or objControl.Text = "Open") Then CType(objControl, Button).PerformClick()
+                    Next
+                    Exit For
+                Next
+            End Sub
         objTimer.Start()
     End Sub
 

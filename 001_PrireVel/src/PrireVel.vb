@@ -49,11 +49,12 @@ Public Class PrireVel
 		mobjConsole.Dispose()
 		mobjConsole = Nothing
 		
-		mobjCommandManager.Dispose()
-		mobjCommandManager = Nothing
-		
+		' The extenders remove their commands from the command manager, so they go first.
 		mobjConsoleExtentionsManager.Dispose()
 		mobjConsoleExtentionsManager = Nothing
+		
+		mobjCommandManager.Dispose()
+		mobjCommandManager = Nothing
 		
 		mobjTimeController = Nothing
 	End Sub

@@ -213,6 +213,8 @@ Public Class DXRenderer : Implements IRenderer, IDisposable
                 Throw ex
             End If
             mobjPlaneMesh = New Plane1x1Mesh(mstrGraphics, mstrPlane1x1)
+            ' A rebuild for a new control replaces the plane mesh of the last build.
+            If mobjGame.Meshes.ContainsKey(mstrPlane1x1) Then mobjGame.Meshes.Remove(mstrPlane1x1)
             mobjGame.Meshes.Add(mobjPlaneMesh.Filename, mstrPlane1x1, mobjPlaneMesh)
 
             'Vertex declaration
@@ -550,7 +552,6 @@ Public Class DXRenderer : Implements IRenderer, IDisposable
         mobjVertexDeclaration = Nothing
 
         mobjPlaneMesh = Nothing
-        If Not mobjGame Is Nothing Then mobjGame.Meshes.Remove(mstrPlane1x1)
 
         Meshes.RemoveMesh(mstrPlane1x1)
         Fonts.RemoveFont(My.Settings.DefaultRenderFont.ToString, True)

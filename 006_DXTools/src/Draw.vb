@@ -488,6 +488,21 @@ Partial Public Module DrawingHelpers
 
   End Function
 
+  ''' <summary>
+  ''' Draws the part SourceRectangle of a texture unscaled and untinted with its corner at X, Y.
+  ''' </summary>
+  Public Function DrawSprite(ByVal Texture As String, ByVal SourceRectangle As RectangleF, Optional ByVal X As Single = 0, Optional ByVal Y As Single = 0) As Boolean
+    Dim objSprite As Sprite2D
+    objSprite.Texture = Texture
+    objSprite.Rectangle = Rectangle.Round(SourceRectangle)
+    objSprite.X = X
+    objSprite.Y = Y
+    objSprite.ScaleX = 1
+    objSprite.ScaleY = 1
+    objSprite.Color = Color.White
+    Return DrawSprite(objSprite)
+  End Function
+
   Public Function DrawSprite(ByVal Sprite As Sprite2D) As Boolean
     ' These Static locals live across calls. X and Y are overwritten before every Draw and Z is
     ' never assigned, so it stays 0.

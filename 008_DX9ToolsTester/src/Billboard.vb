@@ -156,7 +156,7 @@ Public Class Billboard
 	Private Sub LoadMeshHandler( _
 		ByVal MeshName As String, _
 		ByVal TextureFilename As String, _
-		ByRef Texture As Microsoft.DirectX.Direct3D.Texture, _
+		ByRef Texture As Microsoft.DirectX.Direct3D.BaseTexture, _
 		ByRef TextureName As String _
 	)
 		' Only the file name is kept; it serves as both the resource name and the texture key.

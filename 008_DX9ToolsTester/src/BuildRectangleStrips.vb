@@ -35,7 +35,7 @@ Partial Public Class BuildRectangleStrips
             If Showing <> ShowWhat.LinePoints Then
                 ' The wireframe fill mode set below stays on the device into the next frame, so
                 ' the fill mode is set again before the solid pass.
-                DXTools.Graphics.SetFillMode()
+                DXTools.Graphics.SetFillMode(FillMode.Solid)
                 DXTools.DrawingHelpers.DrawVertexBuffer("VB", "CBX")
             End If
             DXTools.Graphics.SetFillMode(FillMode.WireFrame)
@@ -61,6 +61,54 @@ Partial Public Class BuildRectangleStrips
         RemoveHandler Me.mobjForm.MouseMove, AddressOf Form_MouseMove
         RemoveHandler Me.mobjForm.KeyDown, AddressOf Form_KeyDown
         MyBase.DoCleanUp()
+    End Sub
+
+    Protected Overrides Sub DoInit(Optional ByVal Windowed As Boolean = True, Optional ByVal Software As Boolean = False, Optional ByVal Depth As Direct3D.DepthFormat = DepthFormat.D16)
+        MyBase.DoInit(Windowed, Software, Depth)
+        mobjForm.Text = GetName() & " Example"
+
+        AddHandler mobjForm.MouseMove, AddressOf Form_MouseMove
+        AddHandler mobjForm.KeyDown, AddressOf Form_KeyDown
+
+        DXTools.Textures.AddTexture("CBX", LoadResourceImage("CBX.png", "DX9Tools_Tester."))
+        DXTools.Lights.EnableLighting(False)
+        DXTools.Graphics.SetCullMode(Cull.None)
+
+        ' Starts as a 300 x 200 rectangle at (150, 150) in client pixels.
+        Rect = New Drawing.RectangleF(150, 150, 300, 200)
+        SetupGeo()
+    End Sub
+
+    ''' <summary>
+    ''' Rebuilds "VB" from Rect: TheCount strips across or down it as a triangle strip, or
+    ''' TheCount points from its top-left to its bottom-right corner as a point list.
+    ''' </summary>
+    Private Sub SetupGeo()
+        Dim Pts() As Vector3
+        Dim tVerts() As Vector2 = Nothing
+        Dim pType As PrimitiveType = PrimitiveType.TriangleStrip
+
+        Select Case Showing
+            Case ShowWhat.Horiz
+                Pts = DXTools.GeoHelpers.BuildHorizRectangleStrip(Rect, TheCount, tVerts)
+            Case ShowWhat.Vert
+                Pts = DXTools.GeoHelpers.BuildVertRectangleStrip(Rect, TheCount, tVerts)
+            Case Else
+                Pts = DXTools.GeoHelpers.BuildLinePoints(New Vector3(Rect.Left, Rect.Top, 0), New Vector3(Rect.Right, Rect.Bottom, 0), TheCount)
+                pType = PrimitiveType.PointList
+        End Select
+
+        Dim Verts(Pts.Length - 1) As CustomVertex.PositionColoredTextured
+        For I As Integer = 0 To Pts.Length - 1
+            Verts(I) = New CustomVertex.PositionColoredTextured(Pts(I), Drawing.Color.White.ToArgb, 0, 0)
+            If tVerts IsNot Nothing Then
+                Verts(I).Tu = tVerts(I).X
+                Verts(I).Tv = tVerts(I).Y
+            End If
+        Next
+
+        DXTools.VertexBuffers.RemoveVertexBuffer("VB", True)
+        DXTools.VertexBuffers.CreateVertexBuffer("VB", GetType(CustomVertex.PositionColoredTextured), Verts, Usage.None, Pool.Managed, pType)
     End Sub
 
     Private Sub Form_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)

@@ -207,8 +207,77 @@ Public Class BumpLens
         If mobjForm IsNot Nothing Then
             RemoveHandler Me.mobjForm.Click, AddressOf Form_Click
             RemoveHandler Me.mobjForm.KeyDown, AddressOf Form_KeyDown
+            RemoveHandler Me.mobjForm.MouseMove, AddressOf Form_MouseMove
         End If
         MyBase.DoCleanUp()
+    End Sub
+
+    ''' <summary>
+    ''' Loads "Back", builds the "Bump" lens map and the two quads in client pixels: the background
+    ''' over the whole client area and a 256 pixel lens centred on its origin.
+    ''' </summary>
+    Protected Overrides Sub DoInit(Optional ByVal Windowed As Boolean = True, Optional ByVal Software As Boolean = False, Optional ByVal Depth As Direct3D.DepthFormat = DepthFormat.D16)
+        MyBase.DoInit(Windowed, Software, Depth)
+        mobjForm.Text = GetName() & " Example"
+        AddHandler mobjForm.Click, AddressOf Form_Click
+        AddHandler mobjForm.KeyDown, AddressOf Form_KeyDown
+        AddHandler mobjForm.MouseMove, AddressOf Form_MouseMove
+
+        DXTools.Lights.EnableLighting(False)
+        DXTools.Graphics.SetCullMode(Cull.None)
+        DXTools.Textures.AddTexture("Back", LoadResourceImage("Back.png", "DX9Tools_Tester."))
+        DXTools.Textures.AddTexture("Bump", CreateBumpMap(256))
+
+        Dim W As Single = mobjForm.ClientSize.Width
+        Dim H As Single = mobjForm.ClientSize.Height
+        Dim Corners() As Drawing.PointF = {New Drawing.PointF(0, 0), New Drawing.PointF(1, 0), New Drawing.PointF(0, 1), New Drawing.PointF(1, 1)}
+        For I As Integer = 0 To 3
+            vBackground(I).p = New Vector3(Corners(I).X * W, Corners(I).Y * H, 0)
+            vBackground(I).color = Drawing.Color.White.ToArgb
+            vBackground(I).tu = Corners(I).X
+            vBackground(I).tv = Corners(I).Y
+
+            vLens(I).p = New Vector3((Corners(I).X - 0.5F) * 256, (Corners(I).Y - 0.5F) * 256, 0)
+            vLens(I).tu1 = Corners(I).X
+            vLens(I).tv1 = Corners(I).Y
+            vLens(I).tu2 = Corners(I).X
+            vLens(I).tv2 = Corners(I).Y
+        Next
+        MousePos = New Drawing.Point(CInt(W / 2), CInt(H / 2))
+    End Sub
+
+    ''' <summary>
+    ''' A V8U8 map that bends lookups toward the centre inside a circle touching its edges: the
+    ''' offset grows with the distance from the centre and fades out at the rim.
+    ''' </summary>
+    Private Function CreateBumpMap(ByVal Size As Integer) As Texture
+        Dim Tex As New Texture(DXTools.Graphics.GetCurrentD3DDevice(), Size, Size, 1, Usage.None, Format.V8U8, Pool.Managed)
+        Dim Data() As Short = CType(Tex.LockRectangle(GetType(Short), 0, LockFlags.None, Size * Size), Short())
+        Dim fx, fy, r2 As Single
+        Dim du, dv As Integer
+
+        For Y As Integer = 0 To Size - 1
+            For X As Integer = 0 To Size - 1
+                fx = 2.0F * X / (Size - 1) - 1
+                fy = 2.0F * Y / (Size - 1) - 1
+                r2 = fx * fx + fy * fy
+                du = 0 : dv = 0
+                If r2 < 1 Then
+                    du = CInt(-fx * 127 * (1 - r2))
+                    dv = CInt(-fy * 127 * (1 - r2))
+                End If
+                ' U is the low byte and V the high byte, each a signed byte.
+                Dim n As Integer = ((dv And &HFF) << 8) Or (du And &HFF)
+                If n > Short.MaxValue Then n -= 65536
+                Data(Y * Size + X) = CShort(n)
+            Next
+        Next
+        Tex.UnlockRectangle(0)
+        Return Tex
+    End Function
+
+    Private Sub Form_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        MousePos = e.Location
     End Sub
     Private Sub Form_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         mobjForm.Close()

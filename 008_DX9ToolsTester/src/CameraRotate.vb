@@ -51,7 +51,7 @@ Partial Public Class CameraRotate
             If Rot.Y > 89 Then Rot.Y = 89
 
             If State.GetMouseButtons()(0) <> 0 And (State.X <> 0 Or State.Y <> 0) Then
-                DXTools.Cameras.RotateCamera(Geometry.DegreeToRadian(Rot.X), Geometry.DegreeToRadian(Rot.Y))
+                DXTools.Cameras.RotateCamera(Geometry.DegreeToRadian(Rot.X), Geometry.DegreeToRadian(Rot.Y), 0)
             ElseIf mobjMouse.CurrentMouseState.GetMouseButtons()(1) <> 0 Then
             End If
 
@@ -107,20 +107,34 @@ Partial Public Class CameraRotate
         SetupGeo()
     End Sub
 
+    ''' <summary>
+    ''' Builds "Plane": a 1000 x 1000 square in the XY plane, centred on the origin, as a triangle
+    ''' list of 10 x 10 cells. Its texture repeats once per 100 units.
+    ''' </summary>
+    Private Sub SetupGeo()
+        Dim Pts() As Vector3 = DXTools.GeoHelpers.CreatePlane(New Drawing.RectangleF(-500, -500, 1000, 1000), 10, 10)
+        Dim Verts(Pts.Length - 1) As CustomVertex.PositionTextured
+
+        For I As Integer = 0 To Pts.Length - 1
+            Verts(I) = New CustomVertex.PositionTextured(Pts(I), (Pts(I).X + 500) / 100, (Pts(I).Y + 500) / 100)
+        Next
+        DXTools.VertexBuffers.CreateVertexBuffer("Plane", GetType(CustomVertex.PositionTextured), Verts, Usage.None, Pool.Managed, PrimitiveType.TriangleList)
+    End Sub
+
     Private Sub Form_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
         Select Case e.KeyCode
             Case Keys.Escape
                 mobjForm.Close()
             Case Keys.W
-                DXTools.Cameras.MoveCameraForward()
+                DXTools.Cameras.MoveCameraForward(8)
             Case Keys.S
-                DXTools.Cameras.MoveCameraBackward()
+                DXTools.Cameras.MoveCameraBackward(8)
             Case Keys.A
-                DXTools.Cameras.PanCameraHorizontally()
+                DXTools.Cameras.PanCameraHorizontally(8)
             Case Keys.D
                 DXTools.Cameras.PanCameraHorizontally(-8)
             Case Keys.Z
-                DXTools.Cameras.PanCameraVertically()
+                DXTools.Cameras.PanCameraVertically(4)
             Case Keys.X
                 DXTools.Cameras.PanCameraVertically(-4)
         End Select

@@ -52,6 +52,44 @@ Public Class Carousel
     End Sub
     Private msng As Single
     ''' <summary>
+    ''' The items are the names of the textures loaded here, each drawn on the "VB" quad of
+    ''' mobjItemSize. The camera looks at the ring from the front; the selection rectangle marks
+    ''' the front place and the two arrow rectangles sit left and right of it.
+    ''' </summary>
+    Protected Overrides Sub DoInit(Optional ByVal Windowed As Boolean = True, Optional ByVal Software As Boolean = False, Optional ByVal Depth As DepthFormat = DepthFormat.D16)
+        MyBase.DoInit(Windowed, Software, Depth)
+        mobjForm.Text = GetName() & " Example"
+        AddHandler mobjForm.Click, AddressOf Form_Click
+        AddHandler mobjForm.KeyDown, AddressOf Form_KeyDown
+
+        mobjItems = New List(Of String)
+        For Each strName As String In New String() {"CBX", "Back", "Dirt", "Bluespotlite", "CALNOTIX", "Turkey"}
+            DXTools.Textures.AddTexture(strName, LoadResourceImage(strName & ".png", "DX9Tools_Tester."))
+            mobjItems.Add(strName)
+        Next
+        mintCurrentItem = 0
+
+        ' A square item centred on its own origin, textured over its whole face.
+        mobjItemSize = New SizeF(30, 30)
+        Dim W As Single = mobjItemSize.Width / 2, H As Single = mobjItemSize.Height / 2
+        Dim Verts() As CustomVertex.PositionTextured = {New CustomVertex.PositionTextured(-W, H, 0, 0, 0), _
+            New CustomVertex.PositionTextured(W, H, 0, 1, 0), New CustomVertex.PositionTextured(W, -H, 0, 1, 1), _
+            New CustomVertex.PositionTextured(-W, -H, 0, 0, 1)}
+        DXTools.VertexBuffers.CreateVertexBuffer("VB", GetType(CustomVertex.PositionTextured), Verts, Usage.None, Pool.Managed, PrimitiveType.TriangleFan)
+
+        mobjPosition = New Vector3(0, 20, -130)
+        DXTools.Cameras.AddCamera("Cam", mobjPosition.X, mobjPosition.Y, mobjPosition.Z, 0, 0, 0, 0, 1, 0, CSng(Math.PI / 4), 1, 10000, True)
+        DXTools.Lights.EnableLighting(False)
+        DXTools.Graphics.SetCullMode(Cull.None)
+
+        Dim C As New PointF(mobjForm.ClientSize.Width / 2.0F, mobjForm.ClientSize.Height * 0.6F)
+        mobjSelectionRect = New RectangleF(C.X - 60, C.Y - 60, 120, 120)
+        mobjRotateLeftRect = New RectangleF(C.X - 200, C.Y - 20, 40, 40)
+        mobjRotateRightRect = New RectangleF(C.X + 160, C.Y - 20, 40, 40)
+
+        SetMessage("Use the Left/Right arrow keys to turn the carousel")
+    End Sub
+    ''' <summary>
     ''' Each item gets 360 / Count degrees of the ring. For example, 6 items are spaced 60
     ''' degrees apart.
     ''' </summary>
@@ -92,7 +130,7 @@ Public Class Carousel
                 DXTools.GraphicsHelpers.SetWorldMatrix(objItem)
 
                 'Now draw the item
-                DXTools.DrawingHelpers.DrawVertexBuffer("VB", mobjItems.Item(intItemID), ColorOperation.None)
+                DXTools.DrawingHelpers.DrawVertexBuffer("VB", mobjItems.Item(intItemID), 0)
             Next intItemID
 
             ' The rectangle outlines go between BeginLineDrawing and EndLineDrawing, after the

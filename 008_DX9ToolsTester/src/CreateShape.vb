@@ -122,6 +122,31 @@ Public Class CreateShape
         SetupGeo()
     End Sub
 
+    ''' <summary>
+    ''' Rebuilds "Mesh" as a triangle list of the current shape: a 50 x 50 plane, a 40 unit box,
+    ''' or a donut of radii 15 and 30, all centred on the origin.
+    ''' </summary>
+    Private Sub SetupGeo()
+        Dim Pts() As Vector3
+
+        Select Case mintShape
+            Case MeshShape.Plane
+                Pts = DXTools.GeoHelpers.CreatePlane(New RectangleF(-25, -25, 50, 50), mintRows, mintColumns)
+            Case MeshShape.Box
+                Pts = DXTools.GeoHelpers.CreateBox(New Vector3(0, 0, 0), New Vector3(40, 40, 40), mintRows, mintColumns, mintStacks)
+            Case Else
+                Pts = DXTools.GeoHelpers.CreateDonut(New RectangleF(-30, -30, 60, 60), 15, 30, mintRows, mintColumns, mintStacks)
+        End Select
+
+        Dim Verts(Pts.Length - 1) As CustomVertex.PositionColored
+        For I As Integer = 0 To Pts.Length - 1
+            Verts(I) = New CustomVertex.PositionColored(Pts(I), Color.Yellow.ToArgb)
+        Next
+
+        DXTools.VertexBuffers.RemoveVertexBuffer("Mesh", True)
+        DXTools.VertexBuffers.CreateVertexBuffer("Mesh", GetType(CustomVertex.PositionColored), Verts, Usage.None, Pool.Managed, PrimitiveType.TriangleList)
+    End Sub
+
     Private Sub Form_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
         Select Case e.KeyCode
             Case Keys.Space

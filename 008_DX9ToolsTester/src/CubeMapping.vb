@@ -401,6 +401,21 @@ Partial Public Class CubeMapping
 
         End Select
     End Sub
+    ''' <summary>
+    ''' Dragging with a mouse button held turns the main camera "Cam" by the mouse's movement, one
+    ''' degree a pixel; the pitch stays within 89 degrees either way. The cube face cameras keep
+    ''' their fixed aims.
+    ''' </summary>
+    Private Sub Form_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        If e.Button <> System.Windows.Forms.MouseButtons.None Then
+            Rotation.X += e.X - mobjLastMP.X
+            Rotation.Y += e.Y - mobjLastMP.Y
+            If Rotation.Y < -89 Then Rotation.Y = -89
+            If Rotation.Y > 89 Then Rotation.Y = 89
+            DXTools.Cameras.RotateCamera("Cam", Geometry.DegreeToRadian(Rotation.X), Geometry.DegreeToRadian(Rotation.Y), 0, True, 1)
+        End If
+        mobjLastMP = New Vector2(e.X, e.Y)
+    End Sub
 #Region " IExample Implementation "
     Public Function GetDescription() As String Implements DXTTesterExt.IExample.GetDescription
         Return "Still a work in progress..."

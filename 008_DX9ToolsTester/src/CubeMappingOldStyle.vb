@@ -1,4 +1,4 @@
-Imports DXTTesterExt.IExample
+Imports DXTTesterExt
 Imports System.Drawing
 Imports System.Resources
 Imports Microsoft.DirectX
@@ -84,7 +84,7 @@ Partial Public Class CubeMappingOldStyle
         objTSM = objDevice.TextureState(0)
         ' The texture coordinate index goes back to 0 because the box pass replaces it with
         ' camera-space position generation.
-        objTSM.ColorArgument1 = TextureArgument.Texture
+        objTSM.ColorArgument1 = TextureArgument.TextureColor
         objTSM.ColorOperation = TextureOperation.Modulate
         objTSM.TextureCoordinateIndex = 0
         objTSM.TextureTransform = TextureTransform.Disable
@@ -145,7 +145,7 @@ Partial Public Class CubeMappingOldStyle
 
                     objTSM = objDevice.TextureState(0)
                     objTSM.ColorOperation = TextureOperation.Modulate
-                    objTSM.ColorArgument1 = TextureArgument.Texture
+                    objTSM.ColorArgument1 = TextureArgument.TextureColor
                     ' Texture coordinates come from each vertex's camera-space position, not
                     ' from the mesh. This makes the cube map lookup depend on where the box
                     ' sits relative to the camera.
@@ -499,5 +499,21 @@ Partial Public Class CubeMappingOldStyle
     Public Function GetName() As String Implements DXTTesterExt.IExample.GetName
         Return "Cube Mapping old style"
     End Function
+
+    ''' <summary>
+    ''' Dragging with a mouse button held turns the main camera "Cam" by the mouse's movement, one
+    ''' degree a pixel; the pitch stays within 89 degrees either way. The cube face cameras keep
+    ''' their fixed aims.
+    ''' </summary>
+    Private Sub Form_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        If e.Button <> System.Windows.Forms.MouseButtons.None Then
+            Rotation.X += e.X - mobjLastMP.X
+            Rotation.Y += e.Y - mobjLastMP.Y
+            If Rotation.Y < -89 Then Rotation.Y = -89
+            If Rotation.Y > 89 Then Rotation.Y = 89
+            DXTools.Cameras.RotateCamera("Cam", Geometry.DegreeToRadian(Rotation.X), Geometry.DegreeToRadian(Rotation.Y), 0, True, 1)
+        End If
+        mobjLastMP = New Vector2(e.X, e.Y)
+    End Sub
 
 End Class

@@ -59,7 +59,7 @@ Public Class MultiD3DFullscreen
                 If Not mblnRunning OrElse Graphics.GraphicsDeviceIsLost() Then Exit Do
 
                 intBackColor += intStep
-                Viewports.SetViewportBackgroundColor(Color.FromArgb(255, intBackColor, intBackColor, intBackColor))
+                DXTools.Viewports.SetViewportBackgroundColor(Color.FromArgb(255, intBackColor, intBackColor, intBackColor))
 
                 Dim objD3DDev As D3D.Device = Graphics.GetCurrentD3DDevice
 
@@ -71,9 +71,11 @@ Public Class MultiD3DFullscreen
                     objD3DDev.SetRenderTarget(0, srf)
                 End If
 
-                Graphics.BeginScene(bolClearBackBuffer:=True)
+                Graphics.BeginScene(DoClear:=True)
 
-                DrawingHelpers.DrawText(strFontName:="Default", strText:="Click or press any key to exit...", sngLeft:=50, sngTop:=50)
+                ' The font was made for device "Main0" as "DefaultMain0"; the swap chain pass draws
+                ' with the same device.
+                DrawingHelpers.DrawText(Name:="DefaultMain0", Text:="Click or press any key to exit...", X:=50, Y:=50)
 
                 ' The second window's image reaches the screen only through the swap chain's
                 ' own Present.
@@ -184,7 +186,7 @@ Public Class MultiD3DFullscreen
 
                 End With
 
-                Fonts.CreateFont(strDevName, "Default" & strDevName, New System.Drawing.Font(family:=FontFamily.GenericSansSerif, emSize:=12), bolBold:=True)
+                Fonts.CreateFont(strDevName, "Default" & strDevName, New System.Drawing.Font(family:=FontFamily.GenericSansSerif, emSize:=12), MakeCurrent:=True)
 
             End If
 
@@ -193,7 +195,7 @@ Public Class MultiD3DFullscreen
 
         Next
 
-        Viewports.SetViewportBackgroundColor(Color.DarkGray)
+        DXTools.Viewports.SetViewportBackgroundColor(Color.DarkGray)
 
         mblnInit = True
 
@@ -231,7 +233,7 @@ Public Class MultiEffect
 
     Public Sub Run() Implements DXTTesterExt.IExample.Run
 
-        If Not General.CheckForShaderSupport(D3D.DeviceType.Hardware, 1) Then
+        If Not DXTools.General.CheckForShaderSupport(D3D.DeviceType.Hardware, 1) Then
             MsgBox("This demo requires hardware support for 1.1 or later shaders.")
             Return
         End If 'Check if computer supports enough shaders.
@@ -334,7 +336,7 @@ Public Class MultiEffect
 
         Dim objD3DDev As D3D.Device = Graphics.GetCurrentD3DDevice()
 
-        Viewports.SetViewportBackgroundColor(Color.AliceBlue)
+        DXTools.Viewports.SetViewportBackgroundColor(Color.AliceBlue)
 
         Dim objMesh As New Mesh
         objMesh.Mesh = D3D.Mesh.FromStream(LoadResource("Gear.X", "DX9Tools_Tester."), D3D.MeshFlags.Managed, objD3DDev)

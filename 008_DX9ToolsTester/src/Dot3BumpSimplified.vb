@@ -201,6 +201,27 @@ Partial Public Class Dot3BumpSimplified
 
     End Sub
 
+    ''' <summary>
+    ''' Builds "Plane": a quad the size of the bump map in the middle of the client area, in client
+    ''' pixels, as a two-triangle strip. Both coordinate sets span the whole of each texture.
+    ''' </summary>
+    Private Sub InitialiseGeometry()
+        Dim Desc As SurfaceDescription = DXTools.Textures.ReturnTexture("BumpMap").GetSurfaceLevel(0).Description
+        Dim CX As Single = mobjForm.ClientSize.Width / 2.0F
+        Dim CY As Single = mobjForm.ClientSize.Height / 2.0F
+        Dim HalfW As Single = Desc.Width / 2.0F
+        Dim HalfH As Single = Desc.Height / 2.0F
+        Dim White As Integer = Drawing.Color.White.ToArgb
+
+        ' Top left, top right, bottom left, bottom right.
+        Dim Verts() As CustomVertex = {New CustomVertex(CX - HalfW, CY - HalfH, 0, White, 0, 0, 0, 0), _
+            New CustomVertex(CX + HalfW, CY - HalfH, 0, White, 1, 0, 1, 0), _
+            New CustomVertex(CX - HalfW, CY + HalfH, 0, White, 0, 1, 0, 1), _
+            New CustomVertex(CX + HalfW, CY + HalfH, 0, White, 1, 1, 1, 1)}
+
+        DXTools.VertexBuffers.CreateVertexBuffer("Plane", GetType(CustomVertex), Verts, Usage.None, Pool.Managed, PrimitiveType.TriangleStrip)
+    End Sub
+
     Private Function VectorToRGBA(ByVal Vec As Vector3, ByVal fHeight As Single) As Integer
         Dim r, g, b, a As Integer
 

@@ -37,6 +37,28 @@ Public Class DotNETSurfaceDrawing : Inherits DXTTesterExt.BaseExample : Implemen
         MyBase.DoCleanUp()
     End Sub
 
+    ''' <summary>
+    ''' Creates the 256 x 256 "Tex" texture that DrawToSurf paints on, and "VB", a unit quad from
+    ''' (0, 0) to (1, 1) that Run scales to the texture's size in client pixels.
+    ''' </summary>
+    Protected Overrides Sub DoInit(Optional ByVal Windowed As Boolean = True, Optional ByVal Software As Boolean = False, Optional ByVal Depth As Direct3D.DepthFormat = Direct3D.DepthFormat.D16)
+        MyBase.DoInit(Windowed, Software, Depth)
+        mobjForm.Text = GetName() & " Example"
+        AddHandler mobjForm.Click, AddressOf Form_Click
+        AddHandler mobjForm.KeyDown, AddressOf Form_KeyDown
+
+        DXTools.Lights.EnableLighting(False)
+        DXTools.Graphics.SetCullMode(Direct3D.Cull.None)
+
+        ' X8R8G8B8 in the managed pool is a format a GDI+ Graphics can draw on.
+        DXTools.Textures.AddTexture("Tex", New Direct3D.Texture(DXTools.Graphics.GetCurrentD3DDevice(), 256, 256, 1, Direct3D.Usage.None, Direct3D.Format.X8R8G8B8, Direct3D.Pool.Managed))
+
+        Dim Verts() As Direct3D.CustomVertex.PositionTextured = {New Direct3D.CustomVertex.PositionTextured(0, 0, 0, 0, 0), _
+            New Direct3D.CustomVertex.PositionTextured(1, 0, 0, 1, 0), New Direct3D.CustomVertex.PositionTextured(1, 1, 0, 1, 1), _
+            New Direct3D.CustomVertex.PositionTextured(0, 1, 0, 0, 1)}
+        DXTools.VertexBuffers.CreateVertexBuffer("VB", GetType(Direct3D.CustomVertex.PositionTextured), Verts, Direct3D.Usage.None, Direct3D.Pool.Managed, Direct3D.PrimitiveType.TriangleFan)
+    End Sub
+
     Private Sub DrawToSurf(ByVal Surf As Microsoft.DirectX.Direct3D.Surface)
         Dim SSize As Size = New Size(Surf.Description.Width, Surf.Description.Height)
         ' The graphics must be released, as done below, before the surface is used in the scene.

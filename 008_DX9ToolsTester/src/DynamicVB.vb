@@ -96,6 +96,50 @@ Public Class DynamicVB : Inherits DXTTesterExt.BaseExample : Implements DXTTeste
         VBGS = Nothing
     End Sub
 
+    ''' <summary>
+    ''' Builds the wave: a 320 x 320 grid of 32 x 32 cells in the XY plane as a triangle list in the
+    ''' dynamic "VB", each vertex with a height from its place on two crossing sine waves. The
+    ''' animation swings ZHeight from 0 to 2 pi every 4 seconds, and the timer writes the heights,
+    ''' scaled by Cos(ZHeight), into the buffer 30 times a second.
+    ''' </summary>
+    Protected Overrides Sub DoInit(Optional ByVal Windowed As Boolean = True, Optional ByVal Software As Boolean = False, Optional ByVal Depth As DepthFormat = DepthFormat.D16)
+        MyBase.DoInit(Windowed, Software, Depth)
+        mobjForm.Text = GetName() & " Example"
+        AddHandler mobjForm.KeyDown, AddressOf Form_KeyDown
+
+        DXTools.Mouse.InitMouse("MS", True)
+        DXTools.Mouse.SetMouseCooperativeLevel(mobjForm, DirectInput.CooperativeLevelFlags.Background Or DirectInput.CooperativeLevelFlags.NonExclusive)
+        DXTools.Mouse.AcquireMouse()
+
+        DXTools.Textures.AddTexture("Tex", LoadResourceImage("Dirt.png", "DX9Tools_Tester."))
+        DXTools.Cameras.AddCamera("Cam", 0, 200, -300, 0, 0, 0, 0, 1, 0, CSng(Math.PI / 4), 1, 10000, True)
+        DXTools.Lights.EnableLighting(False)
+        DXTools.Graphics.SetCullMode(Cull.None)
+
+        Dim Pts() As Vector3 = DXTools.GeoHelpers.CreatePlane(New RectangleF(-160, -160, 320, 320), 32, 32)
+        ReDim mobjVerts(Pts.Length - 1)
+        ReDim msngHeight(Pts.Length - 1)
+        For Cnt = 0 To Pts.Length - 1
+            mobjVerts(Cnt) = New CustomVertex.PositionColoredTextured(Pts(Cnt), Color.White.ToArgb, (Pts(Cnt).X + 160) / 320, (Pts(Cnt).Y + 160) / 320)
+            msngHeight(Cnt) = CSng(Math.Sin(Pts(Cnt).X / 25) + Math.Cos(Pts(Cnt).Y / 25))
+        Next
+        DXTools.VertexBuffers.CreateVertexBuffer("VB", GetType(CustomVertex.PositionColoredTextured), mobjVerts, Usage.Dynamic Or Usage.WriteOnly, Pool.Default, PrimitiveType.TriangleList)
+
+        mobjTimer = New lanlaFen.TimedEvents(Of String)
+        Dim Second As Long = mobjTimer.Timer.GetTimeInfo(lanlaFen.TimeInformation.Frequency)
+        mobjTimer.AddInterval(Second / 30.0F, "UpdateVB", False, AddressOf UpdateVB)
+
+        mobjAni = New xILikeToMoveItMoveIt.Animation(Of Long, String)
+        mobjBindList = New xILikeToMoveItMoveIt.BindList(Of Long)
+        Dim Track As New xILikeToMoveItMoveIt.Track(Of Long)
+        Track.PlayStyle = xILikeToMoveItMoveIt.TrackPlayStyle.CycleLerp
+        Track.Add(New Long() {0, Second * 4}, New Single() {0, CSng(2 * Math.PI)})
+        mobjAni.Add("ZHeight", Track)
+        mobjBindList.Add(Me, "ZHeight", Track, AddressOf xILikeToMoveItMoveIt.AnimationHelpers.GetTrackValue)
+
+        mobjFPS = New lanlaFen.FPSCounter(TimeSpan.FromSeconds(1).Ticks)
+    End Sub
+
     Protected Overrides Sub DoCleanUp()
         mobjFPS = Nothing
         DXTools.Mouse.ShutDownMouse()

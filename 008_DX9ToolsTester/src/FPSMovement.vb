@@ -1,4 +1,3 @@
-Imports DXTTesterExt.IExample
 Imports System.Drawing
 Imports System.Windows.Forms
 Imports Microsoft.DirectX.DirectInput
@@ -211,6 +210,37 @@ Partial Public Class FPSMovement
 
         '' Set up the FPS counter.
         mobjFPS = New FPSCounter(mintUpdateInterval)
+    End Sub
+
+    ''' <summary>
+    ''' Walking speed 8 units a step; mouse movement is divided by 4 before it turns the view;
+    ''' gravity pulls 1 unit a step; a step runs every 100000 ticks (10 ms).
+    ''' </summary>
+    Public Sub New()
+        Speed = 8
+        mSpeed = 4
+        mobjGravity = New Vector3(0, -1, 0)
+        mintUpdateInterval = 100000
+    End Sub
+
+    ''' <summary>
+    ''' Starts the player on the ground at the origin, facing +Z, and builds "Plane": a 2000 x 2000
+    ''' square in the XY plane as a triangle list of 20 x 20 cells, its texture repeating every
+    ''' 100 units.
+    ''' </summary>
+    Private Sub SetupGeo()
+        Pos = New Vector3(0, 0, 0)
+        mobjVelocity = New Vector3(0, 0, 0)
+        Direction = 90
+        Pitch = 0
+
+        Dim Pts() As Vector3 = DXTools.GeoHelpers.CreatePlane(New RectangleF(-1000, -1000, 2000, 2000), 20, 20)
+        Dim Verts(Pts.Length - 1) As CustomVertex.PositionTextured
+
+        For I As Integer = 0 To Pts.Length - 1
+            Verts(I) = New CustomVertex.PositionTextured(Pts(I), (Pts(I).X + 1000) / 100, (Pts(I).Y + 1000) / 100)
+        Next
+        DXTools.VertexBuffers.CreateVertexBuffer("Plane", GetType(CustomVertex.PositionTextured), Verts, Direct3D.Usage.None, Direct3D.Pool.Managed, Direct3D.PrimitiveType.TriangleList)
     End Sub
 
     ''' <summary>

@@ -45,7 +45,7 @@ Partial Public Class FartSniffer
 
             DXTools.Graphics.EndScene(True)
 
-            mobjFPS.Update(mobjTimer.Timer.GetTimeInfo(TimeInformation.ElapsedTicks))
+            mobjFPS.Update(mobjTimer.Timer.GetTimeInfo(TimeInformation.CapturedTime))
             mobjTimer.Update()
 
             KeepInBounds()
@@ -97,7 +97,7 @@ Partial Public Class FartSniffer
                 CurMatrix.Multiply(Matrix.Translation(X, Y, 0))
                 DXTools.GraphicsHelpers.SetWorldMatrix(CurMatrix)
 
-                D3DDevice.DrawUserPrimitives(PrimitiveType.LineStrip, ScentVerts.Length, ScentVerts)
+                D3DDevice.DrawUserPrimitives(PrimitiveType.LineStrip, ScentVerts.Length - 1, ScentVerts)
             Next
         Next
     End Sub
@@ -111,7 +111,7 @@ Partial Public Class FartSniffer
             CurMatrix.Multiply(Matrix.Translation(CurScent.Position))
             DXTools.GraphicsHelpers.SetWorldMatrix(CurMatrix)
 
-            D3DDevice.DrawUserPrimitives(PrimitiveType.LineStrip, ScentVerts.Length, ScentVerts)
+            D3DDevice.DrawUserPrimitives(PrimitiveType.LineStrip, ScentVerts.Length - 1, ScentVerts)
         Next
     End Sub
     Public Sub DrawActor(ByVal A As Actor)
@@ -128,7 +128,7 @@ Partial Public Class FartSniffer
         CurMatrix.Multiply(Matrix.Translation(A.Position))
         DXTools.GraphicsHelpers.SetWorldMatrix(CurMatrix)
 
-        D3DDevice.DrawUserPrimitives(PrimitiveType.LineStrip, ActorVerts.Length, ActorVerts)
+        D3DDevice.DrawUserPrimitives(PrimitiveType.LineStrip, ActorVerts.Length - 1, ActorVerts)
     End Sub
 
     Protected Overrides Sub DoCleanUp()
@@ -150,6 +150,59 @@ Partial Public Class FartSniffer
         End If
 
         MyBase.DoCleanUp()
+    End Sub
+
+    ''' <summary>
+    ''' Puts the player in the middle and the flies at random places with random headings, each
+    ''' with two receptors 25 units out, half a radian either side of its heading. The timer moves
+    ''' the flies 30 times a second and leaves a scent where the player is 4 times a second. The
+    ''' actor is an arrow and a scent or receptor a circle, both of unit size, as line strips.
+    ''' </summary>
+    Protected Overrides Sub DoInit(Optional ByVal Windowed As Boolean = True, Optional ByVal Software As Boolean = False, Optional ByVal Depth As DepthFormat = DepthFormat.D16)
+        MyBase.DoInit(Windowed, Software, Depth)
+        mobjForm.Text = GetName() & " Example"
+        AddHandler mobjForm.Click, AddressOf Form_Click
+        AddHandler mobjForm.MouseMove, AddressOf Form_MouseMove
+        AddHandler mobjForm.KeyDown, AddressOf Form_KeyDown
+
+        DXTools.Lights.EnableLighting(False)
+        DXTools.Graphics.SetCullMode(Cull.None)
+
+        Randomize()
+        mobjPlayer = New Player
+        mobjPlayer.Position = New Vector3(mobjForm.ClientSize.Width \ 2, mobjForm.ClientSize.Height \ 2, 0)
+        mobjScents = New List(Of Scent)
+        mobjFlies = New List(Of Fly)
+        For I As Integer = 1 To NumberOfFlies
+            Dim R As New List(Of Receptor)
+            R.Add(New Receptor(25, 0.5F, 2))
+            R.Add(New Receptor(25, -0.5F, 2))
+            Dim NewFly As New Fly(New Vector3(Rnd() * mobjForm.ClientSize.Width, Rnd() * mobjForm.ClientSize.Height, 0), R)
+            NewFly.Direction = CSng(Rnd() * 2 * Math.PI)
+            mobjFlies.Add(NewFly)
+        Next
+
+        ' An arrow pointing along -Y, which DrawActor's quarter turn brings round to the actor's
+        ' heading.
+        Dim Yellow As Integer = Color.Yellow.ToArgb
+        ActorVerts(0) = New CustomVertex.PositionColored(0, -1, 0, Yellow)
+        ActorVerts(1) = New CustomVertex.PositionColored(0.6F, 0.6F, 0, Yellow)
+        ActorVerts(2) = New CustomVertex.PositionColored(0.2F, 0.3F, 0, Yellow)
+        ActorVerts(3) = New CustomVertex.PositionColored(0.2F, 1, 0, Yellow)
+        ActorVerts(4) = New CustomVertex.PositionColored(-0.2F, 1, 0, Yellow)
+        ActorVerts(5) = New CustomVertex.PositionColored(-0.2F, 0.3F, 0, Yellow)
+        ActorVerts(6) = New CustomVertex.PositionColored(-0.6F, 0.6F, 0, Yellow)
+        ActorVerts(7) = New CustomVertex.PositionColored(0, -1, 0, Yellow)
+        ReDim ScentVerts(16)
+        For I As Integer = 0 To ScentVerts.Length - 1
+            ScentVerts(I) = New CustomVertex.PositionColored(CSng(Math.Cos(I * Math.PI / 8)), CSng(Math.Sin(I * Math.PI / 8)), 0, Color.LimeGreen.ToArgb)
+        Next
+
+        mobjTimer = New TimedEvents(Of String)
+        Dim Second As Long = mobjTimer.Timer.GetTimeInfo(TimeInformation.Frequency)
+        mobjTimer.AddInterval(Second / 30.0F, "MoveFlies", False, AddressOf MoveFlies)
+        mobjTimer.AddInterval(Second / 4.0F, "MakeStinky", False, AddressOf MakeStinky)
+        mobjFPS = New lanlaFen.FPSCounter(Second)
     End Sub
 
     Private Sub MakeStinky()
@@ -219,6 +272,14 @@ Partial Public Class FartSniffer
                 Next
             Next
         Next
+    End Sub
+
+    ' The player follows the mouse, heading the way it moved.
+    Private Sub Form_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        If e.X = mobjPlayer.Position.X AndAlso e.Y = mobjPlayer.Position.Y Then Exit Sub
+        mobjPlayer.Direction = CSng(Math.Atan2(e.Y - mobjPlayer.Position.Y, e.X - mobjPlayer.Position.X))
+        mobjPlayer.Position.X = e.X
+        mobjPlayer.Position.Y = e.Y
     End Sub
 
     Private Sub Form_Click(ByVal sender As Object, ByVal e As System.EventArgs)

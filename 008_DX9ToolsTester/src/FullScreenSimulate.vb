@@ -28,7 +28,7 @@ Public Class FullScreenSimulate
 
             'Begin the scene
             Graphics.SetCurrentDevice("Main")
-            Viewports.SetViewportBackgroundColor(Color.DarkGray)
+            DXTools.Viewports.SetViewportBackgroundColor(Color.DarkGray)
             Graphics.BeginScene(True, False)
             ' "Default" belongs to the Main device and "Default2" to Main2; a font is only
             ' drawn on the device it was made for.
@@ -36,7 +36,7 @@ Public Class FullScreenSimulate
             Graphics.EndScene(True)
 
             Graphics.SetCurrentDevice("Main2")
-            Viewports.SetViewportBackgroundColor(Color.DarkBlue)
+            DXTools.Viewports.SetViewportBackgroundColor(Color.DarkBlue)
             Graphics.BeginScene(True, False)
             DrawingHelpers.DrawText("Default2", "Click or press any key to exit...", 50, 50)
             Graphics.EndScene(True)
@@ -66,7 +66,7 @@ Public Class FullScreenSimulate
 
     Protected Overrides Sub DoInit(Optional ByVal Windowed As Boolean = True, Optional ByVal Software As Boolean = False, Optional ByVal Depth As Microsoft.DirectX.Direct3D.DepthFormat = Microsoft.DirectX.Direct3D.DepthFormat.D16)
         MyBase.DoInit(True)
-        mobjForm = New Form
+        ' The base form, which device "Main" draws into, is made borderless and screen-sized.
         With mobjForm
             .FormBorderStyle = Windows.Forms.FormBorderStyle.None
             .MaximizeBox = False

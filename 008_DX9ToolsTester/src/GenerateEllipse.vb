@@ -98,6 +98,49 @@ Partial Public Class GenerateEllipse
         End Select
     End Sub
 
+    ''' <summary>
+    ''' Left drag moves the top left corner of the ellipse's rectangle, right drag the bottom right
+    ''' corner, and middle drag up or down changes the number of points.
+    ''' </summary>
+    Private Sub Form_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        Select Case e.Button
+            Case MouseButtons.Left
+                TL = New Vector2(e.X, e.Y)
+            Case MouseButtons.Right
+                BR = New Vector2(e.X, e.Y)
+            Case MouseButtons.Middle
+                NumPoints = Math.Max(3, mobjForm.ClientSize.Height - e.Y)
+            Case Else
+                Exit Sub
+        End Select
+        BuildVerts()
+    End Sub
+
+    ''' <summary>
+    ''' Rebuilds vertex buffer "VB" from NumPoints points of the ellipse inside TL-BR, drawn as dType.
+    ''' The first call starts with a 36 point line strip round the window's middle.
+    ''' </summary>
+    Private Sub BuildVerts()
+        If NumPoints < 3 Then NumPoints = 36
+        If dType = 0 Then dType = PrimitiveType.LineStrip
+        If TL.X = BR.X AndAlso TL.Y = BR.Y Then
+            TL = New Vector2(100, 100)
+            BR = New Vector2(mobjForm.ClientSize.Width - 100, mobjForm.ClientSize.Height - 100)
+        End If
+
+        ' The strip and the fan close the ellipse by going round once more to the first point.
+        Dim intCount As Integer = NumPoints
+        If dType = PrimitiveType.LineStrip Or dType = PrimitiveType.TriangleFan Then intCount += 1
+        Dim Pts() As Vector2 = GeoHelpers.GenerateEllipsePoints(RectangleF.FromLTRB(TL.X, TL.Y, BR.X, BR.Y), intCount, CSng(2 * Math.PI / NumPoints), 0)
+        Dim Verts(Pts.Length - 1) As CustomVertex.PositionColored
+        For I As Integer = 0 To Pts.Length - 1
+            Verts(I) = New CustomVertex.PositionColored(Pts(I).X, Pts(I).Y, 1, Color.White.ToArgb)
+        Next
+
+        DXTools.VertexBuffers.RemoveVertexBuffer("VB", True)
+        DXTools.VertexBuffers.CreateVertexBuffer("VB", GetType(CustomVertex.PositionColored), Verts, Usage.None, Pool.Managed, dType)
+    End Sub
+
     Public Function GetDescription() As String Implements DXTTesterExt.IExample.GetDescription
         Return "Demonstrates how to use DXTools to generate an ellipse."
     End Function

@@ -167,7 +167,7 @@ Public Class GimbleLock
 
         Dim MyVertices As CustomVertex.PositionTextured() = Me.BuildBoxVerts()
 
-        DXTools.VertexBuffers.CreateVertexBuffer("VB", MyVertices(0).GetType, MyVertices)
+        DXTools.VertexBuffers.CreateVertexBuffer("VB", MyVertices(0).GetType, MyVertices, Usage.None, Pool.Managed)
 
         DXTools.Textures.AddTexture("CBX", Me.LoadResourceImage("Back.png", "DX9Tools_Tester."))
 
@@ -178,8 +178,9 @@ Public Class GimbleLock
     End Sub
 
     ''' <summary>
-    ''' Builds one square face from two triangles, then adds three more copies of it after a
-    ''' quarter-turn step about Z.
+    ''' Builds one square face from two triangles, then adds three more copies of it, each a further
+    ''' quarter turn about Y, and the top and bottom: the first face a quarter turn either way about
+    ''' X. Six faces, 36 vertices.
     ''' </summary>
     Private Function BuildBoxVerts() As CustomVertex.PositionTextured()
         Dim MyPoly As New List(Of CustomVertex.PositionTextured)
@@ -195,9 +196,19 @@ Public Class GimbleLock
         MyPoly.AddRange(MyVerts)
 
         For qCount As Integer = 0 To 2
-            For Each MyVertex In MyVerts
+            ' Indexed, so the array's own vertices turn rather than copies of them.
+            For I As Integer = 0 To MyVerts.Length - 1
                 TempVect = New Vector3
-                MyVertex.Position = DXTools.MathHelpers.RotateAroundAxis(TempVect, MyVertex.Position, New Vector3(0, 0, MyStep), False)
+                MyVerts(I).Position = DXTools.MathHelpers.RotateAroundAxis(TempVect, MyVerts(I).Position, New Vector3(0, MyStep, 0), False)
+            Next
+
+            MyPoly.AddRange(MyVerts)
+        Next
+
+        For Each XStep As Single In New Single() {MyStep, -MyStep}
+            For I As Integer = 0 To MyVerts.Length - 1
+                MyVerts(I) = MyPoly(I)
+                MyVerts(I).Position = DXTools.MathHelpers.RotateAroundAxis(New Vector3, MyPoly(I).Position, New Vector3(XStep, 0, 0), False)
             Next
 
             MyPoly.AddRange(MyVerts)

@@ -81,13 +81,54 @@ Public Class HeightMap
         MyBase.DoCleanUp()
     End Sub
 
+    ''' <summary>
+    ''' Reads every 4th pixel of CBX.png as a height (its brightness times a quarter) on a grid 8
+    ''' units apart, and builds "Map" from it as a triangle list, two triangles a grid cell. The
+    ''' grid lies in the XY plane with the height along -Z, so Run's quarter turn about X stands
+    ''' the heights up along Y.
+    ''' </summary>
+    Protected Overrides Sub DoInit(Optional ByVal Windowed As Boolean = True, Optional ByVal Software As Boolean = False, Optional ByVal Depth As Direct3D.DepthFormat = Direct3D.DepthFormat.D16)
+        MyBase.DoInit(Windowed, Software, Depth)
+        mobjForm.Text = GetName() & " Example"
+        AddHandler mobjForm.KeyDown, AddressOf Form_KeyDown
+
+        mobjMouse = New Microsoft.DirectX.DirectInput.Device(SystemGuid.Mouse)
+        mobjMouse.SetCooperativeLevel(mobjForm, CooperativeLevelFlags.Background Or CooperativeLevelFlags.NonExclusive)
+        mobjMouse.Acquire()
+
+        Dim Tex As Texture = LoadResourceImage("CBX.png", "DX9Tools_Tester.")
+        DXTools.Textures.AddTexture("CBX", Tex)
+        ' Above the near edge of the map, looking at its middle.
+        DXTools.Cameras.AddCamera("Cam", 124, 150, -150, 124, 0, 124, 0, 1, 0, CSng(Math.PI / 4), 1, 10000, True)
+        DXTools.Lights.EnableLighting(False)
+        DXTools.Graphics.SetCullMode(Cull.None)
+
+        Dim W, H As Integer
+        Dim Pts() As Vector3 = GeoHelpers.GenerateHeightMap(Tex, New Vector3(8, 0.25F, 8), 4, 4, W, H)
+        Dim Verts((W - 1) * (H - 1) * 6 - 1) As CustomVertex.PositionColoredTextured
+        Dim n As Integer
+        For Y As Integer = 0 To H - 2
+            For X As Integer = 0 To W - 2
+                For Each Corner As Drawing.Point In New Drawing.Point() {New Drawing.Point(X, Y), New Drawing.Point(X, Y + 1), New Drawing.Point(X + 1, Y), _
+                        New Drawing.Point(X + 1, Y), New Drawing.Point(X, Y + 1), New Drawing.Point(X + 1, Y + 1)}
+                    Dim P As Vector3 = Pts(Corner.Y * W + Corner.X)
+                    Verts(n) = New CustomVertex.PositionColoredTextured(P.X, P.Z, -P.Y, Drawing.Color.White.ToArgb, Corner.X / (W - 1), Corner.Y / (H - 1))
+                    n += 1
+                Next
+            Next
+        Next
+        DXTools.VertexBuffers.CreateVertexBuffer("Map", GetType(CustomVertex.PositionColoredTextured), Verts, Usage.None, Pool.Managed, PrimitiveType.TriangleList)
+
+        mobjFPS = New FPSCounter(TimeSpan.FromSeconds(1).Ticks)
+    End Sub
+
     Private Sub DrawMap()
         Dim vb As DXTools.VertexBuffer
         Dim iCnt As Int32
         Dim iSegments As Int32
         Dim I As Int32
 
-        vb = VertexBuffers.ReturnVertexBuffer("Map")
+        vb = DXTools.VertexBuffers.ReturnVertexBuffer("Map")
         ' Vertex count is bytes divided by stride; at 24 bytes per vertex, 1,440,000 bytes
         ' gives 60,000 vertices.
         iCnt = (vb.Buffer.SizeInBytes \ CustomVertex.PositionColoredTextured.StrideSize)

@@ -52,10 +52,14 @@ Partial Public Class Intersect
 		Dim dev As Device = DXTools.Graphics.GetCurrentD3DDevice()
 		Dim Fin As New Vector3(X, Y, 0)
 		Dim vecToDevice = New Vector3(X, Y, 1000.0F)
-		' Both ray vectors are then taken from the main camera, so the result follows the
-		' camera set in DoInit.
+		' The ray starts at the camera and runs through the client pixel (X, Y): the pixel's
+		' place on the view plane, scaled by the projection, turned into world space by the
+		' view's axes.
 		Fin = DXTools.Cameras.ReturnCameraPosition()
-		vecToDevice = DXTools.Cameras.ReturnCameraLookAt()
+		Dim V As Matrix = dev.Transform.View, P As Matrix = dev.Transform.Projection
+		Dim PX As Single = (2.0F * X / mobjForm.ClientSize.Width - 1) / P.M11
+		Dim PY As Single = (1 - 2.0F * Y / mobjForm.ClientSize.Height) / P.M22
+		vecToDevice = New Vector3(PX * V.M11 + PY * V.M12 + V.M13, PX * V.M21 + PY * V.M22 + V.M23, PX * V.M31 + PY * V.M32 + V.M33)
 		Dim Temp As DXTools.Mesh = DXTools.Meshes.ReturnMesh(MeshName)
 
 		Return Temp.Mesh.Intersect(Fin, vecToDevice)
@@ -104,6 +108,11 @@ Partial Public Class Intersect
 		DXTools.Lights.SetAmbientLighting(Color.White)
 
 		DXTools.Cameras.AddCamera("Main", 0, 0, -200, 0, 0, 100, 0, 1, 0, Math.PI / 2, 0, 10000, True)
+	End Sub
+
+	' Keeps the mouse position that Run picks with.
+	Private Sub Form_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+		MousePos = New Vector2(e.X, e.Y)
 	End Sub
 
 	Private Sub Form_Click(ByVal sender As Object, ByVal e As System.EventArgs)

@@ -19,7 +19,8 @@ Public Class Lighting
 
 #Region " Class Level Variables "
     Private mobjPosition As Vector3
-    Private msngAttenuation() As Single
+    ' Attenuation0, 1 and 2 of the light, which Q/W, A/S and Z/X change.
+    Private msngAttenuation(2) As Single
     Private msngStep As Single
     Private msngRange As Single
     Private msngInner As Single

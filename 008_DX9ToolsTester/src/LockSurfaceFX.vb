@@ -228,6 +228,17 @@ Partial Public Class LockSurfaceFX
 		End Select
 	End Sub
 
+	''' <summary>
+	''' Builds "Mesh": a 100 x 100 quad from (0, 0), textured over its whole face, as a triangle
+	''' fan; Run scales it by 3.5 and moves it to (225, 75) in client pixels.
+	''' </summary>
+	Private Sub SetupGeo()
+		Dim Verts() As CustomVertex.PositionTextured = {New CustomVertex.PositionTextured(0, 0, 0, 0, 0), _
+			New CustomVertex.PositionTextured(100, 0, 0, 1, 0), New CustomVertex.PositionTextured(100, 100, 0, 1, 1), _
+			New CustomVertex.PositionTextured(0, 100, 0, 0, 1)}
+		DXTools.VertexBuffers.CreateVertexBuffer("Mesh", GetType(CustomVertex.PositionTextured), Verts, Usage.None, Pool.Managed, PrimitiveType.TriangleFan)
+	End Sub
+
 	Private Sub RestoreTexture()
 		' The texture is reloaded from the resource under the same name that UpdateSurf and
 		' the draw call look up.

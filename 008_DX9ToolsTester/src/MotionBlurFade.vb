@@ -60,6 +60,38 @@ Partial Public Class MotionBlurFade
 
         MyBase.DoCleanUp()
     End Sub
+    ''' <summary>
+    ''' Builds "VB", a see-through black quad over the whole window that fades what was drawn before,
+    ''' and "Obj", a 40 pixel square round the origin that follows the mouse.
+    ''' </summary>
+    Protected Overrides Sub DoInit(Optional ByVal Windowed As Boolean = True, Optional ByVal Software As Boolean = False, Optional ByVal Depth As DepthFormat = DepthFormat.D16)
+        MyBase.DoInit(Windowed, Software, Depth)
+        Me.mobjForm.Text = GetName() & " Example"
+
+        AddHandler Me.mobjForm.Click, AddressOf Me.Form_Click
+        AddHandler Me.mobjForm.KeyDown, AddressOf Me.Form_KeyDown
+        AddHandler Me.mobjForm.MouseMove, AddressOf Me.Form_MouseMove
+
+        DXTools.Lights.EnableLighting(False)
+        DXTools.Graphics.SetCullMode(Cull.None)
+        With DXTools.Graphics.GetCurrentD3DDevice.RenderState
+            .AlphaBlendEnable = True
+            .SourceBlend = Blend.SourceAlpha
+            .DestinationBlend = Blend.InvSourceAlpha
+        End With
+
+        Dim intFade As Integer = Color.FromArgb(32, Color.Black).ToArgb
+        Dim W As Single = Me.mobjForm.ClientSize.Width
+        Dim H As Single = Me.mobjForm.ClientSize.Height
+        Dim Fade() As CustomVertex.PositionColored = {New CustomVertex.PositionColored(0, 0, 1, intFade), New CustomVertex.PositionColored(W, 0, 1, intFade), _
+            New CustomVertex.PositionColored(W, H, 1, intFade), New CustomVertex.PositionColored(0, H, 1, intFade)}
+        DXTools.VertexBuffers.CreateVertexBuffer("VB", GetType(CustomVertex.PositionColored), Fade, Usage.None, Pool.Managed, PrimitiveType.TriangleFan)
+
+        Dim intColor As Integer = Color.Yellow.ToArgb
+        Dim Obj() As CustomVertex.PositionColored = {New CustomVertex.PositionColored(-20, -20, 1, intColor), New CustomVertex.PositionColored(20, -20, 1, intColor), _
+            New CustomVertex.PositionColored(20, 20, 1, intColor), New CustomVertex.PositionColored(-20, 20, 1, intColor)}
+        DXTools.VertexBuffers.CreateVertexBuffer("Obj", GetType(CustomVertex.PositionColored), Obj, Usage.None, Pool.Managed, PrimitiveType.TriangleFan)
+    End Sub
 #End Region
 
 #Region " Events "
@@ -77,6 +109,9 @@ Partial Public Class MotionBlurFade
             Case Keys.C
                 Me.mblnDoClear = Not Me.mblnDoClear
         End Select
+    End Sub
+    Private Sub Form_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        Me.mobjMousePos = e.Location
     End Sub
 #End Region
 

@@ -74,7 +74,7 @@ Public Class OrthoProjection
 		CustomVertices(2) = New CustomVertex.PositionColoredTextured(0.5, 0.5, 0, Color.White.ToArgb, 1, 1)
 		CustomVertices(3) = New CustomVertex.PositionColoredTextured(-0.5, 0.5, 0, Color.White.ToArgb, 0, 1)
 
-		VertexBuffers.CreateVertexBuffer("VB", CustomVertices(0).GetType, CustomVertices, Usage.None, Pool.Managed, PrimitiveType.TriangleFan)
+		DXTools.VertexBuffers.CreateVertexBuffer("VB", CustomVertices(0).GetType, CustomVertices, Usage.None, Pool.Managed, PrimitiveType.TriangleFan)
 	End Sub
 
 	Private Sub Form_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)

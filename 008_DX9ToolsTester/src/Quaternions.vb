@@ -99,7 +99,45 @@ Partial Public Class Quaternions
         RemoveHandler mobjForm.MouseMove, AddressOf Form_MouseMove
         MyBase.DoCleanUp()
     End Sub
+
+    ''' <summary>
+    ''' Builds the three markers: "Pos" orange, "Axis" red and "Rotation" cyan, as the labels name them.
+    ''' </summary>
+    Protected Overrides Sub DoInit(Optional ByVal Windowed As Boolean = True, Optional ByVal Software As Boolean = False, Optional ByVal Depth As DepthFormat = DepthFormat.D16)
+        MyBase.DoInit(Windowed, Software, Depth)
+        mobjForm.Text = GetName() & " Example"
+        AddHandler mobjForm.MouseMove, AddressOf Form_MouseMove
+
+        DXTools.Lights.EnableLighting(False)
+        DXTools.Graphics.SetCullMode(Cull.None)
+        AddMarker("Pos", Color.Orange)
+        AddMarker("Axis", Color.Red)
+        AddMarker("Rotation", Color.Cyan)
+    End Sub
+
+    ' A 10 pixel square round the origin.
+    Private Sub AddMarker(ByVal Name As String, ByVal C As Color)
+        Dim intColor As Integer = C.ToArgb
+        Dim Verts() As CustomVertex.PositionColored = {New CustomVertex.PositionColored(-5, -5, 1, intColor), New CustomVertex.PositionColored(5, -5, 1, intColor), _
+            New CustomVertex.PositionColored(5, 5, 1, intColor), New CustomVertex.PositionColored(-5, 5, 1, intColor)}
+        DXTools.VertexBuffers.CreateVertexBuffer(Name, GetType(CustomVertex.PositionColored), Verts, Usage.None, Pool.Managed, PrimitiveType.TriangleFan)
+    End Sub
 #End Region
+
+    ''' <summary>
+    ''' Dragging with the left button moves the position, with the right button the axis; the middle
+    ''' button sets the rotation from the mouse's x, one degree a pixel.
+    ''' </summary>
+    Private Sub Form_MouseMove(ByVal sender As Object, ByVal e As MouseEventArgs)
+        Select Case e.Button
+            Case MouseButtons.Left
+                mobjPosition = New Vector3(e.X, e.Y, 0)
+            Case MouseButtons.Right
+                mobjAxis = New Vector3(e.X, e.Y, 0)
+            Case MouseButtons.Middle
+                Rotation = e.X Mod 360
+        End Select
+    End Sub
 
     ''' <summary>
     ''' Get the description

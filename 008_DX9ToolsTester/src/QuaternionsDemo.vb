@@ -125,6 +125,12 @@ Partial Public Class QuaternionsDemo
 
     End Sub
 
+    ' A press turns the object at once, as a drag does, and keeps where it was made.
+    Private Sub Form_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        mobjLastMousePos = e.Location
+        Form_MouseMove(sender, e)
+    End Sub
+
     ''' <summary>
     ''' While a button is held, one axis is set to the cursor's X position in client pixels. The
     ''' angle is absolute, not added to the previous value.

@@ -164,7 +164,7 @@ Public Class RTSViaStretchRect
                             New DX.Direct3D.CustomVertex.PositionColored(0, 0, 0, Color.White.ToArgb)}
         ' Five points for a line strip. The last repeats the first so the outline closes into
         ' four edges.
-        VertexBuffers.CreateVertexBuffer("Rect", TheSimpleVerts(0).GetType, TheSimpleVerts, DX.Direct3D.Usage.None, DX.Direct3D.Pool.Managed, DX.Direct3D.PrimitiveType.LineStrip)
+        DXTools.VertexBuffers.CreateVertexBuffer("Rect", TheSimpleVerts(0).GetType, TheSimpleVerts, DX.Direct3D.Usage.None, DX.Direct3D.Pool.Managed, DX.Direct3D.PrimitiveType.LineStrip)
         'Add timer to animate the view
         mobjTimer = New lanlaFen.TimedEvents(Of String)(New lanlaFen.HiResolutionTimer)
         ' The interval is one sixtieth of the timer frequency in ticks, using integer

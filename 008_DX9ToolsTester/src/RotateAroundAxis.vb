@@ -7,7 +7,7 @@ Partial Public Class RotateAroundAxis
 
 #Region " Fields "
     ''' <summary>
-    ''' Never changed in this file, so the Rotation line always shows its starting value.
+    ''' Degrees, set by a middle button drag.
     ''' </summary>
     Dim Rotation As Integer
     Dim mobjPosition As DX.Vector3
@@ -127,6 +127,35 @@ Partial Public Class RotateAroundAxis
         MyBase.DoCleanUp()
     End Sub
     
+    ''' <summary>
+    ''' Starts the first scene, which Run's loop draws into before it ends it.
+    ''' </summary>
+    Protected Overrides Sub DoInit(Optional ByVal Windowed As Boolean = True, Optional ByVal Software As Boolean = False, Optional ByVal Depth As DX.Direct3D.DepthFormat = DX.Direct3D.DepthFormat.D16)
+        MyBase.DoInit(Windowed, Software, Depth)
+        mobjForm.Text = GetName() & " Example"
+        AddHandler mobjForm.MouseMove, AddressOf Me.Form_MouseMove
+        AddHandler mobjForm.KeyDown, AddressOf Me.Form_KeyDown
+        Lights.EnableLighting(False)
+        Graphics.BeginScene(True, False, "{88CCE316-DCB1-4bc7-81C8-54649F8755A4}")
+    End Sub
+
+    ''' <summary>
+    ''' Dragging with the left button moves the position, with the right button the axis; the middle
+    ''' button sets the rotation from the mouse's x, one degree a pixel. The rotated point is the
+    ''' position turned about the axis by the rotation.
+    ''' </summary>
+    Private Sub Form_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        Select Case e.Button
+            Case MouseButtons.Left
+                mobjPosition = New DX.Vector3(e.X, e.Y, 0)
+            Case MouseButtons.Right
+                mobjAxis = New DX.Vector3(e.X, e.Y, 0)
+            Case MouseButtons.Middle
+                Rotation = e.X Mod 360
+        End Select
+        mobjRAA = MathHelpers.RotateAroundAxis(mobjAxis, mobjPosition, New DX.Vector3(0, 0, DX.Direct3D.Geometry.DegreeToRadian(Rotation)))
+    End Sub
+
     Private Sub Form_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
         Select Case e.KeyCode
             Case Keys.Escape

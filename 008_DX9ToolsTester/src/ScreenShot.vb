@@ -192,6 +192,10 @@ Partial Public Class ScreenShot
 
 #End Region
 #Region " Event handlers "
+    ' A left button drag moves the character.
+    Private Sub Form_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        If e.Button = MouseButtons.Left Then MousePos = New DX.Vector2(e.X, e.Y)
+    End Sub
     ''' <summary>
     ''' Scrolls the view horizontally by how far the mouse sits inside the left or right band,
     ''' on every interval while it stays there. With client width 800, mouse X 750 moves the

@@ -60,7 +60,7 @@ Public Class SimpleAM
 
             ' A key reports only the first action bound to it. Quit leaves the loop at once
             ' and skips this frame's drawing, but cleanup still runs after the loop.
-            For Each val In pressed
+            For Each val As Microsoft.DirectX.DirectInput.Key In pressed
                 If val = mobjKeys(Actions.Jump) Then
                     Str &= Actions.Jump.ToString & " "
                 ElseIf val = mobjKeys(Actions.Kick) Then

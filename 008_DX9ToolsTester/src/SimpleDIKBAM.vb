@@ -22,7 +22,7 @@ Public Class SimpleDIKBAM : Inherits BaseExample : Implements IExample
         Quit
     End Enum
     'The device in use for this example, this is arbitrary for this example, it can be any device supported by DirectInput
-    Private mobjKB As Device
+    Private mobjKB As DirectInput.Device
 
     Public Sub Run() Implements IExample.Run
         DoInit()
@@ -86,7 +86,7 @@ Public Class SimpleDIKBAM : Inherits BaseExample : Implements IExample
         AddHandler mobjForm.Click, AddressOf Form_Click
         'Lets setup actions needed for our game.
         'Create keyboard
-        mobjKB = New Device(SystemGuid.Keyboard)
+        mobjKB = New DirectInput.Device(SystemGuid.Keyboard)
         ' The cooperative level is set before Acquire, since DirectInput does not allow changing
         ' it while the device is acquired. NonExclusive with Background reads the keyboard even
         ' when the window lacks focus.

@@ -16,7 +16,7 @@ Imports Microsoft.DirectX.DirectInput
 'This example magically creates projective shadows
 Public Class SimpleShadows : Inherits BaseExample : Implements IExample
     'Mouse to control the camera.
-    Private mobjMouse As Device
+    Private mobjMouse As DirectInput.Device
     ''' <summary>
     ''' This flag gates the rotation of the gear and of its shadow. The light keeps orbiting either
     ''' way.
@@ -172,7 +172,7 @@ Public Class SimpleShadows : Inherits BaseExample : Implements IExample
         'Init other stuff
 
         'create the mouse
-        mobjMouse = New Device(SystemGuid.Mouse)
+        mobjMouse = New DirectInput.Device(SystemGuid.Mouse)
         ' NonExclusive leaves the mouse shared with Windows, so the cursor and form clicks keep
         ' working. The level is set before Acquire.
         mobjMouse.SetCooperativeLevel(mobjForm, CooperativeLevelFlags.NonExclusive Or CooperativeLevelFlags.Background)
@@ -182,7 +182,7 @@ Public Class SimpleShadows : Inherits BaseExample : Implements IExample
         Textures.AddTexture("Dirt", LoadResourceImage("Dirt.png", "DX9Tools_Tester."))
 
         'Set up a camera
-        AddCamera("Cam1")
+        AddCamera("Cam1", 0, 0, 250, 0, 0, 249, 0, 1, 0, 1.5707964F, 1, 10000, True)
 
         'Turn off lighting
         EnableLighting(False)

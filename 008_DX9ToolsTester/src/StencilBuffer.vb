@@ -16,7 +16,7 @@ Public Class StencilBuffer
     Implements IExample
 
 
-    Private mobjStack As MatrixStack
+    Private mobjStack As Microsoft.DirectX.MatrixStack
     Private mobjTimer As lanlaFen.Timer
 
     Private Sub DrawScene(ByVal Rot As Integer, ByVal Child As String)
@@ -142,7 +142,7 @@ Public Class StencilBuffer
 
         mobjTimer = Nothing
 
-        Viewports.SetViewportBackgroundColor(Color.Black)
+        DXTools.Viewports.SetViewportBackgroundColor(Color.Black)
 
         MyBase.DoCleanUp()
     End Sub
@@ -181,14 +181,14 @@ Public Class StencilBuffer
         ' depth range of 1 to 10000.
         Cameras.AddCamera("Cam1", 0, 0, -250, 0, 0, 0, 0, 1, 0, CSng(Math.PI / 2), 1, 10000, True)
         mobjTimer = New lanlaFen.Timer()
-        mobjStack = New MatrixStack
+        mobjStack = New Microsoft.DirectX.MatrixStack
         mobjStack.Push()
 
         mobjStack.LoadIdentity()
 
         mobjStack.Translate(250, 0, 0)
 
-        Viewports.SetViewportBackgroundColor(Color.Chocolate)
+        DXTools.Viewports.SetViewportBackgroundColor(Color.Chocolate)
     End Sub
     ''' <summary>
     ''' Only the file name is kept, so any directory in the .X file is dropped and the texture is

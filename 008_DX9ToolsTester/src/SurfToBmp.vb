@@ -20,7 +20,7 @@ Partial Public Class SurfToBmp
 
 #Region " Methods "
 
-    Public Sub Run()
+    Public Sub Run() Implements IExample.Run
         DoInit()
 
         While mobjForm.Created
@@ -166,6 +166,13 @@ Partial Public Class SurfToBmp
         mobjEffect.Push(New SlideModifier(objDesc.Width, objDesc.Height))
 
         SetupGeo()
+    End Sub
+
+    ' "Mesh": a 50 pixel textured square from the origin, which Run scales and moves.
+    Private Sub SetupGeo()
+        Dim Verts() As CustomVertex.PositionTextured = {New CustomVertex.PositionTextured(0, 0, 1, 0, 0), New CustomVertex.PositionTextured(50, 0, 1, 1, 0), _
+            New CustomVertex.PositionTextured(50, 50, 1, 1, 1), New CustomVertex.PositionTextured(0, 50, 1, 0, 1)}
+        DXTools.VertexBuffers.CreateVertexBuffer("Mesh", GetType(CustomVertex.PositionTextured), Verts, Usage.None, Pool.Managed, PrimitiveType.TriangleFan)
     End Sub
 
     Private Sub Form_Click(ByVal sender As Object, ByVal e As EventArgs)

@@ -19,7 +19,7 @@ Public Class TextureMatrix
 
 #Region " Class Methods "
 
-    Public Sub Run()
+    Public Sub Run() Implements IExample.Run
         DoInit()
 
         Dim strMsg As String = "Left mouse button scales texture" & vbCrLf

@@ -168,7 +168,7 @@ Public Class TimeControl
 
 #End Region
 
-    Public Sub Run()
+    Public Sub Run() Implements DXTTesterExt.IExample.Run
         DoInit()
 
         Dim strMsg As String = vbCrLf & "Press Escape or click to exit" & vbCrLf

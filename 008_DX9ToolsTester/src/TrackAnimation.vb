@@ -137,6 +137,17 @@ Partial Public Class TrackAnimation
     TCtrl = New lanlaFen.TimeController
   End Sub
 
+  ''' <summary>
+  ''' "Plane": a 400 pixel textured square from the origin facing the viewer, so the point 200,200
+  ''' that Run turns it about is its middle.
+  ''' </summary>
+  Private Sub SetupGeo()
+    Dim Verts() As CustomVertex.PositionNormalTextured = {New CustomVertex.PositionNormalTextured(0, 0, 1, 0, 0, -1, 0, 0), _
+      New CustomVertex.PositionNormalTextured(400, 0, 1, 0, 0, -1, 1, 0), New CustomVertex.PositionNormalTextured(400, 400, 1, 0, 0, -1, 1, 1), _
+      New CustomVertex.PositionNormalTextured(0, 400, 1, 0, 0, -1, 0, 1)}
+    DXTools.VertexBuffers.CreateVertexBuffer("Plane", GetType(CustomVertex.PositionNormalTextured), Verts, Usage.None, Pool.Managed, PrimitiveType.TriangleFan)
+  End Sub
+
   Private Sub Form_Click(ByVal sender As Object, ByVal e As EventArgs)
     'Close because the form was clicked
     mobjForm.Close()

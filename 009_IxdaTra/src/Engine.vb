@@ -255,11 +255,11 @@ Public Class Engine
         TaskExecArgs.TotalAllotedExecutionTime = intTotalExecTime
         TaskExecArgs.Engine = Me
 
-        Dim intStartTime As Long = mobjTimer.GetTimeInfo(lanlaFen.TimeInformation.DurationSinceStart)
+        Dim intStartTime As Long = mobjTimer.GetTimeInfo(lanlaFen.TimeInformation.TotalTimeInTicks)
 
         mobjTasks(TaskPriorityIndex)(TaskIndex).Execute(Me, TaskExecArgs)
 
-        Dim intEndTime As Long = mobjTimer.GetTimeInfo(lanlaFen.TimeInformation.DurationSinceStart)
+        Dim intEndTime As Long = mobjTimer.GetTimeInfo(lanlaFen.TimeInformation.TotalTimeInTicks)
 
         objTask.LastStartTime = intStartTime
         objTask.LastEndTime = intEndTime
@@ -286,7 +286,7 @@ Public Class Engine
             lngTotalAllotedExecutionTime = ((mlngAverageTotalRunTime - mlngAverageTotalRenderTime) \ mintTotalTaskCount)
         Catch
         End Try
-        Dim lngTotalInitialDelay As Long = mobjTimer.GetTimeInfo(lanlaFen.TimeInformation.DurationSinceStart)
+        Dim lngTotalInitialDelay As Long = mobjTimer.GetTimeInfo(lanlaFen.TimeInformation.TotalTimeInTicks)
         ' Every task at this level shares one args object. ExecuteTask rewrites its time and
         ' engine fields before each call.
         Dim eaExec As New EngineTaskExecuteEventArgs(Me)
@@ -305,7 +305,7 @@ Public Class Engine
             i += 1
         End While
 
-        Dim lngTotalRunTime As Long = mobjTimer.GetTimeInfo(lanlaFen.TimeInformation.DurationSinceStart) - lngTotalInitialDelay
+        Dim lngTotalRunTime As Long = mobjTimer.GetTimeInfo(lanlaFen.TimeInformation.TotalTimeInTicks) - lngTotalInitialDelay
 
         mlngLastTotalRunTime = lngTotalRunTime
         mlngTotalLoopCount += 1
@@ -343,11 +343,11 @@ Public Class Engine
                 If mblnPaused Then DoPauseLoop()
                 ' The frame interval is timer ticks per second divided by FPS. At 10,000,000 ticks
                 ' per second and 30 FPS, a frame is due after 333,333 ticks.
-                If mobjTimer.GetTimeInfo(lanlaFen.TimeInformation.DurationSinceStart) > (mlngLastRenderTime + (mlngTimerFreq \ mintFPS)) Then
+                If mobjTimer.GetTimeInfo(lanlaFen.TimeInformation.TotalTimeInTicks) > (mlngLastRenderTime + (mlngTimerFreq \ mintFPS)) Then
                     DoRender()
                     ' Read after DoRender so the render time does not count toward the next
                     ' interval.
-                    mlngLastRenderTime = mobjTimer.GetTimeInfo(lanlaFen.TimeInformation.DurationSinceStart)
+                    mlngLastRenderTime = mobjTimer.GetTimeInfo(lanlaFen.TimeInformation.TotalTimeInTicks)
                 End If
             Next
         Loop
@@ -376,7 +376,7 @@ Public Class Engine
         If mobjRenderer Is Nothing Then Exit Sub
         ' Static locals keep their values between calls on this instance.
         Static FPSConter As Long, FPSSampleTimer As Long
-        Dim TimeSinceInitialSample As Long = mobjTimer.GetTimeInfo(lanlaFen.TimeInformation.DurationSinceStart) 'NewSample
+        Dim TimeSinceInitialSample As Long = mobjTimer.GetTimeInfo(lanlaFen.TimeInformation.TotalTimeInTicks) 'NewSample
 
         If mintTimeOfFirstRenderedFrame = -1 Then mintTimeOfFirstRenderedFrame = TimeSinceInitialSample
         FPSConter += 1
@@ -399,12 +399,12 @@ Public Class Engine
 
         ea = Nothing
 
-        Dim RenderRunTime As Long = mobjTimer.GetTimeInfo(lanlaFen.TimeInformation.DurationSinceStart)
+        Dim RenderRunTime As Long = mobjTimer.GetTimeInfo(lanlaFen.TimeInformation.TotalTimeInTicks)
 
         mobjRenderer.Render(Me, Nothing)
 
         ' Covers only the Render call, not the render events.
-        mlngLastTotalRenderTime = mobjTimer.GetTimeInfo(lanlaFen.TimeInformation.DurationSinceStart) - RenderRunTime
+        mlngLastTotalRenderTime = mobjTimer.GetTimeInfo(lanlaFen.TimeInformation.TotalTimeInTicks) - RenderRunTime
 
         mobjEvents.DoAfterRender(Me, New System.EventArgs)
     End Sub
@@ -594,7 +594,7 @@ Public Class Engine
         If e.Value Is Nothing Then
             mlngTimerFreq = 0
         Else
-            mlngTimerFreq = e.Value.GetTimeInfo(lanlaFen.TimeInformation.Frequency)
+            mlngTimerFreq = e.Value.GetTimeInfo(lanlaFen.TimeInformation.Speed)
         End If
     End Sub
 End Class

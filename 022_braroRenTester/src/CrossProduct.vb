@@ -93,6 +93,30 @@ Partial Public Class CrossProduct
         mblnCtrlPressed = e.Control
     End Sub
 
+    Private Sub mobjForm_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles mobjForm.MouseDown
+        ' The left button starts the first ray, or with Ctrl held the second one.
+        If e.Button <> MouseButtons.Left Then Exit Sub
+        If mblnCtrlPressed Then
+            RayStart2 = e.Location
+            RayEnd2 = e.Location
+        Else
+            RayStart1 = e.Location
+            RayEnd1 = e.Location
+        End If
+        mobjForm.Invalidate()
+    End Sub
+
+    Private Sub mobjForm_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles mobjForm.MouseMove
+        ' Dragging moves the end of the ray being placed.
+        If e.Button <> MouseButtons.Left Then Exit Sub
+        If mblnCtrlPressed Then
+            RayEnd2 = e.Location
+        Else
+            RayEnd1 = e.Location
+        End If
+        mobjForm.Invalidate()
+    End Sub
+
     Private Sub GridTester_Paint(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles mobjForm.Paint
         DrawScene()
     End Sub

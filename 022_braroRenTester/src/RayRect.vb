@@ -6,6 +6,7 @@ Partial Public Class RayRect
     Private RayStart As PointF
     Private RayEnd As PointF
     Private mblnCtrlPressed As Boolean
+    Private mobjAnchor As PointF
 
     Protected Overridable Sub DoCleanUp()
         mobjForm = Nothing
@@ -112,6 +113,30 @@ Partial Public Class RayRect
 
     Private Sub mobjForm_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles mobjForm.KeyUp
         mblnCtrlPressed = e.Control
+    End Sub
+
+    Private Sub mobjForm_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles mobjForm.MouseDown
+        ' With Ctrl held the left button places the rectangle's corner, otherwise the ray's start.
+        If e.Button <> MouseButtons.Left Then Exit Sub
+        If mblnCtrlPressed Then
+            mobjAnchor = e.Location
+            mobjRect = New RectangleF(mobjAnchor, SizeF.Empty)
+        Else
+            RayStart = e.Location
+            RayEnd = e.Location
+        End If
+        mobjForm.Invalidate()
+    End Sub
+
+    Private Sub mobjForm_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles mobjForm.MouseMove
+        ' Dragging spans the rectangle from its corner, or moves the ray's end.
+        If e.Button <> MouseButtons.Left Then Exit Sub
+        If mblnCtrlPressed Then
+            mobjRect = RectangleF.FromLTRB(Math.Min(mobjAnchor.X, e.X), Math.Min(mobjAnchor.Y, e.Y), Math.Max(mobjAnchor.X, e.X), Math.Max(mobjAnchor.Y, e.Y))
+        Else
+            RayEnd = e.Location
+        End If
+        mobjForm.Invalidate()
     End Sub
 
     Private Sub GridTester_Paint(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles mobjForm.Paint

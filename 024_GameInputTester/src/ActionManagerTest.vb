@@ -27,9 +27,9 @@ Public Class ActionManagerTest
         Finally
             If OFD IsNot Nothing Then OFD.Dispose()
         End Try
-        ' Polling resumes here only if the form has focus; otherwise the next Activated restarts
-        ' it.
-        If Me.ContainsFocus Then Me.ActionManagerTest_Activated(Me, Nothing)
+        ' Polling resumes here: without a window manager (Mono under Xvfb) closing the dialog
+        ' raises no Activated, and the form never holds the focus itself.
+        Me.ActionManagerTest_Activated(Me, Nothing)
     End Sub
 
     Private Sub ActionManagerTest_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) _

@@ -26,6 +26,9 @@ Public Class FFMaterial
             nudPass.Enabled = True
             ' Three passes give a range of 0 to 2.
             nudPass.Maximum = mobjMaterial.Passes.Count - 1
+            ' Shows the selected pass also where the number stays the same (a first pass, another
+            ' material), which raises no ValueChanged.
+            nudPass_ValueChanged(Me, Nothing)
         End If
     End Sub
 

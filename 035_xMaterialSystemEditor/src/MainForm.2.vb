@@ -214,6 +214,7 @@ Public Class MainForm
                 If objCreateForm.rdoMaterial.Checked Then
                     MS.Materials.Add(objTab.Material, New xMaterialSystem.Material)
                 End If
+                tcFiles.SelectedTab = objTab
             End If
         End Using
 
@@ -243,6 +244,13 @@ Public Class MainForm
         Select Case e.Action
             Case TabControlAction.Selected
                 objTab = e.TabPage
+                ' The side panel edits the selected tab's material; only fixed-function materials
+                ' have one. A tab is selected while it is added, before its material is set.
+                If objTab IsNot Nothing AndAlso objTab.Material IsNot Nothing Then
+                    Dim objFFMat As xMaterialSystem.FFMaterial = TryCast(MS.Materials(objTab.Material), xMaterialSystem.FFMaterial)
+                    FfMaterial1.Visible = objFFMat IsNot Nothing
+                    If objFFMat IsNot Nothing Then FfMaterial1.Material = objFFMat
+                End If
         End Select
     End Sub
 

@@ -11,7 +11,7 @@ Imports CommonEventArgs
 ''' </summary>
 Public Class ForceObject
 
-    Implements xSomatic.IForce
+    Implements IForce
 
     ''' <summary>
     ''' Writing this field directly skips every Before and After event, so listeners get no chance
@@ -20,14 +20,14 @@ Public Class ForceObject
     Protected Friend mobjForce As Vector
 
 
-    Public Event AfterForceChange(ByVal sender As Object, ByVal e As CommonBaseTypes.VectorEventArgs) Implements xSomatic.IForce.AfterForceChange
-    Public Event AfterXForceChange(ByVal sender As Object, ByVal e As CommonEventArgs.SingleEventArgs) Implements xSomatic.IForce.AfterXForceChange
-    Public Event AfterYForceChange(ByVal sender As Object, ByVal e As CommonEventArgs.SingleEventArgs) Implements xSomatic.IForce.AfterYForceChange
-    Public Event AfterZForceChange(ByVal sender As Object, ByVal e As CommonEventArgs.SingleEventArgs) Implements xSomatic.IForce.AfterZForceChange
-    Public Event BeforeForceChange(ByVal sender As Object, ByVal e As CommonBaseTypes.VectorChangeEventArgs) Implements xSomatic.IForce.BeforeForceChange
-    Public Event BeforeXForceChange(ByVal sender As Object, ByVal e As CommonEventArgs.SingleChangeEventArgs) Implements xSomatic.IForce.BeforeXForceChange
-    Public Event BeforeYForceChange(ByVal sender As Object, ByVal e As CommonEventArgs.SingleChangeEventArgs) Implements xSomatic.IForce.BeforeYForceChange
-    Public Event BeforeZForceChange(ByVal sender As Object, ByVal e As CommonEventArgs.SingleChangeEventArgs) Implements xSomatic.IForce.BeforeZForceChange
+    Public Event AfterForceChange(ByVal sender As Object, ByVal e As CommonBaseTypes.VectorEventArgs) Implements IForce.AfterForceChange
+    Public Event AfterXForceChange(ByVal sender As Object, ByVal e As CommonEventArgs.SingleEventArgs) Implements IForce.AfterXForceChange
+    Public Event AfterYForceChange(ByVal sender As Object, ByVal e As CommonEventArgs.SingleEventArgs) Implements IForce.AfterYForceChange
+    Public Event AfterZForceChange(ByVal sender As Object, ByVal e As CommonEventArgs.SingleEventArgs) Implements IForce.AfterZForceChange
+    Public Event BeforeForceChange(ByVal sender As Object, ByVal e As CommonBaseTypes.VectorChangeEventArgs) Implements IForce.BeforeForceChange
+    Public Event BeforeXForceChange(ByVal sender As Object, ByVal e As CommonEventArgs.SingleChangeEventArgs) Implements IForce.BeforeXForceChange
+    Public Event BeforeYForceChange(ByVal sender As Object, ByVal e As CommonEventArgs.SingleChangeEventArgs) Implements IForce.BeforeYForceChange
+    Public Event BeforeZForceChange(ByVal sender As Object, ByVal e As CommonEventArgs.SingleChangeEventArgs) Implements IForce.BeforeZForceChange
 
     ''' <summary>
     ''' Starts with a new Vector so the component getters and setters have one to work on.
@@ -36,7 +36,11 @@ Public Class ForceObject
         Me.mobjForce = New Vector
     End Sub
 
-    Property Force() As Vector
+    Public Sub New(ByVal X As Single, ByVal Y As Single, ByVal Z As Single)
+        Me.mobjForce = New Vector(X, Y, Z)
+    End Sub
+
+    Property Force() As Vector Implements IForce.Force
         Get
             Return Me.mobjForce
         End Get
@@ -74,7 +78,7 @@ Public Class ForceObject
     End Property
 
 
-    Property XForce() As Single Implements xSomatic.IForce.XForce
+    Property XForce() As Single Implements IForce.XForce
         Get
             Return Me.mobjForce.X
         End Get
@@ -105,7 +109,7 @@ Public Class ForceObject
         End Set
     End Property
 
-    Property YForce() As Single Implements xSomatic.IForce.YForce
+    Property YForce() As Single Implements IForce.YForce
         Get
             Return Me.mobjForce.Y
         End Get
@@ -134,7 +138,7 @@ Public Class ForceObject
         End Set
     End Property
 
-    Property ZForce() As Single Implements xSomatic.IForce.ZForce
+    Property ZForce() As Single Implements IForce.ZForce
         Get
             Return Me.mobjForce.Z
         End Get

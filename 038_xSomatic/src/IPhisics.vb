@@ -44,6 +44,9 @@ Public Interface IPhisics
     ''' have to marshal back to it.
     ''' </summary>
     Property Position() As CommonBaseTypes.Vector
+    Property XPosition() As Single
+    Property YPosition() As Single
+    Property ZPosition() As Single
 
 
     Event BeforeXAxisChange(ByVal sender As Object, ByVal e As CommonEventArgs.SingleChangeEventArgs)
@@ -66,6 +69,9 @@ Public Interface IPhisics
     ''' xSomatic neither reads nor writes Axis.
     ''' </summary>
     Property Axis() As CommonBaseTypes.Vector
+    Property XAxis() As Single
+    Property YAxis() As Single
+    Property ZAxis() As Single
 
 
     Event BeforeXAccelerationChange(ByVal sender As Object, ByVal e As CommonEventArgs.SingleChangeEventArgs)
@@ -89,6 +95,9 @@ Public Interface IPhisics
     ''' Acceleration.
     ''' </summary>
     Property Acceleration() As CommonBaseTypes.Vector
+    Property XAcceleration() As Single
+    Property YAcceleration() As Single
+    Property ZAcceleration() As Single
 
 
     Event BeforeMaxXAccelerationChange(ByVal sender As Object, ByVal e As CommonEventArgs.SingleChangeEventArgs)
@@ -112,6 +121,9 @@ Public Interface IPhisics
     ''' clamp inside its own setters.
     ''' </summary>
     Property MaxAcceleration() As CommonBaseTypes.Vector
+    Property MaxXAcceleration() As Single
+    Property MaxYAcceleration() As Single
+    Property MaxZAcceleration() As Single
 
 
     Event BeforeMinXAccelerationChange(ByVal sender As Object, ByVal e As CommonEventArgs.SingleChangeEventArgs)
@@ -134,6 +146,9 @@ Public Interface IPhisics
     ''' The same holds for the lower limit: no value is checked against it by the engine.
     ''' </summary>
     Property MinAcceleration() As CommonBaseTypes.Vector
+    Property MinXAcceleration() As Single
+    Property MinYAcceleration() As Single
+    Property MinZAcceleration() As Single
 
 
     Event BeforeXVelocityChange(ByVal sender As Object, ByVal e As CommonEventArgs.SingleChangeEventArgs)
@@ -158,6 +173,9 @@ Public Interface IPhisics
     ''' outright. On background runs all of this happens on the worker thread.
     ''' </summary>
     Property Velocity() As CommonBaseTypes.Vector
+    Property XVelocity() As Single
+    Property YVelocity() As Single
+    Property ZVelocity() As Single
 
 
     Event BeforeMaxXVelocityChange(ByVal sender As Object, ByVal e As CommonEventArgs.SingleChangeEventArgs)
@@ -181,6 +199,9 @@ Public Interface IPhisics
     ''' never reads it.
     ''' </summary>
     Property MaxVelocity() As CommonBaseTypes.Vector
+    Property MaxXVelocity() As Single
+    Property MaxYVelocity() As Single
+    Property MaxZVelocity() As Single
 
 
     Event BeforeMinXVelocityChange(ByVal sender As Object, ByVal e As CommonEventArgs.SingleChangeEventArgs)
@@ -203,6 +224,9 @@ Public Interface IPhisics
     ''' No minimum is applied by the engine either.
     ''' </summary>
     Property MinVelocity() As CommonBaseTypes.Vector
+    Property MinXVelocity() As Single
+    Property MinYVelocity() As Single
+    Property MinZVelocity() As Single
 
 
     Event BeforeWeightChange(ByVal sender As Object, ByVal e As CommonEventArgs.SingleChangeEventArgs)

@@ -45,7 +45,8 @@ Public Class xSomatic
 
      ''' <summary>
      ''' Tests each planned move against every other body. A body whose move is refused gets its
-     ''' velocity replaced and its entry removed, so UpdatePositions leaves it in place.
+     ''' velocity replaced and its current position as its planned one, so UpdatePositions leaves
+     ''' it in place.
      ''' </summary>
      Private Sub CheckForCollisions()
         ' Never assigned, so a stopped body receives Vector's default value as its velocity.
@@ -62,7 +63,7 @@ Public Class xSomatic
                     Dim objNew As Vector = o1r.NewPosition
                     If CheckForCollision(o1r.ObjectReference, objCurrent.X, objCurrent.Y, objCurrent.Z, objNew.X, objNew.Y, objNew.Z, o2r.ObjectReference) = True Then
                         o1r.ObjectReference.Velocity = objEmptyVector
-                        mobjNextPositions.Remove(o1r)
+                        o1r.NewPosition = objCurrent
                     End If
                 End If
                 ' Checked per pair so Halt acts quickly. Later pairs stay unchecked, and
@@ -226,14 +227,14 @@ Public Class xSomatic
         If Async = True Then
             mobjWorker.RunWorkerAsync()
         Else
-            ' Runs on the calling thread. SimulationCompleted is raised only for background
-            ' runs.
+            ' Runs on the calling thread; SimulationCompleted follows below.
             DoSimulation()
         End If
         Try
             ' For in-place runs this fires after the step has finished. For background runs
             ' the step may already be under way.
             RaiseEvent SimulationStarted(Me, New EventArgs)
+            If Not Async Then RaiseEvent SimulationCompleted(Me, New EventArgs)
         Catch
         End Try
     End Sub

@@ -26,14 +26,14 @@ Partial Public Class Gravity
     'By default Ticks are 1000 of a second. So approximately 0.01 of a second
     'Now lets say we decide that one tick of our clock = 3 or also known as
     'three thousands of a second.
-    Private mobjGravity As Force
+    Private mobjGravity As ForceObject
     Private mobjGround As Box3D
     Private mobjBalls As List(Of Ball3D)
     Const BALLRADIUS As Single = 10.0!
 
     Private mblnRunSimulation As Boolean = False
 
-    Public Overloads Sub Run()
+    Public Overloads Sub Run() Implements DXTTesterExt.IExample.Run
         DoInit()
         Dim PlayerCenter As New PointF(mobjForm.ClientSize.Width / 2, mobjForm.ClientSize.Height / 2)
         Dim ticNow As Long
@@ -115,7 +115,7 @@ Partial Public Class Gravity
         Dim objTimer As New lanlaFen.HiResolutionTimer
 
         'Originally G = 9.8 (m/s/s))
-        mobjGravity = New Force(0.0!, 0.000098!, 0.0!)
+        mobjGravity = New ForceObject(0.0!, 0.000098!, 0.0!)
 
         ' The ground spans the client area. The minus one puts its right and bottom edges on the
         ' last pixel, so an 800-wide client gives MaxX 799.
@@ -133,8 +133,8 @@ Partial Public Class Gravity
     End Sub
 
     Private Sub InitScene()
-        ' Space calls this too, so a reset clears the simulation, re-adds only the ground and
-        ' rebuilds the list with one ball.
+        ' Space calls this too, so a reset clears the simulation, re-adds the ground and gravity
+        ' and rebuilds the list with one ball.
         mobjPhisics.ClearSimulation()
         mobjBalls.Clear()
         ' The ball starts horizontally centred, 20 pixels from the top.
@@ -142,6 +142,20 @@ Partial Public Class Gravity
         Ball.Weight = 0.001
         mobjBalls.Add(Ball)
         mobjPhisics.AddToSimulation(mobjGround)
+        mobjPhisics.AddToSimulation(mobjGravity)
+        mobjPhisics.AddToSimulation(Ball)
+    End Sub
+
+    Private Sub SetupGeo()
+        ' The ball: a fan of triangles round its centre, BALLRADIUS wide, placed by the world matrix.
+        Const SEGMENTS As Integer = 16
+        Dim Vertices(SEGMENTS + 1) As CustomVertex.PositionColored
+        Vertices(0) = New CustomVertex.PositionColored(0, 0, 0, Color.White.ToArgb)
+        For i As Integer = 0 To SEGMENTS
+            Dim sngAngle As Single = CSng(i * 2 * Math.PI / SEGMENTS)
+            Vertices(i + 1) = New CustomVertex.PositionColored(CSng(Math.Cos(sngAngle)) * BALLRADIUS, CSng(Math.Sin(sngAngle)) * BALLRADIUS, 0, Color.White.ToArgb)
+        Next
+        DXTools.VertexBuffers.CreateVertexBuffer("Ball", Vertices(0).GetType, Vertices, Usage.None, Pool.Managed, PrimitiveType.TriangleFan)
     End Sub
 
     Private Sub Form_Click(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -184,15 +198,8 @@ Partial Public Class Gravity
 
     Private Sub mobjTimer_IntervalEllapsed(ByVal Ellapsed As Long)
         ' A new step starts only after the previous run has raised SimulationCompleted, so steps
-        ' never overlap. Gravity and the balls are added just before each run, while the ground is
-        ' added once in InitScene.
+        ' never overlap. The ground, gravity and the balls are added once in InitScene.
         If Not mobjPhisics.IsWorking And mblnRunSimulation Then
-            mobjPhisics.AddToSimulation(mobjGravity)
-
-            For Each Ball As Ball3D In mobjBalls
-                mobjPhisics.AddToSimulation(Ball)
-            Next
-
             ' The stopwatch times one simulation run and is stopped in the SimulationCompleted
             ' handler.
             mobjPhisicsSW.Reset()

@@ -228,6 +228,12 @@ Partial Public Class Rope
         ' both edges; its top is 50 above the bottom.
         mobjBoxes.Add(New RectangleF(-10, mobjForm.ClientSize.Height - 50, mobjForm.ClientSize.Width + 20, 20))
         mobjSelectedJoint = mobjRope(0)
+        MousePos = New Point(CInt(mobjSelectedJoint.Position.X), CInt(mobjSelectedJoint.Position.Y))
+        ' The joints start 30 apart; the rope may stretch to that and bunch to a third of it.
+        NormalLength = 30
+        MaxLength = NormalLength
+        MinLength = NormalLength / 3
+        mobjGravity = New Vector3(0, 0.1F, 0)
     End Sub
 
     Public Sub ApplyGravity()
@@ -288,6 +294,24 @@ Partial Public Class Rope
 #End Region
 
 #Region "Interface Implementation"
+
+    Private Sub Form_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        ' Dragging with the left button moves the selected joint.
+        If e.Button = MouseButtons.Left Then MousePos = e.Location
+    End Sub
+
+    Private Sub Form_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        ' The joint nearest the pointer becomes the selected one and is pinned there.
+        Dim sngNearest As Single = Single.MaxValue
+        For Each Joint In mobjRope
+            Dim sngDistance As Single = (Joint.Position - New Vector3(e.X, e.Y, 0)).Length
+            If sngDistance < sngNearest Then
+                sngNearest = sngDistance
+                mobjSelectedJoint = Joint
+            End If
+        Next
+        MousePos = e.Location
+    End Sub
 
     Private Sub Form_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
         mobjForm.Close()

@@ -385,10 +385,8 @@ Public Class StartupTask
         'create a search of all CodeFile Tags for this node.
         Dim Results As XmlNodeList = Node.SelectNodes(My.Resources.Tag_CodeFile)
 
-        'if results is nothing, then there were no codefile nodes,, so we will return a result of nothing
+        'if results is nothing, then there is no node list to read, so we will return a result of nothing
         If Results Is Nothing Then Return Nothing
-
-        If Results.Count = 0 Then Return Nothing
 
         'go thrugh all of the results, loading the content of the files refered to and adding it to our codes collections
         For Each item As XmlNode In Results

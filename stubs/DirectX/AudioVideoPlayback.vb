@@ -106,6 +106,11 @@ Namespace Microsoft.DirectX.AudioVideoPlayback
                 Return mdblDuration
             End Get
         End Property
+        Public ReadOnly Property Size() As Drawing.Size
+            Get
+                Return mobjSize
+            End Get
+        End Property
         Public ReadOnly Property DefaultSize() As Drawing.Size
             Get
                 Return mobjSize

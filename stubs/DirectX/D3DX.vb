@@ -464,14 +464,39 @@ Namespace Microsoft.DirectX.Direct3D
         Private mintPass As Integer = -1
         Private mblnBegun As Boolean
 
-        Private Sub New(ByVal Device As Device, ByVal Source As String)
+        Private Sub New(ByVal Device As Device, ByVal Source As String, ByVal IncludeFile As Include, ByVal BaseFolder As String)
             If Device Is Nothing Then Throw New ArgumentNullException("Device")
             mobjDevice = Device
+            Source = Expand(Source, IncludeFile, BaseFolder, 0)
             For Each m As Match In Regex.Matches(Source, "\btechnique\s+(\w+)", RegexOptions.IgnoreCase)
                 mobjTechniques.Add(m.Groups(1).Value)
             Next
             If mobjTechniques.Count > 0 Then mobjTechnique = EffectHandle.FromString(mobjTechniques(0))
         End Sub
+
+        ''' <summary>Puts the text of each #include in its place, read through IncludeFile or from BaseFolder.</summary>
+        Private Shared Function Expand(ByVal Source As String, ByVal IncludeFile As Include, ByVal BaseFolder As String, ByVal Depth As Integer) As String
+            If Depth > 16 Then Throw New InvalidCallException("Effect includes nest too deeply.")
+            Return Regex.Replace(Source, "^\s*#include\s*([""<])([^"">]+)["">]", _
+                Function(m As Match) As String
+                    Dim name As String = m.Groups(2).Value
+                    Dim text As String
+                    If IncludeFile IsNot Nothing Then
+                        Dim data As Stream = IncludeFile.Open(If(m.Groups(1).Value = "<", IncludeType.System, IncludeType.Local), name)
+                        If data Is Nothing Then Throw New InvalidCallException("Cannot open include file " & name)
+                        text = New StreamReader(data).ReadToEnd()
+                        IncludeFile.Close(data)
+                    Else
+                        Dim path As String = IO.Path.Combine(BaseFolder, name)
+                        If Not File.Exists(path) Then Throw New FileNotFoundException("Effect include file not found.", path)
+                        text = File.ReadAllText(path)
+                    End If
+                    Return Expand(text, IncludeFile, BaseFolder, Depth + 1)
+                End Function, RegexOptions.Multiline)
+        End Function
+        Private Shared Function Folder(ByVal File As String) As String
+            Return IO.Path.GetDirectoryName(IO.Path.GetFullPath(File))
+        End Function
 
         Private Shared Function ReadSource(ByVal Data As Stream) As String
             If Data Is Nothing Then Throw New ArgumentNullException("Data")
@@ -485,27 +510,27 @@ Namespace Microsoft.DirectX.Direct3D
         End Function
 
         Public Shared Function FromFile(ByVal Device As Device, ByVal SourceFile As String, ByVal IncludeFile As Include, ByVal SkipConstants As String, ByVal Flags As ShaderFlags, ByVal Pool As EffectPool) As Effect
-            Return New Effect(Device, ReadSource(SourceFile))
+            Return New Effect(Device, ReadSource(SourceFile), IncludeFile, Folder(SourceFile))
         End Function
         Public Shared Function FromFile(ByVal Device As Device, ByVal SourceFile As String, ByVal IncludeFile As Include, ByVal Flags As ShaderFlags, ByVal Pool As EffectPool) As Effect
-            Return New Effect(Device, ReadSource(SourceFile))
+            Return New Effect(Device, ReadSource(SourceFile), IncludeFile, Folder(SourceFile))
         End Function
         Public Shared Function FromFile(ByVal Device As Device, ByVal SourceFile As String, ByVal IncludeFile As Include, ByVal SkipConstants As String, ByVal Flags As ShaderFlags, ByVal Pool As EffectPool, ByRef CompilationErrors As String) As Effect
             CompilationErrors = ""
-            Return New Effect(Device, ReadSource(SourceFile))
+            Return New Effect(Device, ReadSource(SourceFile), IncludeFile, Folder(SourceFile))
         End Function
         Public Shared Function FromStream(ByVal Device As Device, ByVal Data As Stream, ByVal IncludeFile As Include, ByVal SkipConstants As String, ByVal Flags As ShaderFlags, ByVal Pool As EffectPool) As Effect
-            Return New Effect(Device, ReadSource(Data))
+            Return New Effect(Device, ReadSource(Data), IncludeFile, Environment.CurrentDirectory)
         End Function
         Public Shared Function FromStream(ByVal Device As Device, ByVal Data As Stream, ByVal IncludeFile As Include, ByVal Flags As ShaderFlags, ByVal Pool As EffectPool) As Effect
-            Return New Effect(Device, ReadSource(Data))
+            Return New Effect(Device, ReadSource(Data), IncludeFile, Environment.CurrentDirectory)
         End Function
         Public Shared Function FromStream(ByVal Device As Device, ByVal Data As Stream, ByVal IncludeFile As Include, ByVal SkipConstants As String, ByVal Flags As ShaderFlags, ByVal Pool As EffectPool, ByRef CompilationErrors As String) As Effect
             CompilationErrors = ""
-            Return New Effect(Device, ReadSource(Data))
+            Return New Effect(Device, ReadSource(Data), IncludeFile, Environment.CurrentDirectory)
         End Function
         Public Shared Function FromString(ByVal Device As Device, ByVal SourceData As String, ByVal IncludeFile As Include, ByVal SkipConstants As String, ByVal Flags As ShaderFlags, ByVal Pool As EffectPool) As Effect
-            Return New Effect(Device, SourceData)
+            Return New Effect(Device, SourceData, IncludeFile, Environment.CurrentDirectory)
         End Function
 
         Public ReadOnly Property Device() As Device

@@ -319,11 +319,12 @@ Namespace Microsoft.DirectX.Direct3D
                 Return mobjViewport
             End Get
             Set(ByVal value As Viewport)
+                ' A viewport reaching past the render target is cut to it.
                 Dim d As SurfaceDescription = mobjRenderTarget.Description
-                If value.X < 0 OrElse value.Y < 0 OrElse value.Width <= 0 OrElse value.Height <= 0 OrElse _
-                   value.X + value.Width > d.Width OrElse value.Y + value.Height > d.Height Then
-                    Throw New InvalidCallException("The viewport lies outside the render target.")
-                End If
+                value.X = Math.Max(0, value.X) : value.Y = Math.Max(0, value.Y)
+                value.Width = Math.Min(value.Width, d.Width - value.X)
+                value.Height = Math.Min(value.Height, d.Height - value.Y)
+                If value.Width <= 0 OrElse value.Height <= 0 Then Throw New InvalidCallException("The viewport lies outside the render target.")
                 mobjViewport = value
             End Set
         End Property

@@ -125,15 +125,12 @@ Namespace Microsoft.DirectX.DirectInput
         NonExclusive = 2
         Foreground = 4
         Background = 8
-        NoWindowsKey = 16
     End Enum
 
     Public Enum DeviceType
-        Device = 17
         Mouse = 18
         Keyboard = 19
         Joystick = 20
-        Gamepad = 21
     End Enum
 
     ''' <summary>
@@ -154,21 +151,12 @@ Namespace Microsoft.DirectX.DirectInput
     End Enum
 
     ''' <summary>
-    ''' Offsets into the joystick data: six axes, two sliders, four POV hats, then the buttons.
+    ''' Offsets into the joystick data: the axes, then one byte per button.
     ''' </summary>
     Public Enum JoystickOffset
         X = 0
         Y = 4
         Z = 8
-        Rx = 12
-        Ry = 16
-        Rz = 20
-        Slider0 = 24
-        Slider1 = 28
-        PointOfView0 = 32
-        PointOfView1 = 36
-        PointOfView2 = 40
-        PointOfView3 = 44
         Button0 = 48
     End Enum
 
@@ -182,13 +170,11 @@ Namespace Microsoft.DirectX.DirectInput
     Public Structure DeviceInstance
         Public InstanceGuid As Guid
         Public ProductGuid As Guid
-        Public InstanceName As String
         Public ProductName As String
         Public DeviceType As DeviceType
         Friend Sub New(ByVal Guid As Guid, ByVal Name As String, ByVal Type As DeviceType)
             InstanceGuid = Guid
             ProductGuid = Guid
-            InstanceName = Name
             ProductName = Name
             DeviceType = Type
         End Sub
@@ -204,11 +190,6 @@ Namespace Microsoft.DirectX.DirectInput
             mobjItems.Add(New DeviceInstance(SystemGuid.Keyboard, "Keyboard", DeviceType.Keyboard))
             mobjItems.Add(New DeviceInstance(SystemGuid.Mouse, "Mouse", DeviceType.Mouse))
         End Sub
-        Public ReadOnly Property Count() As Integer
-            Get
-                Return mobjItems.Count
-            End Get
-        End Property
         Public Function GetEnumerator() As IEnumerator(Of DeviceInstance) Implements IEnumerable(Of DeviceInstance).GetEnumerator
             Return mobjItems.GetEnumerator()
         End Function

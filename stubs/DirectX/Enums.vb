@@ -317,6 +317,7 @@ Namespace Microsoft.DirectX.Direct3D
         Diffuse = 0
         Current = 1
         TextureColor = 2
+        Texture = 2
         TFactor = 3
         Specular = 4
         Temp = 5

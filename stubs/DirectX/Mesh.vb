@@ -1,7 +1,7 @@
 ' Stand-in for Managed DirectX 9 (Microsoft.DirectX.Direct3D, D3DX meshes): a mesh keeps its vertices
 ' (in its vertex format's byte layout), indices and face attributes; Clone converts between vertex
-' formats; Torus builds real geometry; Intersect tests a ray against the faces. Meshes read from .x
-' files hold no geometry (the project ships blank placeholder .x files).
+' formats; Torus builds real geometry; Intersect tests a ray against the faces. Text .x files are read
+' for their meshes and materials.
 Imports System.IO
 Imports System.Runtime.InteropServices
 
@@ -92,24 +92,21 @@ Namespace Microsoft.DirectX.Direct3D
             End Get
         End Property
 
-        ''' <summary>The subsets: faces grouped by attribute id (or the table set on the mesh).</summary>
+        ''' <summary>The subsets: one per attribute id in use, in id order (or the table set on the mesh).</summary>
         Public Function GetAttributeTable() As AttributeRange()
             If mobjTable IsNot Nothing Then Return DirectCast(mobjTable.Clone(), AttributeRange())
-            Dim ranges As New List(Of AttributeRange)
-            Dim i As Integer = 0
-            Do While i < mintFaces
-                Dim r As New AttributeRange
-                r.AttributeId = mintAttributes(i)
-                r.FaceStart = i
-                Do While i < mintFaces AndAlso mintAttributes(i) = r.AttributeId
-                    i += 1
-                Loop
-                r.FaceCount = i - r.FaceStart
-                r.VertexStart = 0
-                r.VertexCount = mintVertices
-                ranges.Add(r)
-            Loop
-            Return ranges.ToArray()
+            Dim ranges As New SortedDictionary(Of Integer, AttributeRange)
+            For i As Integer = 0 To mintFaces - 1
+                Dim r As AttributeRange
+                If Not ranges.TryGetValue(mintAttributes(i), r) Then
+                    r.AttributeId = mintAttributes(i)
+                    r.FaceStart = i
+                    r.VertexCount = mintVertices
+                End If
+                r.FaceCount += 1
+                ranges(mintAttributes(i)) = r
+            Next
+            Return New List(Of AttributeRange)(ranges.Values).ToArray()
         End Function
         Public ReadOnly Property NumberAttributes() As Integer
             Get
@@ -166,6 +163,40 @@ Namespace Microsoft.DirectX.Direct3D
             Return copy
         End Function
 
+        ''' <summary>Whether a ray meets a face of the mesh (the nearest hit is reported).</summary>
+        Public Function Intersect(ByVal RayPos As Vector3, ByVal RayDir As Vector3) As Boolean
+            Dim hit As IntersectInformation
+            Return Intersect(RayPos, RayDir, hit)
+        End Function
+        Public Function Intersect(ByVal RayPos As Vector3, ByVal RayDir As Vector3, ByRef ClosestHit As IntersectInformation) As Boolean
+            Dim bytes As Byte() = VertexBytes()
+            Dim stride As Integer = FvfLayout.Stride(mobjFormat)
+            Dim found As Boolean = False
+            ClosestHit.Dist = Single.MaxValue
+            For f As Integer = 0 To mintFaces - 1
+                Dim p(2) As Vector3
+                For c As Integer = 0 To 2
+                    Dim o As Integer = FaceIndex(f, c) * stride
+                    p(c) = New Vector3(BitConverter.ToSingle(bytes, o), BitConverter.ToSingle(bytes, o + 4), BitConverter.ToSingle(bytes, o + 8))
+                Next
+                Dim e1 As Vector3 = Vector3.Subtract(p(1), p(0)), e2 As Vector3 = Vector3.Subtract(p(2), p(0))
+                Dim pv As Vector3 = Vector3.Cross(RayDir, e2)
+                Dim det As Single = Vector3.Dot(e1, pv)
+                If Math.Abs(det) < 0.000001F Then Continue For
+                Dim tv As Vector3 = Vector3.Subtract(RayPos, p(0))
+                Dim u As Single = Vector3.Dot(tv, pv) / det
+                If u < 0 OrElse u > 1 Then Continue For
+                Dim qv As Vector3 = Vector3.Cross(tv, e1)
+                Dim v As Single = Vector3.Dot(RayDir, qv) / det
+                If v < 0 OrElse u + v > 1 Then Continue For
+                Dim t As Single = Vector3.Dot(e2, qv) / det
+                If t >= 0 AndAlso t < ClosestHit.Dist Then
+                    found = True
+                    ClosestHit.FaceIndex = f : ClosestHit.U = u : ClosestHit.V = v : ClosestHit.Dist = t
+                End If
+            Next
+            Return found
+        End Function
         Public Overridable Sub Dispose() Implements IDisposable.Dispose
             mblnDisposed = True
         End Sub
@@ -194,8 +225,28 @@ Namespace Microsoft.DirectX.Direct3D
         End Function
         Public Shared Function FromStream(ByVal Stream As Stream, ByVal Options As MeshFlags, ByVal Device As Device, ByRef Materials As ExtendedMaterial()) As Mesh
             If Stream Is Nothing Then Throw New ArgumentNullException("Stream")
-            Materials = New ExtendedMaterial() {}
-            Return New Mesh(0, 0, Options, VertexFormats.Position Or VertexFormats.Normal Or VertexFormats.Texture1, Device)
+            Dim x As New XFileReader(New StreamReader(Stream).ReadToEnd())
+            Dim format As VertexFormats = VertexFormats.Position Or If(x.HasNormals, VertexFormats.Normal, 0) Or If(x.HasTexCoords, VertexFormats.Texture1, 0)
+            Dim m As New Mesh(x.Attributes.Count, x.Positions.Count, Options, format, Device)
+            Dim verts(x.Positions.Count - 1) As CustomVertex.PositionNormalTextured
+            For i As Integer = 0 To verts.Length - 1
+                verts(i) = New CustomVertex.PositionNormalTextured(x.Positions(i), x.Normals(i), x.TexCoords(i).X, x.TexCoords(i).Y)
+            Next
+            If verts.Length > 0 Then
+                m.mobjVB.SetData(FvfLayout.Relayout(RawData.ToBytes(verts), verts.Length, CustomVertex.PositionNormalTextured.Format, format), 0, LockFlags.None)
+            End If
+            For f As Integer = 0 To x.Attributes.Count - 1
+                m.SetFace(f, x.Faces(f * 3), x.Faces(f * 3 + 1), x.Faces(f * 3 + 2))
+                m.mintAttributes(f) = x.Attributes(f)
+            Next
+            ' A file without materials gets one default grey material.
+            If x.Materials.Count = 0 AndAlso x.Attributes.Count > 0 Then
+                Dim mat As New ExtendedMaterial
+                mat.Material3D.DiffuseColor = New ColorValue(0.5F, 0.5F, 0.5F)
+                x.Materials.Add(mat)
+            End If
+            Materials = x.Materials.ToArray()
+            Return m
         End Function
         Public Shared Function FromFile(ByVal Filename As String, ByVal Options As MeshFlags, ByVal Device As Device) As Mesh
             Dim materials As ExtendedMaterial() = Nothing
@@ -234,46 +285,191 @@ Namespace Microsoft.DirectX.Direct3D
             Next
             Return m
         End Function
-        Private Sub SetFace(ByVal Face As Integer, ByVal A As Integer, ByVal B As Integer, ByVal C As Integer)
+        Friend Sub SetFace(ByVal Face As Integer, ByVal A As Integer, ByVal B As Integer, ByVal C As Integer)
             Dim t As Type = mobjIB.Data.GetType().GetElementType()
             mobjIB.Data.SetValue(Convert.ChangeType(A, t), Face * 3)
             mobjIB.Data.SetValue(Convert.ChangeType(B, t), Face * 3 + 1)
             mobjIB.Data.SetValue(Convert.ChangeType(C, t), Face * 3 + 2)
         End Sub
 
-        ''' <summary>Whether a ray meets a face of the mesh (the nearest hit is reported).</summary>
-        Public Function Intersect(ByVal RayPos As Vector3, ByVal RayDir As Vector3) As Boolean
-            Dim hit As IntersectInformation
-            Return Intersect(RayPos, RayDir, hit)
+    End Class
+
+    ''' <summary>Sizes of flexible vertex formats.</summary>
+    Public Partial Class VertexInformation
+        Public Shared Function GetFormatSize(ByVal Format As VertexFormats) As Integer
+            Return FvfLayout.Stride(Format)
         End Function
-        Public Function Intersect(ByVal RayPos As Vector3, ByVal RayDir As Vector3, ByRef ClosestHit As IntersectInformation) As Boolean
-            Dim bytes As Byte() = VertexBytes()
-            Dim stride As Integer = FvfLayout.Stride(mobjFormat)
-            Dim found As Boolean = False
-            ClosestHit.Dist = Single.MaxValue
-            For f As Integer = 0 To mintFaces - 1
-                Dim p(2) As Vector3
-                For c As Integer = 0 To 2
-                    Dim o As Integer = FaceIndex(f, c) * stride
-                    p(c) = New Vector3(BitConverter.ToSingle(bytes, o), BitConverter.ToSingle(bytes, o + 4), BitConverter.ToSingle(bytes, o + 8))
+    End Class
+
+    ''' <summary>
+    ''' Reads text .x files: every Mesh object (its vertices, faces, MeshNormals, MeshTextureCoords
+    ''' and MeshMaterialList with Material and TextureFilename) goes into one mesh; frame transforms
+    ''' are not applied. Binary .x files give an empty mesh.
+    ''' </summary>
+    Friend Class XFileReader
+        Private Class XObject
+            Public Kind As String = ""
+            Public Numbers As New List(Of Double)
+            Public Strings As New List(Of String)
+            Public Children As New List(Of XObject)
+        End Class
+
+        Private mobjTokens As New List(Of String)
+        Private mintPos As Integer
+        Private mobjNamed As New Dictionary(Of String, XObject)(StringComparer.OrdinalIgnoreCase)
+
+        Public Positions As New List(Of Vector3)
+        Public Normals As New List(Of Vector3)
+        Public TexCoords As New List(Of Vector2)
+        Public Faces As New List(Of Integer)
+        Public Attributes As New List(Of Integer)
+        Public Materials As New List(Of ExtendedMaterial)
+        Public HasNormals, HasTexCoords As Boolean
+
+        Public Sub New(ByVal Source As String)
+            If Not Source.StartsWith("xof ") OrElse Source.Length < 16 OrElse Source.Substring(8, 4) <> "txt " Then Return
+            Dim m As Text.RegularExpressions.Match = Text.RegularExpressions.Regex.Match(Source.Substring(16), _
+                "(?://[^\n]*|#[^\n]*)|""(?<s>[^""]*)""|(?<t>[{};,])|(?<t>[^\s{};,""]+)")
+            Do While m.Success
+                If m.Groups("s").Success Then
+                    mobjTokens.Add("""" & m.Groups("s").Value)
+                ElseIf m.Groups("t").Success Then
+                    mobjTokens.Add(m.Groups("t").Value)
+                End If
+                m = m.NextMatch()
+            Loop
+            Dim top As New List(Of XObject)
+            Do While mintPos < mobjTokens.Count
+                Dim o As XObject = ReadObject()
+                If o IsNot Nothing Then top.Add(o)
+            Loop
+            For Each o As XObject In top
+                Collect(o)
+            Next
+        End Sub
+
+        ''' <summary>Kind [name] { numbers, strings, child objects, {references} }</summary>
+        Private Function ReadObject() As XObject
+            Dim o As New XObject
+            o.Kind = mobjTokens(mintPos) : mintPos += 1
+            If o.Kind = "{" Then
+                ' A reference to a named object: { Name }
+                Dim name As String = mobjTokens(mintPos)
+                mintPos += 2
+                If mobjNamed.ContainsKey(name) Then Return mobjNamed(name)
+                Return Nothing
+            End If
+            If mintPos < mobjTokens.Count AndAlso mobjTokens(mintPos) <> "{" Then
+                mobjNamed(mobjTokens(mintPos)) = o
+                mintPos += 1
+            End If
+            mintPos += 1
+            Do While mintPos < mobjTokens.Count AndAlso mobjTokens(mintPos) <> "}"
+                Dim t As String = mobjTokens(mintPos)
+                Dim value As Double
+                If t = ";" OrElse t = "," Then
+                    mintPos += 1
+                ElseIf t.StartsWith("""") Then
+                    o.Strings.Add(t.Substring(1)) : mintPos += 1
+                ElseIf Double.TryParse(t, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, value) Then
+                    o.Numbers.Add(value) : mintPos += 1
+                Else
+                    Dim child As XObject = ReadObject()
+                    If child IsNot Nothing Then o.Children.Add(child)
+                End If
+            Loop
+            mintPos += 1
+            Return o
+        End Function
+
+        Private Sub Collect(ByVal o As XObject)
+            If String.Equals(o.Kind, "Mesh", StringComparison.OrdinalIgnoreCase) Then
+                AddMesh(o)
+            Else
+                For Each c As XObject In o.Children
+                    Collect(c)
                 Next
-                Dim e1 As Vector3 = Vector3.Subtract(p(1), p(0)), e2 As Vector3 = Vector3.Subtract(p(2), p(0))
-                Dim pv As Vector3 = Vector3.Cross(RayDir, e2)
-                Dim det As Single = Vector3.Dot(e1, pv)
-                If Math.Abs(det) < 0.000001F Then Continue For
-                Dim tv As Vector3 = Vector3.Subtract(RayPos, p(0))
-                Dim u As Single = Vector3.Dot(tv, pv) / det
-                If u < 0 OrElse u > 1 Then Continue For
-                Dim qv As Vector3 = Vector3.Cross(tv, e1)
-                Dim v As Single = Vector3.Dot(RayDir, qv) / det
-                If v < 0 OrElse u + v > 1 Then Continue For
-                Dim t As Single = Vector3.Dot(e2, qv) / det
-                If t >= 0 AndAlso t < ClosestHit.Dist Then
-                    found = True
-                    ClosestHit.FaceIndex = f : ClosestHit.U = u : ClosestHit.V = v : ClosestHit.Dist = t
+            End If
+        End Sub
+
+        Private Sub AddMesh(ByVal o As XObject)
+            Dim n As List(Of Double) = o.Numbers
+            Dim baseVertex As Integer = Positions.Count
+            Dim firstFace As Integer = Attributes.Count
+            Dim count As Integer = CInt(n(0))
+            For i As Integer = 0 To count - 1
+                Positions.Add(New Vector3(CSng(n(1 + i * 3)), CSng(n(2 + i * 3)), CSng(n(3 + i * 3))))
+                Normals.Add(New Vector3)
+                TexCoords.Add(New Vector2)
+            Next
+            ' Faces of more than three corners are split into a fan; each triangle remembers its face.
+            Dim p As Integer = 1 + count * 3
+            Dim faceCount As Integer = CInt(n(p)) : p += 1
+            Dim triangleFace As New List(Of Integer)
+            For f As Integer = 0 To faceCount - 1
+                Dim corners As Integer = CInt(n(p))
+                For c As Integer = 1 To corners - 2
+                    Faces.Add(baseVertex + CInt(n(p + 1))) : Faces.Add(baseVertex + CInt(n(p + 1 + c))) : Faces.Add(baseVertex + CInt(n(p + 2 + c)))
+                    Attributes.Add(0)
+                    triangleFace.Add(f)
+                Next
+                p += corners + 1
+            Next
+            Dim firstMaterial As Integer = Materials.Count
+            For Each c As XObject In o.Children
+                Dim cn As List(Of Double) = c.Numbers
+                Select Case c.Kind.ToLowerInvariant()
+                    Case "meshnormals"
+                        HasNormals = True
+                        Dim nn As Integer = CInt(cn(0))
+                        Dim q As Integer = 1 + nn * 3
+                        Dim nf As Integer = CInt(cn(q)) : q += 1
+                        ' Each corner's normal goes to the corner's vertex.
+                        Dim vq As Integer = 1 + count * 3 + 1
+                        For f As Integer = 0 To Math.Min(nf, faceCount) - 1
+                            Dim corners As Integer = CInt(cn(q))
+                            For k As Integer = 0 To corners - 1
+                                Dim ni As Integer = CInt(cn(q + 1 + k))
+                                Normals(baseVertex + CInt(n(vq + 1 + k))) = New Vector3(CSng(cn(1 + ni * 3)), CSng(cn(2 + ni * 3)), CSng(cn(3 + ni * 3)))
+                            Next
+                            q += corners + 1
+                            vq += CInt(n(vq)) + 1
+                        Next
+                    Case "meshtexturecoords"
+                        HasTexCoords = True
+                        For i As Integer = 0 To Math.Min(CInt(cn(0)), count) - 1
+                            TexCoords(baseVertex + i) = New Vector2(CSng(cn(1 + i * 2)), CSng(cn(2 + i * 2)))
+                        Next
+                    Case "meshmateriallist"
+                        Dim faceIds As Integer = CInt(cn(1))
+                        For t As Integer = 0 To triangleFace.Count - 1
+                            Dim f As Integer = Math.Min(triangleFace(t), faceIds - 1)
+                            If f >= 0 Then Attributes(firstFace + t) = firstMaterial + CInt(cn(2 + f))
+                        Next
+                        For Each mat As XObject In c.Children
+                            Materials.Add(ToMaterial(mat))
+                        Next
+                End Select
+            Next
+        End Sub
+
+        Private Shared Function ToMaterial(ByVal o As XObject) As ExtendedMaterial
+            ' Material: face colour RGBA; power; specular RGB; emissive RGB; TextureFilename child.
+            Dim result As New ExtendedMaterial
+            Dim n As List(Of Double) = o.Numbers
+            If n.Count >= 11 Then
+                result.Material3D.DiffuseColor = New ColorValue(CSng(n(0)), CSng(n(1)), CSng(n(2)), CSng(n(3)))
+                result.Material3D.AmbientColor = result.Material3D.DiffuseColor
+                result.Material3D.SpecularSharpness = CSng(n(4))
+                result.Material3D.SpecularColor = New ColorValue(CSng(n(5)), CSng(n(6)), CSng(n(7)))
+                result.Material3D.EmissiveColor = New ColorValue(CSng(n(8)), CSng(n(9)), CSng(n(10)))
+            End If
+            For Each c As XObject In o.Children
+                If String.Equals(c.Kind, "TextureFilename", StringComparison.OrdinalIgnoreCase) AndAlso c.Strings.Count > 0 Then
+                    result.TextureFilename = c.Strings(0)
                 End If
             Next
-            Return found
+            Return result
         End Function
     End Class
 

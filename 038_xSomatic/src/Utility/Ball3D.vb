@@ -11,21 +11,21 @@ Namespace Utility
 Public Class Ball3D
     Inherits PhisicsObject
     Implements ICollisionSphere3D
-    Public Event AfterRadiusChanged Implements ICollisionSphere.AfterRadiusChanged
-    Public Event AfterStyleChanged Implements ICollision.AfterStyleChanged
+    Public Event AfterRadiusChanged As ICollisionSphere.AfterRadiusChangedEventHandler Implements ICollisionSphere.AfterRadiusChanged
+    Public Event AfterStyleChanged As ICollision.AfterStyleChangedEventHandler Implements ICollision.AfterStyleChanged
     ''' <summary>
     ''' These are private, so callers can subscribe to the centre-change events only through an
     ''' ICollisionSphere3D reference.
     ''' </summary>
-    Private Event AfterCollisionSphereCenterXChanged Implements ICollisionSphere3D.AfterXChanged
-    Private Event AfterCollisionSphereCenterYChanged Implements ICollisionSphere3D.AfterYChanged
-    Private Event AfterCollisionSphereCenterZChanged Implements ICollisionSphere3D.AfterZChanged
+    Private Event AfterCollisionSphereCenterXChanged As ICollisionSphere3D.AfterXChangedEventHandler Implements ICollisionSphere3D.AfterXChanged
+    Private Event AfterCollisionSphereCenterYChanged As ICollisionSphere3D.AfterYChangedEventHandler Implements ICollisionSphere3D.AfterYChanged
+    Private Event AfterCollisionSphereCenterZChanged As ICollisionSphere3D.AfterZChangedEventHandler Implements ICollisionSphere3D.AfterZChanged
     
-    Public Event BeforeRadiusChanged Implements ICollisionSphere.BeforeRadiusChanged
-    Public Event BeforeStyleChanged Implements ICollision.BeforeStyleChanged
-    Private Event BeforeCollisionSphereCenterXChanged Implements ICollisionSphere3D.BeforeXChanged
-    Private Event BeforeCollisionSphereCenterYChanged Implements ICollisionSphere3D.BeforeYChanged
-    Private Event BeforeCollisionSphereCenterZChanged Implements ICollisionSphere3D.BeforeZChanged
+    Public Event BeforeRadiusChanged As ICollisionSphere.BeforeRadiusChangedEventHandler Implements ICollisionSphere.BeforeRadiusChanged
+    Public Event BeforeStyleChanged As ICollision.BeforeStyleChangedEventHandler Implements ICollision.BeforeStyleChanged
+    Private Event BeforeCollisionSphereCenterXChanged As ICollisionSphere3D.BeforeXChangedEventHandler Implements ICollisionSphere3D.BeforeXChanged
+    Private Event BeforeCollisionSphereCenterYChanged As ICollisionSphere3D.BeforeYChangedEventHandler Implements ICollisionSphere3D.BeforeYChanged
+    Private Event BeforeCollisionSphereCenterZChanged As ICollisionSphere3D.BeforeZChangedEventHandler Implements ICollisionSphere3D.BeforeZChanged
     
     ''' <summary>
     ''' WithEvents wires the Handles methods below to whatever object is assigned here. A subclass

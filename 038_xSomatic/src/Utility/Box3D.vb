@@ -48,17 +48,12 @@ Namespace Utility
             MyBase.New()
         End Sub
         ''' <summary>
-        ''' The bounds are stored exactly as given. MinX larger than MaxX is accepted, and the
-        ''' object's own position is not changed to match the box.
+        ''' The bounds are stored as given, a reversed pair swapped, and the object's own position
+        ''' is not changed to match the box.
         ''' </summary>
         Public Sub New(ByVal MinX As Single, ByVal MinY As Single, ByVal MinZ As Single, ByVal MaxX As Single, ByVal MaxY As Single, ByVal MaxZ As Single)
             Me.New()
-            mobjBox.MinX = MinX
-            mobjBox.MinY = MinY
-            mobjBox.MinZ = MinZ
-            mobjBox.MaxX = MaxX
-            mobjBox.MaxY = MaxY
-            mobjBox.MaxZ = MaxZ
+            mobjBox = New CollisionBox3D(MinX, MinY, MinZ, MaxX, MaxY, MaxZ)
         End Sub
         ''' <summary>
         ''' The null checks run after the base object and the box already exist. Bounds are copied
@@ -68,12 +63,7 @@ Namespace Utility
             Me.New()
             If Min Is Nothing Then Throw New ArgumentNullException("Min")
             If Max Is Nothing Then Throw New ArgumentNullException("Max")
-            mobjBox.MinX = Min.X
-            mobjBox.MinY = Min.Y
-            mobjBox.MinZ = Min.Z
-            mobjBox.MaxX = Max.X
-            mobjBox.MaxY = Max.Y
-            mobjBox.MaxZ = Max.Z
+            mobjBox = New CollisionBox3D(Min.X, Min.Y, Min.Z, Max.X, Max.Y, Max.Z)
         End Sub
         Public Sub New(ByVal Style As CollisionStyle)
             Me.New()
@@ -93,12 +83,7 @@ Namespace Utility
             Me.New()
             If Min Is Nothing Then Throw New ArgumentNullException("Min")
             If Max Is Nothing Then Throw New ArgumentNullException("Max")
-            mobjBox.MinX = Min.X
-            mobjBox.MinY = Min.Y
-            mobjBox.MinZ = Min.Z
-            mobjBox.MaxX = Max.X
-            mobjBox.MaxY = Max.Y
-            mobjBox.MaxZ = Max.Z
+            mobjBox = New CollisionBox3D(Min.X, Min.Y, Min.Z, Max.X, Max.Y, Max.Z)
             mobjBox.Style = Style
         End Sub
 #End Region

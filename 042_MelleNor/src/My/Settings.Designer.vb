@@ -15,7 +15,7 @@ Friend NotInheritable Class Settings
         End Get
     End Property
 
-    <Global.System.Configuration.UserScopedSettingAttribute(), Global.System.Configuration.DefaultSettingValueAttribute("<?xml version=""1.0"" encoding=""utf-16""?><ArrayOfString xmlns:xsi=""http://www.w3.org/2001/XMLSchema-instance"" xmlns:xsd=""http://www.w3.org/2001/XMLSchema""><string>System.dll</string><string>System.Drawing.dll</string><string>System.Windows.Forms.dll</string><string>System.Xml.dll</string><string>Microsoft.VisualBasic.dll</string><string>MelleNor.exe</string><string>xCoreEngine.dll</string><string>xGameConsole.dll</string></ArrayOfString>")> _
+    <Global.System.Configuration.UserScopedSettingAttribute(), Global.System.Configuration.DefaultSettingValueAttribute("<?xml version=""1.0"" encoding=""utf-16""?><ArrayOfString xmlns:xsi=""http://www.w3.org/2001/XMLSchema-instance"" xmlns:xsd=""http://www.w3.org/2001/XMLSchema""><string>System.dll</string><string>System.Drawing.dll</string><string>System.Windows.Forms.dll</string><string>System.Xml.dll</string><string>Microsoft.VisualBasic.dll</string><string>MelleNor.exe</string><string>xCoreEngine.dll</string><string>xGameConsole.dll</string><string>xFrippery.dll</string><string>CommonBaseTypes.dll</string><string>CommonEventArgs.dll</string></ArrayOfString>")> _
     Public Property AutoReferences() As Global.System.Collections.Specialized.StringCollection
         Get
             Return CType(Me("AutoReferences"), Global.System.Collections.Specialized.StringCollection)
