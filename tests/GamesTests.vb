@@ -4,12 +4,15 @@ Imports NUnit.Framework
 <TestFixture>
 Public Class GamesTests
 
-    ' Plays 001's game as its MainForm does; OnStartedUp runs once the StartUp task has removed
-    ' itself. Should the game not stop by then, it is halted after 150 frames.
+    ' Plays 001's game as its MainForm does; OnStartedUp runs at the first frame drawn after the
+    ' StartUp task has removed itself. Should the game not stop by then, it is halted after 150
+    ' frames.
     Private Function PlayUntilStartedUp(ByVal OnStartedUp As Action(Of PrireVel.PrireVel)) As PrireVel.PrireVel
         Dim objGame As New PrireVel.PrireVel()
-        AddHandler objGame.Events.TaskRemoved, Sub(S, E) If TypeOf E.Value Is PrireVel.StartUp Then OnStartedUp(objGame)
-        AddHandler objGame.Events.AfterRender, Sub(S, E) If objGame.GetTotalFramesRendered > 150 Then objGame.Halt(True)
+        AddHandler objGame.Events.AfterRender, Sub(S, E)
+                                                   If Not objGame.GetTasks().OfType(Of PrireVel.StartUp).Any() Then OnStartedUp(objGame)
+                                                   If objGame.GetTotalFramesRendered > 150 Then objGame.Halt(True)
+                                               End Sub
         objGame.PlayTheGame()
         Return objGame
     End Function
@@ -21,8 +24,7 @@ Public Class GamesTests
             Assert.AreEqual(640, objGame.GameForm.ClientSize.Width)
             Assert.IsTrue(DirectCast(objGame.Renderer, PrireVel.DXRenderer).IsInitilized)
             Assert.AreEqual(New String() {"GetPlayerInput", "UpdatePhisics"}, _
-                Array.ConvertAll(objGame.GetTasks(IxdaTra.EngineTaskPriority.High), Function(T) T.GetType.Name))
-            Assert.AreEqual(2, objGame.TotalTaskCount)
+                Array.ConvertAll(objGame.GetTasks(), Function(T) T.GetType.Name))
             Assert.AreEqual(New String() {"Completing startup ...", "Adding Engine Tasks ...", "Loading Game File ...", "Loading console commands ..."}, _
                 objGame.Console.Entries.Cast(Of String).ToArray())
             Assert.IsFalse(objGame.Console.IsVisible)

@@ -83,7 +83,7 @@ Public Class HostTests
             Dim intBox As Integer = Send(objForm, "OnKeyDown", New KeyEventArgs(Keys.Space))
             Dim intLine As Integer = Send(objForm, "OnKeyDown", New KeyEventArgs(Keys.Space))
             Dim intPoint As Integer = Send(objForm, "OnKeyDown", New KeyEventArgs(Keys.Space))
-            Dim intOutside As Integer = Send(objForm, "OnMouseMove", New MouseEventArgs(MouseButtons.Left, 0, -50, -50, 0))
+            Dim intOutside As Integer = Send(objForm, "OnMouseMove", New MouseEventArgs(MouseButtons.Left, 0, -150, -150, 0))
             Assert.AreEqual(1000, intAll)
             Assert.That(intBox, [Is].GreaterThan(intLine).And.GreaterThan(intPoint).And.LessThan(1000))
             Assert.That(intLine, [Is].GreaterThan(0))

@@ -160,7 +160,7 @@ Public Class PrireVel
 		Me.Timer = new lanlaFen.Timer
 		
 		'Give the engine some work to do. It expects something after all.
-		AddTask(new StartUp(Me), EngineTaskPriority.A_write)
+		AddTask(new StartUp(Me), EngineTaskPriority.MustExecute)
 		
 		'Create the renderer
 		Dim objNewRenderer As New DXRenderer(Me)

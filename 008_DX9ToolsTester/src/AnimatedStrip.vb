@@ -145,7 +145,8 @@ Public Class AnimatedStrip
 				mobjForm.Close()
 
 			Case Keys.Space
-				mobjAni.Reset(Now.Ticks)
+				' The same clock Run updates the bindings with.
+				mobjAni.Reset(mobjTimer.GetTimeInfo(TimeInformation.ElapsedTime))
 
 			Case Keys.O
 				mobjAni.TryGetValue("Left", L)

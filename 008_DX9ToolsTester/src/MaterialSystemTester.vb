@@ -57,6 +57,7 @@ Public Class MaterialSystemTester
 
         strTemp = My.Computer.FileSystem.CurrentDirectory
         strTemp = My.Computer.FileSystem.GetParentPath(strTemp)
+        My.Computer.FileSystem.CurrentDirectory = strTemp
 
         mobjMatSys = Nothing
 
@@ -80,9 +81,9 @@ Public Class MaterialSystemTester
 
         mobjMatSys = New xMaterialSystem.MaterialSystem(GetCurrentD3DDevice)
 
-        ' This path is relative and the change is process-wide, so a second DoInit would look for
-        ' Media inside Media. Include files opened by StreamReader below are also resolved against
-        ' this directory.
+        ' This path is relative and the change is process-wide, until DoCleanUp goes back to the
+        ' parent. Include files opened by StreamReader below are also resolved against this
+        ' directory.
         My.Computer.FileSystem.CurrentDirectory = "Media"
         mobjMatSys.LoadEffect("Effects.xml", ShaderFlags.None)
         mobjMatSys.LoadMaterial("Materials.xml")

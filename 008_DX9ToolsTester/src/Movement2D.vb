@@ -72,6 +72,28 @@ Public Class Movement2D
 
 #Region " Class level methods "
 
+    ''' <summary>
+    ''' The mouse and keyboard are read through DirectInput, shared with Windows; the object and the
+    ''' mouse marker start in the middle of the window.
+    ''' </summary>
+    Protected Overrides Sub DoInit(Optional ByVal Windowed As Boolean = True, Optional ByVal Software As Boolean = False, Optional ByVal Depth As DepthFormat = DepthFormat.D16)
+        MyBase.DoInit(Windowed, Software, Depth)
+        mobjForm.Text = GetName() & " Example"
+
+        InitMouse("Mouse", True)
+        SetMouseCooperativeLevel(mobjForm, CooperativeLevelFlags.NonExclusive Or CooperativeLevelFlags.Background)
+        AcquireMouse()
+
+        InitKeyboard("KB", True)
+        SetKBCooperativeLevel(mobjForm, CooperativeLevelFlags.NonExclusive Or CooperativeLevelFlags.Background)
+        AcquireKeyboard()
+
+        Pos = New Vector3(mobjForm.ClientSize.Width \ 2, mobjForm.ClientSize.Height \ 2, 0)
+        mxx = Pos.X
+        mxy = Pos.Y
+        SetMousePosition(mxx, mxy)
+    End Sub
+
     Protected Overrides Sub DoCleanUp()
         ' Mouse and keyboard are shut down before the base cleanup.
         ShutDownMouse()

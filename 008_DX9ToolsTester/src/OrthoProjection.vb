@@ -59,6 +59,24 @@ Public Class OrthoProjection
 		GraphicsHelpers.SetWorldMatrix(matWorld)
 	End Sub
 
+	''' <summary>
+	''' The quad starts as a 200 pixel square; the first scene is begun here, since Run's loop
+	''' begins each next scene at its end.
+	''' </summary>
+	Protected Overrides Sub DoInit(Optional ByVal Windowed As Boolean = True, Optional ByVal Software As Boolean = False, Optional ByVal Depth As DepthFormat = DepthFormat.D16)
+		MyBase.DoInit(Windowed, Software, Depth)
+		mobjForm.Text = GetName() & " Example"
+		AddHandler mobjForm.MouseMove, AddressOf Form_MouseMove
+
+		Textures.AddTexture("CBX", LoadResourceImage("CBX.png", "DX9Tools_Tester."))
+		Lights.EnableLighting(False)
+		Graphics.SetCullMode(Cull.None)
+		Rect = New Rectangle(100, 100, 200, 200)
+		SetupGeo()
+
+		Graphics.BeginScene(True)
+	End Sub
+
 	Protected Overrides Sub DoCleanUp()
 		RemoveHandler mobjForm.MouseMove, AddressOf Form_MouseMove
 		MyBase.DoCleanUp()

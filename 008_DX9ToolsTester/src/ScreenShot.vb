@@ -181,6 +181,36 @@ Partial Public Class ScreenShot
         End Select
     End Sub
 #Region " Private Methods "
+    ''' <summary>
+    ''' "Brush" is a unit square with texture coordinates 0 to 1, scaled to the background and to
+    ''' the character when drawn. The background is 2048 by 1200 and the character 64 by 64; the
+    ''' view starts as R resets it and the character in the middle of the window. The timer
+    ''' scrolls about 30 times a second.
+    ''' </summary>
+    Protected Overrides Sub DoInit(Optional ByVal Windowed As Boolean = True, Optional ByVal Software As Boolean = False, Optional ByVal Depth As DX.Direct3D.DepthFormat = DX.Direct3D.DepthFormat.D16)
+        MyBase.DoInit(Windowed, Software, Depth)
+        mobjForm.Text = GetName() & " Example"
+        AddHandler mobjForm.MouseMove, AddressOf Me.Form_MouseMove
+        AddHandler mobjForm.KeyDown, AddressOf Me.Form_KeyDown
+
+        Textures.AddTexture("Back", LoadResourceImage("Back.png", "DX9Tools_Tester."))
+        Textures.AddTexture("Char", LoadResourceImage("CBX.png", "DX9Tools_Tester."))
+        Dim Verts() As DX.Direct3D.CustomVertex.PositionTextured = {New DX.Direct3D.CustomVertex.PositionTextured(0, 0, 1, 0, 0), _
+            New DX.Direct3D.CustomVertex.PositionTextured(1, 0, 1, 1, 0), New DX.Direct3D.CustomVertex.PositionTextured(1, 1, 1, 1, 1), _
+            New DX.Direct3D.CustomVertex.PositionTextured(0, 1, 1, 0, 1)}
+        DXTools.VertexBuffers.CreateVertexBuffer("Brush", GetType(DX.Direct3D.CustomVertex.PositionTextured), Verts, DX.Direct3D.Usage.None, DX.Direct3D.Pool.Managed, DX.Direct3D.PrimitiveType.TriangleFan)
+        Lights.EnableLighting(False)
+        Graphics.SetCullMode(DX.Direct3D.Cull.None)
+
+        BackgroundSize = New Size(2048, 1200)
+        CharacterSize = New Size(64, 64)
+        mView = New DX.Vector2(-(BackgroundSize.Width / 2.0F), mobjForm.ClientSize.Height / 2.0F - BackgroundSize.Height / 2.0F)
+        MousePos = New DX.Vector2(mobjForm.ClientSize.Width / 2.0F, mobjForm.ClientSize.Height / 2.0F)
+        mobjTimer = New Timers.IntervalUpdate(System.TimeSpan.FromMilliseconds(33).Ticks)
+
+        GraphicsHelpers.SetProjectionMatrix(mobjForm.ClientRectangle, 0, 10000)
+    End Sub
+
     Protected Overrides Sub DoCleanUp()
         ' Setting the WithEvents field to Nothing also detaches Timer_IntervalEllapsed.
         mobjTimer.Dispose()

@@ -79,6 +79,36 @@ Public Class VertexBlend
     GraphicsHelpers.SetTransform(TransformType.World1, lobjMatrix)
   End Sub
 
+  ''' <summary>
+  ''' "VB" is a 200 by 40 band round the origin, ten quads as a triangle strip. Each vertex weighs
+  ''' the world matrix by Blend1 and World1 by Blend2 (the two add up to 1): the left end follows
+  ''' the world matrix alone, the right end only half, so turning World1 bends the band.
+  ''' </summary>
+  Protected Overrides Sub DoInit(Optional ByVal Windowed As Boolean = True, Optional ByVal Software As Boolean = False, Optional ByVal Depth As DepthFormat = DepthFormat.D16)
+    MyBase.DoInit(Windowed, Software, Depth)
+    mobjForm.Text = GetName() & " Example"
+    AddHandler mobjForm.MouseMove, AddressOf Form_MouseMove
+    AddHandler mobjForm.KeyDown, AddressOf Form_KeyDown
+
+    Dim Verts(21) As Vertex
+    For Cnt As Integer = 0 To 10
+      For Side As Integer = 0 To 1
+        With Verts(Cnt * 2 + Side)
+          .Position = New Vector3(Cnt * 20 - 100, Side * 40 - 20, 1)
+          .Blend2 = Cnt / 20.0F
+          .Blend1 = 1 - .Blend2
+          .Color = If(Side = 0, Drawing.Color.Orange, Drawing.Color.Cyan).ToArgb
+        End With
+      Next
+    Next
+    DXTools.VertexBuffers.CreateVertexBuffer("VB", GetType(Vertex), Verts, Usage.None, Pool.Managed, PrimitiveType.TriangleStrip)
+
+    Lights.EnableLighting(False)
+    Graphics.SetCullMode(Cull.None)
+    Graphics.GetCurrentD3DDevice.RenderState.VertexBlend = Microsoft.DirectX.Direct3D.VertexBlend.TwoWeights
+    Rect = New System.Drawing.Rectangle(211, 213, 200, 40)
+  End Sub
+
   Protected Overrides Sub DoCleanUp()
     RemoveHandler mobjForm.MouseMove, AddressOf Form_MouseMove
     RemoveHandler mobjForm.KeyDown, AddressOf Form_KeyDown

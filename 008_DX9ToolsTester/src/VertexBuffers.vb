@@ -35,6 +35,24 @@ Public Class VertexBuffers
     DoCleanUp()
   End Sub
 
+  ''' <summary>
+  ''' "VertBuffer" is a unit square from the origin with a colour at each corner, which Run scales to
+  ''' 300 by 200.
+  ''' </summary>
+  Protected Overrides Sub DoInit(Optional ByVal Windowed As Boolean = True, Optional ByVal Software As Boolean = False, Optional ByVal Depth As DepthFormat = DepthFormat.D16)
+    MyBase.DoInit(Windowed, Software, Depth)
+    mobjForm.Text = GetName() & " Example"
+    AddHandler mobjForm.Click, AddressOf Form_Click
+    AddHandler mobjForm.KeyDown, AddressOf Form_KeyDown
+
+    Dim Verts() As CustomVertex.PositionColored = {New CustomVertex.PositionColored(0, 0, 1, Drawing.Color.Red.ToArgb), _
+      New CustomVertex.PositionColored(1, 0, 1, Drawing.Color.Lime.ToArgb), New CustomVertex.PositionColored(1, 1, 1, Drawing.Color.Blue.ToArgb), _
+      New CustomVertex.PositionColored(0, 1, 1, Drawing.Color.Yellow.ToArgb)}
+    DXTools.VertexBuffers.CreateVertexBuffer("VertBuffer", GetType(CustomVertex.PositionColored), Verts, Usage.None, Pool.Managed, PrimitiveType.TriangleFan)
+    Lights.EnableLighting(False)
+    Graphics.SetCullMode(Cull.None)
+  End Sub
+
   Protected Overrides Sub DoCleanUp()
     If Not mobjForm Is Nothing Then
       RemoveHandler mobjForm.Click, AddressOf Form_Click

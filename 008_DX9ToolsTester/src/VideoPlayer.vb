@@ -49,9 +49,9 @@ Public Class VideoPlayer
         AddHandler mobjForm.Click, AddressOf Form_Click
         AddHandler mobjForm.KeyDown, AddressOf Form_KeyDown
 
-        ' The path is relative to the working directory; False keeps the video from starting on
-        ' load.
-        Vid = New Video("..\Media\VBNET.avi", False)
+        ' The path is relative to the working directory, the program's folder, where the build puts
+        ' Media; False keeps the video from starting on load.
+        Vid = New Video(IO.Path.Combine("Media", "VBNET.avi"), False)
 
         Dim Pic As New PictureBox()
         mobjForm.Controls.Add(Pic)
@@ -79,10 +79,10 @@ Public Class VideoPlayer
 
         Select Case e.KeyCode
 
-            ' Space only switches between playing and paused; a stopped video stays stopped.
+            ' Space pauses a playing video and plays a paused or stopped one.
             Case Keys.Space
                 'Pause
-                If Vid.Playing Then Vid.Pause() Else If Vid.Paused Then Vid.Play()
+                If Vid.Playing Then Vid.Pause() Else Vid.Play()
             Case Keys.S
                 'Stop
                 Vid.Stop()

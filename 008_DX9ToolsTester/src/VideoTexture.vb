@@ -60,6 +60,31 @@ Public Class VideoTexture
     MyBase.DoCleanUp()
   End Sub
 
+  ''' <summary>
+  ''' The video plays onto textures that RTT copies into Tex; the quad spans 1 to 5 by 1 to 7, which
+  ''' Run's scaling makes a 400 by 300 picture from 100, 50.
+  ''' </summary>
+  Protected Overrides Sub DoInit(Optional ByVal Windowed As Boolean = True, Optional ByVal Software As Boolean = False, Optional ByVal Depth As DepthFormat = DepthFormat.D16)
+    MyBase.DoInit(Windowed, Software, Depth)
+    mobjForm.Text = GetName() & " Example"
+    AddHandler mobjForm.Click, AddressOf Form_Click
+    AddHandler mobjForm.KeyDown, AddressOf Form_KeyDown
+
+    Dim lintWhite As Integer = Drawing.Color.White.ToArgb
+    Verts(0) = New CustomVertex.PositionColoredTextured(1, 1, 1, lintWhite, 0, 0)
+    Verts(1) = New CustomVertex.PositionColoredTextured(5, 1, 1, lintWhite, 1, 0)
+    Verts(2) = New CustomVertex.PositionColoredTextured(5, 7, 1, lintWhite, 1, 1)
+    Verts(3) = New CustomVertex.PositionColoredTextured(1, 7, 1, lintWhite, 0, 1)
+    Lights.EnableLighting(False)
+    Graphics.SetCullMode(Cull.None)
+
+    ' Relative to the working directory, the program's folder, as in VideoPlayer.
+    Vid = New Video(IO.Path.Combine("Media", "VBNET.avi"), False)
+    AddHandler Vid.TextureReadyToRender, AddressOf Me.RTT
+    Vid.RenderToTexture(Graphics.GetCurrentD3DDevice)
+    Vid.Play()
+  End Sub
+
   Private Sub RTT(ByVal Sender As Object, ByVal e As TextureRenderEventArgs)
     Dim lDesc As SurfaceDescription = e.Texture.GetSurfaceLevel(0).Description()
     ' Created once, sized from the first frame; later frames are copied into that same texture.
@@ -74,10 +99,10 @@ Public Class VideoTexture
   Private Sub Form_KeyDown(ByVal sender As Object, ByVal e As Windows.Forms.KeyEventArgs)
     Select Case e.KeyCode
       Case Keys.Space
-        ' When stopped the video is neither playing nor paused, so Space does nothing.
+        ' Space pauses a playing video and plays a paused or stopped one.
         If Vid.Playing Then
           Vid.Pause()
-        ElseIf Vid.Paused Then
+        Else
           Vid.Play()
         End If
       Case Keys.S

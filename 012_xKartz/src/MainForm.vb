@@ -9,6 +9,8 @@ Public Class MainForm
         Me.Hide()
         Dim _game As New Blockanoidz()
         _game.PlayTheGame()
+        ' Dispose closes the game's window and releases its device, as 001's menu does.
+        _game.Dispose()
 
         _game = Nothing
 

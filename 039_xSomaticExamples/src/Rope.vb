@@ -90,14 +90,14 @@ Partial Public Class Rope
 #Region "Event Handlers"
 
     ''' <summary>
-    ''' The test uses the segment from the current position along the velocity, which is the
-    ''' step UpdateRope takes, not the actual requested move.
+    ''' The test uses the segment from the current position to the requested one, so a joint is
+    ''' stopped at a box whichever way it is moved: by its velocity, the rope or the mouse.
     ''' </summary>
     Private Sub JointPositionChanged(ByVal Sender As Object, ByVal e As VectorChangeEventArgs)
         Dim objJoint As Joint = CType(Sender, Joint)
         Dim X, Y As Single
         For Each Box In mobjBoxes
-            If Collision2D.LineRect(e.CurrentValue.X, e.CurrentValue.Y, e.CurrentValue.X + objJoint.Velocity.X, e.CurrentValue.Y + objJoint.Velocity.Y, Box.Left, Box.Top, Box.Right, Box.Bottom, _
+            If Collision2D.LineRect(e.CurrentValue.X, e.CurrentValue.Y, e.NewValue.X, e.NewValue.Y, Box.Left, Box.Top, Box.Right, Box.Bottom, _
             X, Y, False) Then
                 Dim Rotation As Single = MathHelpers2.GetRotationInRadians(X, Y, e.CurrentValue.X, e.CurrentValue.Y)
                 'adjust the current position to keep it away from the collision point
@@ -122,7 +122,8 @@ Partial Public Class Rope
         DoInit()
         While mobjForm.Created
             ' The selected joint is pinned to the mouse every frame, so it anchors the rope
-            ' against gravity and RelaxRope.
+            ' against gravity and RelaxRope; held there, it gathers no speed.
+            mobjSelectedJoint.Velocity = Vector3.Empty
             mobjSelectedJoint.Position = New Vector3(MousePos.X, MousePos.Y, 0)
             ' Physics only runs from the timer callbacks here, so its rate is set by the
             ' intervals in DoInit, not by the frame rate.

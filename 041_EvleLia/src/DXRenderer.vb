@@ -270,7 +270,7 @@ Public Class DXRenderer
 			' Clips the text to the control's screen rectangle. The clip stays set for the
 			' children drawn next until one of them sets its own.
 			DXTools.Graphics.SetScissorRectangle(mstrGraphics, r)
-			DXTools.DrawingHelpers.DrawText(Ctrl.Font.Name, Ctrl.Text, r, format, Ctrl.TextColor)
+			DXTools.DrawingHelpers.DrawText(Ctrl.Font.ToString, Ctrl.Text, r, format, Ctrl.TextColor)
 		End If
 
 		For intIndex As Integer = 0 To Ctrl.Children.Count - 1
@@ -680,8 +680,8 @@ Public Class DXRenderer
 	End Sub
 
 	Private Sub EnsureFontExists(ByVal F As Font)
-		If DXTools.Fonts.FontExists(F.Name) = False Then
-			DXTools.Fonts.CreateFont(F.Name, F, False, Nothing)
+		If DXTools.Fonts.FontExists(F.ToString) = False Then
+			DXTools.Fonts.CreateFont(F.ToString, F, False, Nothing)
 		End If
 	End Sub
 
