@@ -37,11 +37,18 @@ Public Class MelleNorTests
         Return objEngine
     End Function
 
-    ' Ends a game as Main does, and closes the windows its renderer and plug-ins left.
+    ' Ends a game as Main does, and closes the windows its renderer and plug-ins left. Under Mono
+    ' each assembly's My.Application.Log keeps the one log file open for itself, so their file logs
+    ' are closed too, letting the next game's assemblies log their errors.
     Private Shared Sub EndGame(ByVal Engine As MelleNor.ZiderGameEngine)
         Engine.Dispose()
         For Each objForm As Form In Application.OpenForms.Cast(Of Form)().ToArray()
             objForm.Close()
+        Next
+        For Each objType As Type In New Type() {GetType(MelleNor.ZiderGameEngine), GetType(Blockanoidz.Blockanoidz), GetType(Blockanoidz_DXRenderer.DXRenderer)}
+            Dim objProject As Type = objType.Assembly.GetTypes().First(Function(T) T.FullName.EndsWith(".My.MyProject"))
+            Dim objApplication As Object = objProject.GetProperty("Application", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
+            objApplication.Log.DefaultFileLogWriter.Close()
         Next
     End Sub
 

@@ -9,6 +9,8 @@ Public Class D3DFullscreen
 
     Public Sub Run() Implements DXTTesterExt.IExample.Run
         DoInit()
+        ' Without a 640x480 mode DoInit has shown its message and made no form.
+        If mobjForm Is Nothing Then Exit Sub
 
         Do While mobjForm.Created
             'Test if device is lost (e.g. alt+tab).

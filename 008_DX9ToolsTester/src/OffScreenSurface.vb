@@ -247,6 +247,9 @@ Public Class OffScreenSurface
 			Surfaces.CreateRenderTargetSurface("BackBufferFlip", .BackBufferWidth, .BackBufferHeight)
             Surfaces.CreateRenderTargetSurface("OneEigth", .BackBufferWidth \ 8, .BackBufferHeight \ 8)
 		End With
+
+		' The first scene; Run begins each next one at the bottom of its loop.
+		Graphics.BeginScene(True)
 	End Sub
 
 	Private Sub RotateMethod()

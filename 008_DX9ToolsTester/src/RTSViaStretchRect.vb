@@ -174,6 +174,9 @@ Public Class RTSViaStretchRect
 
         'Start the FPS counter
         mobjFPS = New lanlaFen.FPSCounter(mobjTimer.Timer.GetTimeInfo(lanlaFen.TimeInformation.Frequency))
+
+        ' The first scene; Run begins each next one at the bottom of its loop.
+        Graphics.BeginScene(True, False, "{88CCE316-DCB1-4bc7-81C8-54649F8755A4}")
     End Sub
     Private Sub RotateMethod()
         ' d steps by 0.1 and drops back to 0 once past 1.0. Each call therefore adds half the

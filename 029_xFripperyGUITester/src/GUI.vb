@@ -29,6 +29,12 @@ Public Class GUI
     ''' </summary>
     Private mobjFonts As Dictionary(Of Font, String)
 
+    ''' <summary>
+    ''' DrawControl sets the DXTools text format for each control; the format found at start is put
+    ''' back on clean-up, so examples run after this one draw their text as before.
+    ''' </summary>
+    Private mobjTextFormat As Direct3D.DrawTextFormat
+
     Public Sub Run() Implements DXTTesterExt.IExample.Run
         DoInit(True, False, Direct3D.DepthFormat.D16)
 
@@ -143,6 +149,8 @@ Public Class GUI
         mobjGUI.Dispose()
         mobjGUI = Nothing
 
+        DXTools.Fonts.SetFontFormatting(mobjTextFormat)
+
         MyBase.DoCleanUp()
     End Sub
 
@@ -184,6 +192,7 @@ Public Class GUI
 
         mobjForm.Text = GetName() & " Example"
         mobjForm.FormBorderStyle = FormBorderStyle.Sizable
+        mobjTextFormat = DXTools.Fonts.GetFontFormatting()
 
         Dim DevObject As Direct3D.Device = DXTools.Graphics.GetCurrentD3DDevice()
 
