@@ -45,7 +45,7 @@ Namespace Microsoft.DirectX.Direct3D
             If mblnDisposed Then Throw New ObjectDisposedException("Font")
             Dim area As Rectangle = Rect
             If (Format And DrawTextFormat.CalculateRect) <> 0 Then Return MeasureString(Sprite, Text, Format, Color).Height
-            If area.Width <= 0 OrElse area.Height <= 0 Then
+            If area.Width <= 0 OrElse area.Height <= 0 OrElse (Format And DrawTextFormat.NoClip) <> 0 Then
                 Dim size As Rectangle = MeasureString(Sprite, Text, Format, Color)
                 area.Size = New Size(Math.Max(area.Width, size.Width), Math.Max(area.Height, size.Height))
             End If
