@@ -72,6 +72,9 @@ Public Class InputTests
         Assert.Greater(low.LastEndTime, 0L)
         Assert.GreaterOrEqual(low.LastEndTime, low.LastStartTime)
         Assert.AreEqual(0, enabledEvents)
+        ' Each task stays at the level it was added at.
+        Assert.AreEqual(1, engine.TotalTaskCount(EngineTaskPriority.Low))
+        Assert.AreEqual(1, engine.TotalTaskCount(EngineTaskPriority.MustExecute))
     End Sub
 
     <Test>

@@ -142,7 +142,8 @@ Public Class Engine
             mobjEvents.DoBeforeTaskInserted(Me, eaIns)
             If eaIns.Cancel Then Return -1
         End If
-        'Add the task to the list then get the index
+        'Add the task to the list then get the index; the task keeps the level it is listed at
+        Task.Priority = Priority
         mobjTasks(Priority).Insert(Index, Task)
         DoInsertTask = mobjTasks(Priority).IndexOf(Task)
         mintTotalTaskCount += 1
@@ -163,7 +164,8 @@ Public Class Engine
             mobjEvents.DoBeforeTaskAdded(Me, eaAdd)
             If eaAdd.Cancel Then Return -1
         End If
-        'Add the task to the list then get the index
+        'Add the task to the list then get the index; the task keeps the level it is listed at
+        Task.Priority = Priority
         mobjTasks(Priority).Add(Task)
         DoAddTask = mobjTasks(Priority).IndexOf(Task)
         mintTotalTaskCount += 1
