@@ -185,6 +185,12 @@ Public Class MainForm
       ByVal e As System.EventArgs _
     ) Handles lvExamples.Click
 
+        ' The list holds the mouse until its Click returns, so a click runs the example after that.
+        If sender Is lvExamples Then
+            Me.BeginInvoke(New EventHandler(AddressOf lvExamples_Click), Me, e)
+            Exit Sub
+        End If
+
         If lvExamples.SelectedItems Is Nothing Then Exit Sub
 
         If lvExamples.SelectedItems.Count = 0 Then Exit Sub

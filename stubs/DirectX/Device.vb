@@ -242,6 +242,10 @@ Namespace Microsoft.DirectX.Direct3D
             ElseIf mobjPresent.BackBufferWidth <= 0 OrElse mobjPresent.BackBufferHeight <= 0 Then
                 Throw New InvalidCallException("Full screen needs a back buffer size.")
             End If
+            ' As Direct3D does, the size and format worked out are written back into the caller's parameters.
+            pp.BackBufferWidth = mobjPresent.BackBufferWidth
+            pp.BackBufferHeight = mobjPresent.BackBufferHeight
+            pp.BackBufferFormat = mobjPresent.BackBufferFormat
             If mobjPresent.DeviceWindow Is Nothing Then mobjPresent.DeviceWindow = mobjTarget
             If mobjBackBuffer IsNot Nothing Then mobjBackBuffer.Dispose()
             mobjBackBuffer = New Surface(Me, mobjPresent.BackBufferWidth, mobjPresent.BackBufferHeight, mobjPresent.BackBufferFormat, Usage.RenderTarget, Pool.Default)
