@@ -7,7 +7,7 @@ Imports D3D = Microsoft.DirectX.Direct3D
 ' run against the Managed DirectX stand-in in stubs/DirectX.
 <TestFixture> Public Class DXToolsTests
 
-    Private Shared Sub Near(ByVal expected As Vector3, ByVal actual As Vector3)
+    Friend Shared Sub Near(ByVal expected As Vector3, ByVal actual As Vector3)
         Assert.That(Vector3.Subtract(expected, actual).Length(), Iz.LessThan(0.001F), "expected " & expected.ToString() & " got " & actual.ToString())
     End Sub
 
@@ -85,15 +85,15 @@ End Class
     <Test> Public Sub Camera_MovesAndTurns_ViewMatrixFollows()
         Assert.IsTrue(Cameras.AddCamera("Cam", 0, 0, -10, 0, 0, 0, 0, 1, 0, CSng(Math.PI / 4), 1, 1000, True))
         Assert.IsTrue(Cameras.MoveCameraForward(Cameras.CURRENTCAMERA, 4))
-        Near(New Vector3(0, 0, -6), Cameras.ReturnCameraPosition("Cam"))
+        DXToolsTests.Near(New Vector3(0, 0, -6), Cameras.ReturnCameraPosition("Cam"))
         Assert.IsTrue(Cameras.MoveCameraBackward("Cam", 2))
-        Near(New Vector3(0, 0, -8), Cameras.ReturnCameraPosition("Cam"))
+        DXToolsTests.Near(New Vector3(0, 0, -8), Cameras.ReturnCameraPosition("Cam"))
         Assert.IsTrue(Cameras.RotateCamera(Cameras.CURRENTCAMERA, CSng(Math.PI / 2), 0, 0))
-        Near(New Vector3(1, 0, -8), Cameras.ReturnCameraLookAt("Cam"))
+        DXToolsTests.Near(New Vector3(1, 0, -8), Cameras.ReturnCameraLookAt("Cam"))
         ' The camera now looks along +X: a point 5 to its right lies 5 ahead in view space.
         Assert.IsTrue(Cameras.SetCurrentCamera("Cam"))
         Dim view As Matrix = DXTools.Graphics.GetCurrentD3DDevice().Transform.View
-        Near(New Vector3(0, 0, 5), Vector3.TransformCoordinate(New Vector3(5, 0, -8), view))
+        DXToolsTests.Near(New Vector3(0, 0, 5), Vector3.TransformCoordinate(New Vector3(5, 0, -8), view))
         Cameras.RemoveCamera("Cam")
     End Sub
 
@@ -126,12 +126,8 @@ End Class
         Dim map() As Vector3 = GeoHelpers.GenerateHeightMap(tex, New Vector3(1, 0.5F, 2), 2, 1, w, h)
         Assert.AreEqual(2, w)
         Assert.AreEqual(2, h)
-        Near(New Vector3(2, 10, 0), map(1))
-        Near(New Vector3(0, 50, 2), map(2))
-    End Sub
-
-    Private Shared Sub Near(ByVal expected As Vector3, ByVal actual As Vector3)
-        Assert.That(Vector3.Subtract(expected, actual).Length(), Iz.LessThan(0.001F), "expected " & expected.ToString() & " got " & actual.ToString())
+        DXToolsTests.Near(New Vector3(2, 10, 0), map(1))
+        DXToolsTests.Near(New Vector3(0, 50, 2), map(2))
     End Sub
 End Class
 

@@ -109,7 +109,7 @@ Public Class Viewport
   ''' <param name="MaxZ"></param>
   ''' <remarks></remarks>
   Public Sub New(ByVal X As Integer, ByVal Y As Integer, ByVal Width As Integer, ByVal Height As Integer, ByVal MinZ As Single, ByVal MaxZ As Single)
-    ' ae is a structure field, so its members can be written without creating it first.
+    ' Viewport is a structure field, so its members can be written without creating it first.
     Me.Viewport.X = X
     Me.Viewport.Y = Y
     Me.Viewport.Width = Width

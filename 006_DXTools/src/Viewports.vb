@@ -348,7 +348,7 @@ Public Module Viewports
       Return (False)
     End If
 
-    ' The device receives a copy of the ae structure, so later edits to ae do not affect the
+    ' The device receives a copy of the Viewport structure, so later edits to it do not affect the
     ' device until the viewport is applied again.
     GD.mobjDevice.Viewport = mobjViewports.Item(Name).Viewport
 
@@ -431,7 +431,7 @@ Public Module Viewports
       Return (False)
     End If
 
-    ' The colour is kept only on the wrapper. ApplyViewport and SetCurrentViewport send only ae to
+    ' The colour is kept only on the wrapper. ApplyViewport and SetCurrentViewport send only Viewport to
     ' the device.
     mobjViewports.Item(Name).BackgroundColor = Value
 
@@ -508,7 +508,7 @@ Public Module Viewports
       Return (False)
     End If
 
-    ' Item returns the wrapper object, so this writes straight into its ae field and the stored
+    ' Item returns the wrapper object, so this writes straight into its Viewport field and the stored
     ' entry changes without being written back.
     mobjViewports.Item(Name).Viewport.Width = Value
 

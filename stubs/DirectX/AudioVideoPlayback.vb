@@ -43,11 +43,6 @@ Namespace Microsoft.DirectX.AudioVideoPlayback
         Private mobjSize As Drawing.Size
         Private mblnDisposed As Boolean
 
-        Public Event Starting As EventHandler
-        Public Event Stopping As EventHandler
-        Public Event Pausing As EventHandler
-        Public Event Ending As EventHandler
-        Public Event Disposing As EventHandler
         Public Event TextureReadyToRender As EventHandler(Of TextureRenderEventArgs)
 
         Public Sub New(ByVal FileName As String)
@@ -88,11 +83,6 @@ Namespace Microsoft.DirectX.AudioVideoPlayback
             Next
         End Sub
 
-        Public ReadOnly Property FileName() As String
-            Get
-                Return mstrFile
-            End Get
-        End Property
         Public Property Owner() As Control
             Get
                 Return mobjOwner
@@ -107,11 +97,6 @@ Namespace Microsoft.DirectX.AudioVideoPlayback
             End Get
         End Property
         Public ReadOnly Property Size() As Drawing.Size
-            Get
-                Return mobjSize
-            End Get
-        End Property
-        Public ReadOnly Property DefaultSize() As Drawing.Size
             Get
                 Return mobjSize
             End Get
@@ -134,7 +119,6 @@ Namespace Microsoft.DirectX.AudioVideoPlayback
                 mdblPosition = mdblDuration
                 mobjState = StateFlags.Stopped
                 mobjClock.Stop()
-                RaiseEvent Ending(Me, EventArgs.Empty)
             End If
         End Sub
         Public Sub SeekCurrentPosition(ByVal Position As Double, ByVal Flags As SeekPositionFlags)
@@ -153,36 +137,23 @@ Namespace Microsoft.DirectX.AudioVideoPlayback
                 Return State = StateFlags.Running
             End Get
         End Property
-        Public ReadOnly Property Paused() As Boolean
-            Get
-                Return State = StateFlags.Paused
-            End Get
-        End Property
-        Public ReadOnly Property Stopped() As Boolean
-            Get
-                Return State = StateFlags.Stopped
-            End Get
-        End Property
         Public Sub Play()
             If mblnDisposed Then Throw New ObjectDisposedException("Video")
             If mdblPosition >= mdblDuration Then mdblPosition = 0
             mobjState = StateFlags.Running
             mobjClock.Reset() : mobjClock.Start()
-            RaiseEvent Starting(Me, EventArgs.Empty)
         End Sub
         Public Sub Pause()
             Advance()
             If mobjState = StateFlags.Running Then
                 mobjState = StateFlags.Paused
                 mobjClock.Stop()
-                RaiseEvent Pausing(Me, EventArgs.Empty)
             End If
         End Sub
         Public Sub [Stop]()
             Advance()
             mobjState = StateFlags.Stopped
             mobjClock.Stop()
-            RaiseEvent Stopping(Me, EventArgs.Empty)
         End Sub
         Public Sub RenderToTexture(ByVal Device As Direct3D.Device)
             If Device Is Nothing Then Throw New ArgumentNullException("Device")
@@ -194,7 +165,6 @@ Namespace Microsoft.DirectX.AudioVideoPlayback
         End Property
         Public Sub Dispose() Implements IDisposable.Dispose
             If mblnDisposed Then Return
-            RaiseEvent Disposing(Me, EventArgs.Empty)
             mobjState = StateFlags.Stopped
             mblnDisposed = True
         End Sub

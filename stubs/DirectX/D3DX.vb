@@ -73,12 +73,6 @@ Namespace Microsoft.DirectX.Direct3D
                 Return New Rectangle(0, 0, CInt(Math.Ceiling(s.Width)), CInt(Math.Ceiling(s.Height)))
             End Using
         End Function
-        Public Sub PreloadText(ByVal Text As String)
-        End Sub
-        Public Sub OnLostDevice()
-        End Sub
-        Public Sub OnResetDevice()
-        End Sub
         Public Sub Dispose() Implements IDisposable.Dispose
             If mblnDisposed Then Return
             mobjFont.Dispose()
@@ -152,12 +146,6 @@ Namespace Microsoft.DirectX.Direct3D
         Public Sub Draw2D(ByVal SrcTexture As Texture, ByVal RotationCenter As PointF, ByVal RotationAngle As Single, ByVal Position As PointF, ByVal Color As Color)
             Paint(SrcTexture, Rectangle.Empty, Position.X, Position.Y, Color)
         End Sub
-        Public Sub SetWorldViewLH(ByVal World As Matrix, ByVal View As Matrix)
-        End Sub
-        Public Sub OnLostDevice()
-        End Sub
-        Public Sub OnResetDevice()
-        End Sub
         Public Sub Dispose() Implements IDisposable.Dispose
             mblnDisposed = True
         End Sub
@@ -200,13 +188,6 @@ Namespace Microsoft.DirectX.Direct3D
         End Sub
         Public Sub Draw(ByVal VertexList As Vector2(), ByVal Color As Integer)
             Draw(VertexList, System.Drawing.Color.FromArgb(Color))
-        End Sub
-        Public Sub DrawTransform(ByVal VertexList As Vector3(), ByVal Transform As Matrix, ByVal Color As Color)
-            If VertexList Is Nothing Then Throw New ArgumentNullException("VertexList")
-        End Sub
-        Public Sub OnLostDevice()
-        End Sub
-        Public Sub OnResetDevice()
         End Sub
         Public Sub Dispose() Implements IDisposable.Dispose
             mblnDisposed = True
@@ -257,10 +238,6 @@ Namespace Microsoft.DirectX.Direct3D
             mobjDevice.Viewport = mobjSavedViewport
             mobjSaved = Nothing
         End Sub
-        Public Sub OnLostDevice()
-        End Sub
-        Public Sub OnResetDevice()
-        End Sub
         Public Sub Dispose() Implements IDisposable.Dispose
             mblnDisposed = True
         End Sub
@@ -301,10 +278,6 @@ Namespace Microsoft.DirectX.Direct3D
             mblnInFace = False
             If mobjSaved IsNot Nothing Then mobjDevice.SetRenderTarget(0, mobjSaved)
             mobjCube = Nothing
-        End Sub
-        Public Sub OnLostDevice()
-        End Sub
-        Public Sub OnResetDevice()
         End Sub
         Public Sub Dispose() Implements IDisposable.Dispose
             mblnDisposed = True
@@ -375,9 +348,6 @@ Namespace Microsoft.DirectX.Direct3D
             If Parameter Is Nothing OrElse Not mobjValues.ContainsKey(Parameter.Name) Then Return Nothing
             Return mobjValues(Parameter.Name)
         End Function
-        Public Function GetValueMatrix(ByVal Parameter As EffectHandle) As Matrix
-            Return DirectCast(GetValue(Parameter), Matrix)
-        End Function
         Public Function GetValueFloat(ByVal Parameter As EffectHandle) As Single
             Return CSng(GetValue(Parameter))
         End Function
@@ -440,9 +410,6 @@ Namespace Microsoft.DirectX.Direct3D
             For Each kv As KeyValuePair(Of String, Object) In block
                 mobjValues(kv.Key) = kv.Value
             Next
-        End Sub
-        Public Sub DeleteParameterBlock(ByVal ParameterBlock As EffectHandle)
-            If ParameterBlock IsNot Nothing Then mobjValues.Remove(ParameterBlock.Name)
         End Sub
 
         Public ReadOnly Property Disposed() As Boolean
@@ -556,13 +523,6 @@ Namespace Microsoft.DirectX.Direct3D
             If Not mobjTechniques.Contains(Name) Then Return Nothing
             Return EffectHandle.FromString(Name)
         End Function
-        Public Function FindNextValidTechnique(ByVal Technique As EffectHandle) As EffectHandle
-            If Technique Is Nothing Then Return GetTechnique(0)
-            Return GetTechnique(mobjTechniques.IndexOf(Technique.Name) + 1)
-        End Function
-        Public Function ValidateTechnique(ByVal Technique As EffectHandle) As Boolean
-            Return Technique IsNot Nothing AndAlso mobjTechniques.Contains(Technique.Name)
-        End Function
         Public Function GetParameter(ByVal Parent As EffectHandle, ByVal Name As String) As EffectHandle
             If Parent Is Nothing Then Return EffectHandle.FromString(Name)
             Return EffectHandle.FromString(Parent.Name & "." & Name)
@@ -590,10 +550,6 @@ Namespace Microsoft.DirectX.Direct3D
             If Not mblnBegun Then Throw New InvalidCallException("Effect.End without Begin.")
             mblnBegun = False
             mintPass = -1
-        End Sub
-        Public Sub OnLostDevice()
-        End Sub
-        Public Sub OnResetDevice()
         End Sub
     End Class
 #End Region

@@ -1,7 +1,7 @@
 ' Stand-in for Managed DirectX 9 (Microsoft.DirectX.Direct3D): Manager, Device and SwapChain.
 ' The device keeps every state set on it; Clear and Font.DrawText paint into a back-buffer bitmap with
 ' plain GDI, and Present copies that bitmap onto the target control, so a person sees the window is
-' alive. Geometry is checked and counted but not rasterised.
+' alive. Geometry is checked but not rasterised.
 Imports System.Drawing
 Imports System.Windows.Forms
 
@@ -162,18 +162,6 @@ Namespace Microsoft.DirectX.Direct3D
             Result = 0
             Return CheckDepthStencilMatch(Adapter, DeviceType, AdapterFormat, RenderTargetFormat, DepthStencilFormat)
         End Function
-        Public Shared Function CheckDeviceType(ByVal Adapter As Integer, ByVal DeviceType As DeviceType, ByVal DisplayFormat As Format, ByVal BackBufferFormat As Format, ByVal Windowed As Boolean) As Boolean
-            CheckAdapter(Adapter)
-            Return True
-        End Function
-        Public Shared Function CheckDeviceType(ByVal Adapter As Integer, ByVal DeviceType As DeviceType, ByVal DisplayFormat As Format, ByVal BackBufferFormat As Format, ByVal Windowed As Boolean, ByRef Result As Integer) As Boolean
-            Result = 0
-            Return CheckDeviceType(Adapter, DeviceType, DisplayFormat, BackBufferFormat, Windowed)
-        End Function
-        Public Shared Function CheckDeviceMultiSampleType(ByVal Adapter As Integer, ByVal DeviceType As DeviceType, ByVal SurfaceFormat As Format, ByVal Windowed As Boolean, ByVal MultiSampleType As MultiSampleType) As Boolean
-            CheckAdapter(Adapter)
-            Return MultiSampleType = MultiSampleType.None
-        End Function
     End Class
 
     Public Partial Class Device
@@ -202,8 +190,6 @@ Namespace Microsoft.DirectX.Direct3D
         Private mobjIndices As IndexBuffer
         Private mobjVertexFormat As VertexFormats
         Private mobjVertexDeclaration As VertexDeclaration
-        Private mobjClearColor As Color = Color.Black
-        Private mintPrimitivesDrawn As Long
 
         Public Event DeviceLost As EventHandler
         Public Event DeviceReset As EventHandler
@@ -385,33 +371,10 @@ Namespace Microsoft.DirectX.Direct3D
                 Return mblnDisposed
             End Get
         End Property
-        Public Property DepthStencilSurface() As Surface
-            Get
-                Return mobjDepthStencil
-            End Get
-            Set(ByVal value As Surface)
-                mobjDepthStencil = value
-            End Set
-        End Property
-        ''' <summary>The colour of the last Clear of a render target.</summary>
-        Public ReadOnly Property ClearColor() As Color
-            Get
-                Return mobjClearColor
-            End Get
-        End Property
-        ''' <summary>Primitives handed to the Draw methods so far.</summary>
-        Public ReadOnly Property PrimitivesDrawn() As Long
-            Get
-                Return mintPrimitivesDrawn
-            End Get
-        End Property
 
         Public Sub SetTransform(ByVal State As TransformType, ByVal Matrix As Matrix)
             mobjTransform.Item(State) = Matrix
         End Sub
-        Public Function GetTransform(ByVal State As TransformType) As Matrix
-            Return mobjTransform.Item(State)
-        End Function
         Public Sub MultiplyTransform(ByVal State As TransformType, ByVal Matrix As Matrix)
             mobjTransform.Item(State) = Microsoft.DirectX.Matrix.Multiply(mobjTransform.Item(State), Matrix)
         End Sub
@@ -436,10 +399,6 @@ Namespace Microsoft.DirectX.Direct3D
         Public Sub SetStreamSource(ByVal StreamNumber As Integer, ByVal StreamData As VertexBuffer, ByVal OffsetInBytes As Integer, ByVal Stride As Integer)
             SetStreamSource(StreamNumber, StreamData, OffsetInBytes)
         End Sub
-        Public Function GetStreamSource(ByVal StreamNumber As Integer) As VertexBuffer
-            If mobjStreams.ContainsKey(StreamNumber) Then Return mobjStreams(StreamNumber)
-            Return Nothing
-        End Function
 
         Friend Function SaveState() As Object()
             Return New Object() {mobjRenderState.Copy(), mobjTransform.Copy(), mobjLights.Snapshot(), _
@@ -490,7 +449,6 @@ Namespace Microsoft.DirectX.Direct3D
                 Throw New InvalidCallException("There is no depth buffer to clear.")
             End If
             If (Flags And ClearFlags.Target) <> 0 Then
-                mobjClearColor = Color
                 Dim area As New Rectangle(mobjViewport.X, mobjViewport.Y, mobjViewport.Width, mobjViewport.Height)
                 If mobjRenderState.ScissorTestEnable Then area.Intersect(mobjScissor)
                 mobjRenderTarget.Fill(area, Color)
@@ -549,8 +507,6 @@ Namespace Microsoft.DirectX.Direct3D
         Public Sub TestCooperativeLevel()
             CheckAlive()
         End Sub
-        Public Sub EvictManagedResources()
-        End Sub
         Public Function ValidateDevice() As Integer
             Return 1
         End Function
@@ -579,12 +535,6 @@ Namespace Microsoft.DirectX.Direct3D
         Public Function CreateRenderTarget(ByVal Width As Integer, ByVal Height As Integer, ByVal Format As Format, ByVal MultiSample As MultiSampleType, ByVal MultiSampleQuality As Integer, ByVal Lockable As Boolean) As Surface
             Return New Surface(Me, Width, Height, Format, Usage.RenderTarget, Pool.Default)
         End Function
-        Public Function CreateDepthStencilSurface(ByVal Width As Integer, ByVal Height As Integer, ByVal Format As DepthFormat, ByVal MultiSample As MultiSampleType, ByVal MultiSampleQuality As Integer, ByVal Discard As Boolean) As Surface
-            Return New Surface(Me, Width, Height, Direct3D.Format.Unknown, Usage.DepthStencil, Pool.Default)
-        End Function
-        Public Function CreateOffscreenPlainSurface(ByVal Width As Integer, ByVal Height As Integer, ByVal Format As Format, ByVal Pool As Pool) As Surface
-            Return New Surface(Me, Width, Height, Format, Usage.None, Pool)
-        End Function
         Public Sub StretchRectangle(ByVal SourceSurface As Surface, ByVal SourceRectangle As Rectangle, ByVal DestSurface As Surface, ByVal DestRectangle As Rectangle, ByVal Filter As TextureFilter)
             If SourceSurface Is Nothing Then Throw New ArgumentNullException("SourceSurface")
             If DestSurface Is Nothing Then Throw New ArgumentNullException("DestSurface")
@@ -593,9 +543,6 @@ Namespace Microsoft.DirectX.Direct3D
         Public Sub ColorFill(ByVal Surface As Surface, ByVal Rect As Rectangle, ByVal Color As Color)
             Surface.Fill(Rect, Color)
         End Sub
-        Public Sub GetFrontBufferData(ByVal SwapChain As Integer, ByVal Buffer As Surface)
-            Buffer.CopyFrom(mobjBackBuffer, Rectangle.Empty, Rectangle.Empty)
-        End Sub
 #End Region
 
 #Region "Drawing (checked, not rasterised)"
@@ -603,7 +550,6 @@ Namespace Microsoft.DirectX.Direct3D
             CheckAlive()
             If Not mblnInScene Then Throw New InvalidCallException("Drawing outside BeginScene/EndScene.")
             If Count < 0 Then Throw New ArgumentOutOfRangeException("PrimitiveCount")
-            mintPrimitivesDrawn += Count
         End Sub
         Public Sub DrawPrimitives(ByVal PrimitiveType As PrimitiveType, ByVal StartVertex As Integer, ByVal PrimitiveCount As Integer)
             If Not mobjStreams.ContainsKey(0) OrElse mobjStreams(0) Is Nothing Then Throw New InvalidCallException("No stream source set.")
@@ -614,11 +560,6 @@ Namespace Microsoft.DirectX.Direct3D
             CheckDraw(PrimitiveCount)
         End Sub
         Public Sub DrawUserPrimitives(ByVal PrimitiveType As PrimitiveType, ByVal PrimitiveCount As Integer, ByVal VertexStreamZeroData As Object)
-            If VertexStreamZeroData Is Nothing Then Throw New ArgumentNullException("VertexStreamZeroData")
-            CheckDraw(PrimitiveCount)
-        End Sub
-        Public Sub DrawIndexedUserPrimitives(ByVal PrimitiveType As PrimitiveType, ByVal MinVertexIndex As Integer, ByVal NumVertexIndices As Integer, ByVal PrimitiveCount As Integer, ByVal IndexData As Object, ByVal SixteenBitIndices As Boolean, ByVal VertexStreamZeroData As Object)
-            If IndexData Is Nothing Then Throw New ArgumentNullException("IndexData")
             If VertexStreamZeroData Is Nothing Then Throw New ArgumentNullException("VertexStreamZeroData")
             CheckDraw(PrimitiveCount)
         End Sub

@@ -29,7 +29,6 @@ Namespace Microsoft.DirectX.Direct3D
         Protected mobjFlags As MeshFlags
         Protected mintVertices As Integer
         Protected mintFaces As Integer
-        Protected mobjTable As AttributeRange()
         Private mblnDisposed As Boolean
 
         Protected Sub Build(ByVal Faces As Integer, ByVal Vertices As Integer, ByVal Flags As MeshFlags, ByVal Format As VertexFormats, ByVal Device As Device)
@@ -71,11 +70,6 @@ Namespace Microsoft.DirectX.Direct3D
                 Return mobjFlags
             End Get
         End Property
-        Public ReadOnly Property NumberBytesPerVertex() As Integer
-            Get
-                Return FvfLayout.Stride(mobjFormat)
-            End Get
-        End Property
         Public ReadOnly Property VertexBuffer() As VertexBuffer
             Get
                 Return mobjVB
@@ -92,9 +86,8 @@ Namespace Microsoft.DirectX.Direct3D
             End Get
         End Property
 
-        ''' <summary>The subsets: one per attribute id in use, in id order (or the table set on the mesh).</summary>
+        ''' <summary>The subsets: one per attribute id in use, in id order.</summary>
         Public Function GetAttributeTable() As AttributeRange()
-            If mobjTable IsNot Nothing Then Return DirectCast(mobjTable.Clone(), AttributeRange())
             Dim ranges As New SortedDictionary(Of Integer, AttributeRange)
             For i As Integer = 0 To mintFaces - 1
                 Dim r As AttributeRange
@@ -113,9 +106,6 @@ Namespace Microsoft.DirectX.Direct3D
                 Return GetAttributeTable().Length
             End Get
         End Property
-        Public Sub SetAttributeTable(ByVal Table As AttributeRange())
-            mobjTable = DirectCast(Table.Clone(), AttributeRange())
-        End Sub
 
         Public Sub DrawSubset(ByVal AttributeId As Integer)
             Dim count As Integer = 0
@@ -134,15 +124,6 @@ Namespace Microsoft.DirectX.Direct3D
         Public Sub UnlockVertexBuffer()
             mobjVB.Unlock()
         End Sub
-        Public Function LockIndexBuffer(ByVal TypeLock As Type, ByVal Flags As LockFlags, ByVal ParamArray Ranks As Integer()) As Array
-            Return mobjIB.Lock(0, TypeLock, Flags, Ranks)
-        End Function
-        Public Function LockIndexBuffer(ByVal Flags As LockFlags) As GraphicsStream
-            Return mobjIB.Lock(0, 0, Flags)
-        End Function
-        Public Sub UnlockIndexBuffer()
-            mobjIB.Unlock()
-        End Sub
 
         Friend Function VertexBytes() As Byte()
             Return RawData.ToBytes(mobjVB.Data)
@@ -155,11 +136,8 @@ Namespace Microsoft.DirectX.Direct3D
         Public Function Clone(ByVal Options As MeshFlags, ByVal VertexFormat As VertexFormats, ByVal Device As Device) As Mesh
             Dim copy As New Mesh(mintFaces, mintVertices, Options, VertexFormat, Device)
             copy.mobjVB.SetData(FvfLayout.Relayout(VertexBytes(), mintVertices, mobjFormat, VertexFormat), 0, LockFlags.None)
-            For f As Integer = 0 To mintFaces * 3 - 1
-                copy.mobjIB.Data.SetValue(Convert.ChangeType(mobjIB.Data.GetValue(f), copy.mobjIB.Data.GetType().GetElementType()), f)
-            Next
+            copy.mobjIB.SetData(mobjIB.Data, 0, LockFlags.None)
             copy.mintAttributes = DirectCast(mintAttributes.Clone(), Integer())
-            If mobjTable IsNot Nothing Then copy.mobjTable = DirectCast(mobjTable.Clone(), AttributeRange())
             Return copy
         End Function
 
@@ -209,16 +187,8 @@ Namespace Microsoft.DirectX.Direct3D
             Build(NumFaces, NumVertices, Options, VertexFormat, Device)
         End Sub
 
-        Public Function LockAttributeBufferArray(ByVal Flags As LockFlags) As Integer()
-            Return mintAttributes
-        End Function
-        Public Sub UnlockAttributeBuffer(ByVal AttributeBuffer As Integer())
-            If AttributeBuffer Is Nothing OrElse AttributeBuffer.Length <> mintFaces Then Throw New InvalidCallException("One attribute per face.")
-            mintAttributes = AttributeBuffer
-            mobjTable = Nothing
-        End Sub
 
-        ''' <summary>Reads an .x file; the mesh carries no geometry and no materials.</summary>
+        ''' <summary>Reads a text .x file: its vertices, faces, attributes and materials.</summary>
         Public Shared Function FromStream(ByVal Stream As Stream, ByVal Options As MeshFlags, ByVal Device As Device) As Mesh
             Dim materials As ExtendedMaterial() = Nothing
             Return FromStream(Stream, Options, Device, materials)

@@ -44,11 +44,6 @@ Namespace Microsoft.DirectX.Direct3D
                 Return (mobjFlags And CreateFlags.SoftwareVertexProcessing) <> 0
             End Get
         End Property
-        Public ReadOnly Property MixedVertexProcessing() As Boolean
-            Get
-                Return (mobjFlags And CreateFlags.MixedVertexProcessing) <> 0
-            End Get
-        End Property
     End Class
 
     Public Enum ResultCode

@@ -102,8 +102,6 @@ Namespace Microsoft.DirectX.Direct3D
         Public InnerConeAngle As Single
         Public OuterConeAngle As Single
         Public Enabled As Boolean
-        ''' <summary>Set by Update: the values the device last took in.</summary>
-        Public Committed As Light
 
         Public Property Diffuse() As Color
             Get
@@ -130,9 +128,8 @@ Namespace Microsoft.DirectX.Direct3D
             End Set
         End Property
 
+        ''' <summary>A slot is the device's own light, so what is set on it is in force already.</summary>
         Public Sub Update()
-            Committed = DirectCast(MemberwiseClone(), Light)
-            Committed.Committed = Nothing
         End Sub
 
         Public Sub FromLight(ByVal Source As Light)
@@ -578,20 +575,13 @@ Namespace Microsoft.DirectX.Direct3D
 
     Public Partial Class VertexDeclaration
         Implements IDisposable
-        Private mobjElements As VertexElement()
         Private mobjDevice As Device
 
         Public Sub New(ByVal Device As Device, ByVal Elements As VertexElement())
             If Device Is Nothing Then Throw New ArgumentNullException("Device")
             If Elements Is Nothing Then Throw New ArgumentNullException("Elements")
             mobjDevice = Device
-            mobjElements = DirectCast(Elements.Clone(), VertexElement())
         End Sub
-        Public ReadOnly Property Declaration() As VertexElement()
-            Get
-                Return mobjElements
-            End Get
-        End Property
         Public ReadOnly Property Device() As Device
             Get
                 Return mobjDevice
