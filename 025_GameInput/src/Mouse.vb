@@ -48,14 +48,6 @@ Public Class Mouse
         End Try
     End Sub
 
-    ''' <summary>
-    ''' Whether the button was held at the last Capture.
-    ''' </summary>
-    Public Function IsButtonPressed(ByVal ButtonIndex As Integer) As Boolean
-        If disposedValue Then Throw New ObjectDisposedException("Mouse")
-        Return mblnButtonStates(ButtonIndex)
-    End Function
-
     Public Overrides Function Capture() As Boolean
         If disposedValue Then Return False
         Dim cancel As Boolean = False

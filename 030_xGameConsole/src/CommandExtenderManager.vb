@@ -81,18 +81,12 @@ Public Class CommandExtenderManager
     Public Event ExtenderAdded As ICommandExtenderLoaded
 
     ''' <summary>
-    ''' Adds Ext and, with CallConnect, connects it to the CommandManager. An extender without a
-    ''' console gets the CommandManager's.
+    ''' Adds Ext and, with CallConnect, connects it to the CommandManager.
     ''' </summary>
     Public Function Add(ByVal Ext As ICommandExtender, Optional ByVal CallConnect As Boolean = True) As Integer
         If Ext Is Nothing Then Throw New ArgumentNullException("Ext")
         mobjExtenders.Add(Ext)
         Add = mobjExtenders.IndexOf(Ext)
-
-        If TypeOf Ext Is GenericCommands.BaseCommands Then
-            Dim bc As GenericCommands.BaseCommands = DirectCast(Ext, GenericCommands.BaseCommands)
-            If bc.ConsoleReference Is Nothing And mobjManager IsNot Nothing Then bc.ConsoleReference = mobjManager.Console
-        End If
 
         If Not Ext.IsConnected And CallConnect Then Ext.OnConnect(mobjManager, Me)
 

@@ -186,8 +186,8 @@ Public Class CommandManager
         Return Nothing
     End Function
     ''' <summary>
-    ''' The console given to the constructor; the extender manager hands it to extenders that
-    ''' have none.
+    ''' The console given to the constructor; extenders connected to this manager without a
+    ''' console of their own print to it.
     ''' </summary>
     Public ReadOnly Property Console() As Console
         Get

@@ -137,6 +137,9 @@ Namespace GenericCommands
             If mobjManager Is Nothing Then Exit Sub
             If mobjExtenderManager.CommandManager Is Nothing Then Exit Sub
 
+            ' An extender given no console prints to the CommandManager's.
+            If mobjConsoleReference Is Nothing Then mobjConsoleReference = mobjManager.Console
+
             'Generate a new list of command names for this extender
             mobjCommandList = New Collections.Specialized.StringCollection
 
