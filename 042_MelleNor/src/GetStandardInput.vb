@@ -225,11 +225,6 @@ Public Class GetStandardInput : Implements IDisposable, IPlugin
     End Sub
 
 
-    Private Sub mobjStack_AfterRemoveAt(ByVal sender As Object, ByVal Index As Integer)
-        HandleStackEvents()
-    End Sub
-
-
     #End Region
 
     Private disposedValue As Boolean = False        ' To detect redundant calls
