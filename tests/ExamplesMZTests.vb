@@ -23,6 +23,7 @@ Public Class ExamplesMZTests
         ExamplesTests.InitAndCleanUp(ExamplesMZ)
     End Sub
 
+    ' DotNETGfx is no BaseExample and holds a window field of its own.
     Private Shared Function Form(ByVal Example As Object) As Form
         Return CType(Example.GetType().GetField("mobjForm", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Example), Form)
     End Function
@@ -32,23 +33,15 @@ Public Class ExamplesMZTests
     Private Shared Function RunAndPress(ByVal Name As String, ByVal Key As Keys) As Boolean
         Dim blnOpen As Boolean
         Dim objExample As DXTTesterExt.IExample = ExamplesTests.Loaded()(Name)
-        Using objTimer As New Timer
-            Dim intTick As Integer
-            objTimer.Interval = 50
-            AddHandler objTimer.Tick, Sub()
-                                          intTick += 1
-                                          Dim objForm As Form = Form(objExample)
-                                          If objForm Is Nothing Then Return
-                                          Dim objSend As MethodInfo = GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance)
-                                          If intTick = 4 Then objSend.Invoke(objForm, New Object() {New KeyEventArgs(Key)})
-                                          If intTick = 6 Then
-                                              blnOpen = True
-                                              objForm.Close()
-                                          End If
-                                      End Sub
-            objTimer.Start()
-            objExample.Run()
-        End Using
+        ExamplesTests.RunWhile(objExample, Sub(T)
+                                               Dim objForm As Form = Form(objExample)
+                                               If objForm Is Nothing Then Return
+                                               If T = 4 Then ExamplesTests.Send(objForm, "OnKeyDown", New KeyEventArgs(Key))
+                                               If T = 6 Then
+                                                   blnOpen = True
+                                                   objForm.Close()
+                                               End If
+                                           End Sub)
         Return blnOpen
     End Function
 
@@ -99,20 +92,8 @@ Public Class ExamplesMZTests
         ' The first format is Bmp; the host's exe is the program whose folder is written to.
         Dim strFile As String = IO.Path.Combine(IO.Path.GetDirectoryName(Application.ExecutablePath), "Capture.Bmp")
         If IO.File.Exists(strFile) Then IO.File.Delete(strFile)
-        Dim objTimer As New Timer
         ' The message box that tells where the file went is closed as soon as it shows.
-        objTimer.Interval = 50
-        AddHandler objTimer.Tick, Sub()
-                                      For Each objForm As Form In Application.OpenForms.Cast(Of Form)().ToArray()
-                                          If objForm.Modal Then objForm.Close()
-                                      Next
-                                  End Sub
-        objTimer.Start()
-        Try
-            RunAndPress("ScreenShot", Keys.Space)
-        Finally
-            objTimer.Dispose()
-        End Try
+        ExamplesTests.AnswerMessages(Sub() RunAndPress("ScreenShot", Keys.Space), DialogResult.OK)
         Assert.IsTrue(IO.File.Exists(strFile))
         Using objImage As New Drawing.Bitmap(strFile)
             Assert.That(objImage.Width, Iz.GreaterThan(0))

@@ -53,7 +53,7 @@ Public Class ExamplesTests
     End Sub
 
     ' Raises a form's input event the way WinForms does, through its protected On... method.
-    Private Shared Sub Send(ByVal Target As Control, ByVal Method As String, ByVal e As EventArgs)
+    Friend Shared Sub Send(ByVal Target As Control, ByVal Method As String, ByVal e As EventArgs)
         GetType(Control).GetMethod(Method, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Target, New Object() {e})
     End Sub
 
@@ -102,7 +102,7 @@ Public Class ExamplesTests
 
     ' Runs Action while a timer answers each message box that opens, the n-th with Answers(n) (the
     ' last one for the rest), and gives back what the boxes said.
-    Private Shared Function AnswerMessages(ByVal Action As Action, ByVal ParamArray Answers() As DialogResult) As List(Of String)
+    Friend Shared Function AnswerMessages(ByVal Action As Action, ByVal ParamArray Answers() As DialogResult) As List(Of String)
         Dim strMessages As New List(Of String)
         Using objTimer As New Timer
             objTimer.Interval = 50
@@ -123,7 +123,7 @@ Public Class ExamplesTests
     End Function
 
     ' Runs the example as the host does; Tick gets the open forms every 50 ms until Run returns.
-    Private Shared Sub RunWhile(ByVal Example As DXTTesterExt.IExample, ByVal Tick As Action(Of Integer))
+    Friend Shared Sub RunWhile(ByVal Example As DXTTesterExt.IExample, ByVal Tick As Action(Of Integer))
         Dim intTick As Integer
         Using objTimer As New Timer
             objTimer.Interval = 50

@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Reflection
 Imports System.Windows.Forms
 Imports NUnit.Framework
 
@@ -68,7 +67,7 @@ Public Class HostTests
 
     ' Raises a form's input event the way WinForms does, through its protected On... method.
     Private Function Send(ByVal Form As Form, ByVal Method As String, ByVal e As EventArgs) As Integer
-        GetType(Control).GetMethod(Method, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Form, New Object() {e})
+        ExamplesTests.Send(Form, Method, e)
         Return CInt(Form.Text.Substring(Form.Text.LastIndexOf(":") + 1))
     End Function
 

@@ -40,8 +40,7 @@ Public Class BindList(Of TTime)
         ' state.
         If DoReset Then mblnReset = True
         For Each objItem In mobjItems
-            ' With DoReset, every binder rereads its track on this pass; otherwise binders that
-            ' have already updated write their cached value.
+            ' Every binder rereads its track on each pass, with or without DoReset.
             If DoReset Then objItem.Reset()
             objItem.Update(TheTime)
         Next

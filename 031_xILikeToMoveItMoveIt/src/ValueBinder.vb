@@ -19,8 +19,8 @@ Public Class ValueBinder(Of TTime)
 
 #Region "Methods"
     Public Sub Update(ByVal TheTime As TTime)
-        ' The track is sampled only when both the list state and this binder's flag are True;
-        ' otherwise the previously cached value is written again.
+        ' The track is sampled while both the list state and this binder's flag are True, which
+        ' nothing clears, so every update writes the track's value at TheTime.
         If (mobjReset() And mblnReset) Then mValue(0) = GetVal(mobjTrack, TheTime)
         ' InvokeMember expects the value in a one-element argument array, so mValue is reused for
         ' every call.
