@@ -90,6 +90,22 @@ Public Class MelleNorTests
         End Try
     End Sub
 
+    ' With its game data under a folder whose name has capital letters and a space, the menu's
+    ' materials and textures load from their paths as they are.
+    <Test>
+    Public Sub BlockanoidzRunsFromAFolderWithCapitalLetters()
+        Dim strFolder As String = IO.Path.Combine("Cap Test", "blockanoidz")
+        My.Computer.FileSystem.CopyDirectory("blockanoidz", strFolder, True)
+        IO.File.WriteAllText("mellenortest-capitals.xml", IO.File.ReadAllText("blockanoidz.xml").Replace("<gamepath>blockanoidz<", "<gamepath>" & strFolder & "<"))
+        Dim objEngine As MelleNor.ZiderGameEngine = RunGame("mellenortest-capitals.xml", Sub(E, T) If T = 10 Then E.StopRunning())
+        Try
+            CollectionAssert.IsEmpty(mobjMessages)
+            StringAssert.StartsWith(IO.Path.GetFullPath(strFolder), objEngine.MenuStack.Peek().SourceFile)
+        Finally
+            EndGame(objEngine)
+        End Try
+    End Sub
+
     ' Quit pushes the quit menu, No pops it, Yes stops the engine.
     <Test>
     Public Sub BlockanoidzQuitMenuNoPopsAndYesStops()
@@ -111,13 +127,15 @@ Public Class MelleNorTests
         End Try
     End Sub
 
-    ' The Warp3D renderer is chosen by its id, in a window of the set screen size.
+    ' The Warp3D renderer is chosen by its id, in a window of the set screen size that keeps the
+    ' focus for the engine's keys.
     <Test>
     Public Sub W3DRendererIsChosenByItsId()
         Dim objEngine As MelleNor.ZiderGameEngine = RunGame("blockanoidz-w3d.xml", Sub(E, T) If T = 5 Then E.StopRunning())
         Try
             Assert.IsInstanceOf(Of Blockanoidz_W3DRenderer.Renderer)(objEngine.Renderer)
             Assert.AreEqual(New Size(640, 480), objEngine.Control.ClientSize)
+            Assert.IsNull(DirectCast(objEngine.Control, Form).ActiveControl)
         Finally
             EndGame(objEngine)
         End Try
@@ -151,15 +169,21 @@ Public Class MelleNorTests
         End Try
     End Sub
 
-    ' guieditor.xml names the GUI editor in a plugin tag: the editor is loaded and its view is the
-    ' engine's control.
+    ' guieditor.xml names the GUI editor in a plugin tag: the editor is loaded, its view is the
+    ' engine's control, the renderer's own window is closed, and closing the editor stops the engine.
     <Test>
     Public Sub GuiEditorPluginIsLoadedFromThePluginTag()
-        Dim objEngine As MelleNor.ZiderGameEngine = RunGame("guieditor.xml", Sub(E, T) If T = 5 Then E.StopRunning())
+        Dim strForms As String() = Nothing
+        Dim intLastTick As Integer
+        Dim objEngine As MelleNor.ZiderGameEngine = RunGame("guieditor.xml", Sub(E, T)
+                                                                                     intLastTick = T
+                                                                                     If T = 5 Then strForms = Application.OpenForms.Cast(Of Form)().Select(Function(F) F.GetType().Name).ToArray() : E.Control.FindForm().Close()
+                                                                                 End Sub)
         Try
             Dim objPlugin As ZiderGUIEditor.GUIEditorPlugin = objEngine.Plugins.OfType(Of ZiderGUIEditor.GUIEditorPlugin)().Single()
             Assert.IsTrue(objPlugin.IsConnected)
-            Assert.IsInstanceOf(Of ZiderGUIEditor.GUIEditorForm)(objEngine.Control.FindForm())
+            CollectionAssert.AreEqual(New String() {"GUIEditorForm"}, strForms)
+            Assert.AreEqual(5, intLastTick)
         Finally
             EndGame(objEngine)
         End Try

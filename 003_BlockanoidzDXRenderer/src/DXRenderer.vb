@@ -768,9 +768,9 @@ Public Class DXRenderer : Implements IRenderer, IDisposable
         End If
     End Sub
     Private Function CacheTexture(ByVal Filename As String, ByRef Tex As BaseTexture) As Boolean
-        ' Keys are lower-cased and trimmed, so "Tex.PNG " and "tex.png" share one entry. The
-        ' file is also opened under this lowered path.
-        Filename = Filename.ToLower.Trim
+        ' Keys are trimmed and the cache ignores case, so "Tex.PNG " and "tex.png" share one entry.
+        ' The file is opened under the path as given.
+        Filename = Filename.Trim
         Dim ContainsTexture As Boolean = mobjTextures.ContainsKey(Filename)
         Dim strMsg As String
         If Filename <> String.Empty AndAlso Not ContainsTexture Then

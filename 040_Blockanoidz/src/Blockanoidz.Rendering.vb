@@ -29,9 +29,9 @@ Partial Public Class Blockanoidz
 
     Private Sub LoadMaterialsFromControl(ByVal Ctrl As xFrippery.Control, ByRef ShouldReturn As Boolean)
         Dim file As String = String.Empty
-        ' The path is resolved and lower-cased before the empty check, so it is built even for
-        ' controls without a material.
-        file = mobjEngine.GetFilePath(MelleNor.DataPaths.Materials, Ctrl.Material).Trim().ToLower()
+        ' The path is resolved before the empty check, so it is built even for controls without a
+        ' material.
+        file = mobjEngine.GetFilePath(MelleNor.DataPaths.Materials, Ctrl.Material).Trim()
 
         ' A control with no material loads nothing, but its children are still walked below.
         If Not Ctrl.Material.Trim() = String.Empty Then
@@ -60,9 +60,9 @@ Partial Public Class Blockanoidz
                     ElseIf TypeOf rdr.Materials(material) Is MaterialTexturedParameters Then
                         'Fix Texture Path
                         Dim mp As MaterialTexturedParameters = DirectCast(rdr.Materials(material), MaterialTexturedParameters)
-                        ' Only materials that are new get their texture rewritten to the full,
-                        ' lower-cased path under the Textures folder.
-                        mp.Texture = mobjEngine.GetFilePath(MelleNor.DataPaths.Textures, mp.Texture).ToLower()
+                        ' Only materials that are new get their texture rewritten to the full path
+                        ' under the Textures folder.
+                        mp.Texture = mobjEngine.GetFilePath(MelleNor.DataPaths.Textures, mp.Texture)
                     End If
                 Next material
 

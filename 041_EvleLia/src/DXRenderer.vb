@@ -46,6 +46,7 @@ Public Class DXRenderer
 	Private mobjVertexDeclaration As Microsoft.DirectX.Direct3D.VertexDeclaration
 	Private WithEvents mobjEngine As MelleNor.ZiderGameEngine
 	Private mobjControl As Windows.Forms.Control
+	Private mfrmRender As Form
 	Protected Friend WithEvents ZP As EvleLia
 	Private WithEvents mobjVaribles As MelleNor.VaribleCollection
 	Private mblnRemovingVaribles As Boolean = False
@@ -102,6 +103,7 @@ Public Class DXRenderer
 			AddHandler frmRender.FormClosing, AddressOf FormClosing
 			frmRender.Show()
 			mobjControl = frmRender
+			mfrmRender = frmRender
 		End If
 	End Sub
 
@@ -571,8 +573,8 @@ Public Class DXRenderer
 #End Region
 
 	''' <summary>
-	''' A new control rebuilds the whole device. A Nothing control leaves the current one in
-	''' place.
+	''' A new control rebuilds the whole device and closes the window this renderer opened. A
+	''' Nothing control leaves the current one in place.
 	''' </summary>
 	Private Sub mobjEngine_ControlChanged(ByVal OldValue As System.Windows.Forms.Control, ByVal NewValue As System.Windows.Forms.Control) Handles mobjEngine.ControlChanged
 		mobjControl = Nothing
@@ -580,6 +582,11 @@ Public Class DXRenderer
 
 		If Me.mobjControl IsNot Nothing Then
 			DoCleanUp()
+			If mfrmRender IsNot Nothing AndAlso mobjControl IsNot mfrmRender Then
+				RemoveHandler mfrmRender.FormClosing, AddressOf FormClosing
+				mfrmRender.Close()
+				mfrmRender = Nothing
+			End If
 			DoInit()
 		End If
 	End Sub

@@ -47,8 +47,12 @@ Namespace Warp3D
             End Using
         End Sub
 
+        ''' <summary>
+        ''' Takes no focus, so that the keys go to the form it sits on.
+        ''' </summary>
         Public Sub New()
             Me.DoubleBuffered = True
+            Me.SetStyle(ControlStyles.Selectable, False)
         End Sub
     End Class
 
