@@ -1,4 +1,5 @@
 Imports System.Reflection
+Imports Microsoft.DirectX.AudioVideoPlayback
 Imports System.Windows.Forms
 Imports NUnit.Framework
 
@@ -87,18 +88,78 @@ Public Class ExamplesMZTests
         IO.File.Delete(strFile)
     End Sub
 
+    ' MatrixStack loads the gear, its LoadMesh handler adds the texture the gear names, and the
+    ' gear is drawn with its material and texture.
+    <Test>
+    Public Sub MatrixStackLoadsTheGearsTextureAndDrawsIt()
+        Dim objExample As DXTTesterExt.IExample = ExamplesTests.Loaded()("MatrixStack")
+        Dim blnTexture As Boolean
+        Dim strError As String = Nothing
+        ExamplesTests.RunWhile(objExample, Sub(T)
+                                               Dim objForm As Form = Form(objExample)
+                                               If objForm Is Nothing OrElse T < 4 Then Return
+                                               blnTexture = DXTools.Textures.TextureExists("CBX.png")
+                                               strError = DXTools.General.GetLastError().Source
+                                               objForm.Close()
+                                           End Sub)
+        Assert.IsTrue(blnTexture)
+        Assert.AreNotEqual("DXTools.DrawingHelpers.DrawMesh", strError)
+    End Sub
+
+    ' VideoTexture starts playing: Space pauses and plays again, S stops, and Space leaves a stopped
+    ' video stopped.
+    <Test>
+    Public Sub VideoTextureSpacePausesAndPlaysButLeavesAStoppedVideo()
+        Dim objExample As DXTTesterExt.IExample = ExamplesTests.Loaded()("VideoTexture")
+        Dim objStates As New List(Of StateFlags)
+        ExamplesTests.RunWhile(objExample, Sub(T)
+                                               Dim objForm As Form = Form(objExample)
+                                               If objForm Is Nothing OrElse T < 4 Then Return
+                                               If T = 8 Then objForm.Close() : Return
+                                               ExamplesTests.Send(objForm, "OnKeyDown", New KeyEventArgs(If(T = 6, Keys.S, Keys.Space)))
+                                               objStates.Add(CType(objExample.GetType().GetField("Vid", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(objExample), Video).State)
+                                           End Sub)
+        CollectionAssert.AreEqual(New StateFlags() {StateFlags.Paused, StateFlags.Running, StateFlags.Stopped, StateFlags.Stopped}, objStates)
+    End Sub
+
+    ' Space writes the window as Capture.<format> beside the host's exe; F steps through the seven
+    ' formats, each written at the window's size.
     <Test>
     Public Sub ScreenShotSpaceWritesTheWindowToAnImageBesideTheProgram()
-        ' The first format is Bmp; the host's exe is the program whose folder is written to.
-        Dim strFile As String = IO.Path.Combine(IO.Path.GetDirectoryName(Application.ExecutablePath), "Capture.Bmp")
-        If IO.File.Exists(strFile) Then IO.File.Delete(strFile)
-        ' The message box that tells where the file went is closed as soon as it shows.
-        ExamplesTests.AnswerMessages(Sub() RunAndPress("ScreenShot", Keys.Space), DialogResult.OK)
-        Assert.IsTrue(IO.File.Exists(strFile))
-        Using objImage As New Drawing.Bitmap(strFile)
-            Assert.That(objImage.Width, Iz.GreaterThan(0))
-        End Using
-        IO.File.Delete(strFile)
+        Dim strFolder As String = IO.Path.GetDirectoryName(Application.ExecutablePath)
+        Dim strFormats As String() = {"Bmp", "Jpg", "Tga", "Png", "Dds", "Ppm", "Dib"}
+        For Each strFormat As String In strFormats
+            IO.File.Delete(IO.Path.Combine(strFolder, "Capture." & strFormat))
+        Next
+        Dim objExample As DXTTesterExt.IExample = ExamplesTests.Loaded()("ScreenShot")
+        Dim intDone, intBusy As Integer
+        Dim objSize As Drawing.Size
+        ' The message box that tells where each file went is closed as soon as it shows.
+        Dim strMessages As List(Of String) = ExamplesTests.AnswerMessages(Sub() ExamplesTests.RunWhile(objExample, Sub(T)
+                                                                                                                          Dim objForm As Form = Form(objExample)
+                                                                                                                          If objForm Is Nothing OrElse T < 4 OrElse (T - 4) Mod 6 <> 0 OrElse intBusy > 0 Then Return
+                                                                                                                          If intDone = strFormats.Length Then objForm.Close() : Return
+                                                                                                                          objSize = objForm.ClientSize
+                                                                                                                          intBusy += 1
+                                                                                                                          ExamplesTests.Send(objForm, "OnKeyDown", New KeyEventArgs(Keys.Space))
+                                                                                                                          ExamplesTests.Send(objForm, "OnKeyDown", New KeyEventArgs(Keys.F))
+                                                                                                                          intDone += 1 : intBusy -= 1
+                                                                                                                      End Sub), DialogResult.OK)
+        Assert.AreEqual(strFormats.Length, strMessages.Count)
+        For Each strMessage As String In strMessages
+            StringAssert.StartsWith("Saved as file", strMessage)
+        Next
+        For Each strFormat As String In New String() {"Bmp", "Jpg", "Png", "Dib"}
+            Using objImage As New Drawing.Bitmap(IO.Path.Combine(strFolder, "Capture." & strFormat))
+                Assert.AreEqual(objSize, objImage.Size, strFormat)
+            End Using
+        Next
+        ' Tga and Dds: a header of 18 and 128 bytes, then 4 bytes a pixel; Ppm: its text header, then 3.
+        Dim lngPixels As Long = objSize.Width * objSize.Height
+        Assert.AreEqual(18 + lngPixels * 4, New IO.FileInfo(IO.Path.Combine(strFolder, "Capture.Tga")).Length)
+        Assert.AreEqual(128 + lngPixels * 4, New IO.FileInfo(IO.Path.Combine(strFolder, "Capture.Dds")).Length)
+        Dim strPpmHeader As String = "P6" & vbLf & objSize.Width & " " & objSize.Height & vbLf & "255" & vbLf
+        Assert.AreEqual(strPpmHeader.Length + lngPixels * 3, New IO.FileInfo(IO.Path.Combine(strFolder, "Capture.Ppm")).Length)
     End Sub
 
 End Class

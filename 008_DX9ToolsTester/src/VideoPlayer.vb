@@ -79,10 +79,10 @@ Public Class VideoPlayer
 
         Select Case e.KeyCode
 
-            ' Space pauses a playing video and plays a paused or stopped one.
+            ' Space only switches between playing and paused; a stopped video stays stopped.
             Case Keys.Space
                 'Pause
-                If Vid.Playing Then Vid.Pause() Else Vid.Play()
+                If Vid.Playing Then Vid.Pause() Else If Vid.Paused Then Vid.Play()
             Case Keys.S
                 'Stop
                 Vid.Stop()

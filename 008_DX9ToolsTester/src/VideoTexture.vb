@@ -99,10 +99,10 @@ Public Class VideoTexture
   Private Sub Form_KeyDown(ByVal sender As Object, ByVal e As Windows.Forms.KeyEventArgs)
     Select Case e.KeyCode
       Case Keys.Space
-        ' Space pauses a playing video and plays a paused or stopped one.
+        ' When stopped the video is neither playing nor paused, so Space does nothing.
         If Vid.Playing Then
           Vid.Pause()
-        Else
+        ElseIf Vid.Paused Then
           Vid.Play()
         End If
       Case Keys.S

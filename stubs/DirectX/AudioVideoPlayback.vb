@@ -137,6 +137,11 @@ Namespace Microsoft.DirectX.AudioVideoPlayback
                 Return State = StateFlags.Running
             End Get
         End Property
+        Public ReadOnly Property Paused() As Boolean
+            Get
+                Return State = StateFlags.Paused
+            End Get
+        End Property
         Public Sub Play()
             If mblnDisposed Then Throw New ObjectDisposedException("Video")
             If mdblPosition >= mdblDuration Then mdblPosition = 0

@@ -1,4 +1,5 @@
-' Stand-in for Managed DirectX 9 (Microsoft.DirectX.Direct3D): Manager, Device and SwapChain.
+' Stand-in for Managed DirectX 9 (Microsoft.DirectX.Direct3D): Manager, Device (with its creation
+' parameters and Behavior) and SwapChain.
 ' The device keeps every state set on it; Clear and Font.DrawText paint into a back-buffer bitmap with
 ' plain GDI, and Present copies that bitmap onto the target control, so a person sees the window is
 ' alive. Geometry is checked but not rasterised.
@@ -574,6 +575,40 @@ Namespace Microsoft.DirectX.Direct3D
             If mobjTarget IsNot Nothing Then RemoveHandler mobjTarget.Resize, AddressOf Target_Resize
             mblnDisposed = True
         End Sub
+        ''' <summary>The adapter, device type, window and behaviour flags the device was created with.</summary>
+        Public ReadOnly Property CreationParameters() As DeviceCreationParameters
+            Get
+                Dim p As DeviceCreationParameters
+                p.AdapterOrdinal = mintAdapter
+                p.DeviceType = mobjType
+                p.FocusWindow = mobjTarget
+                p.Behavior = New Behavior(mobjFlags)
+                Return p
+            End Get
+        End Property
+    End Class
+
+    ''' <summary>The CreateFlags of a device, one property a flag.</summary>
+    Public Partial Class Behavior
+        Private mobjFlags As CreateFlags
+        Public Sub New(ByVal Flags As CreateFlags)
+            mobjFlags = Flags
+        End Sub
+        Public ReadOnly Property PureDevice() As Boolean
+            Get
+                Return (mobjFlags And CreateFlags.PureDevice) <> 0
+            End Get
+        End Property
+        Public ReadOnly Property HardwareVertexProcessing() As Boolean
+            Get
+                Return (mobjFlags And CreateFlags.HardwareVertexProcessing) <> 0
+            End Get
+        End Property
+        Public ReadOnly Property SoftwareVertexProcessing() As Boolean
+            Get
+                Return (mobjFlags And CreateFlags.SoftwareVertexProcessing) <> 0
+            End Get
+        End Property
     End Class
 
     ''' <summary>An extra presentation target of a device, with its own back buffer.</summary>

@@ -571,4 +571,10 @@ Namespace Microsoft.DirectX.Direct3D
         Texture = 5
     End Enum
 
+    Public Enum ResultCode
+        Success = 0
+        ''' <summary>D3DERR_NOTAVAILABLE: the states set can't be drawn in one pass.</summary>
+        NotAvailable = &H8876086A
+    End Enum
+
 End Namespace

@@ -599,4 +599,69 @@ Namespace Microsoft.DirectX.Direct3D
         Public VertexCount As Integer
     End Structure
 
+    Public Partial Structure DeviceCreationParameters
+        Public AdapterOrdinal As Integer
+        Public DeviceType As DeviceType
+        Public FocusWindow As System.Windows.Forms.Control
+        Public Behavior As Behavior
+    End Structure
+
+    ''' <summary>What ValidateDevice reports: the passes the current states need, and whether they can be drawn.</summary>
+    Public Partial Structure ValidateDeviceParams
+        Public Result As ResultCode
+        Public NumberOfPasses As Integer
+        ''' <summary>The device's ValidateDevice gives the number of passes; none means the states fail.</summary>
+        Public Shared Widening Operator CType(ByVal NumberOfPasses As Integer) As ValidateDeviceParams
+            Dim p As ValidateDeviceParams
+            p.NumberOfPasses = NumberOfPasses
+            p.Result = If(NumberOfPasses > 0, ResultCode.Success, ResultCode.NotAvailable)
+            Return p
+        End Operator
+    End Structure
+
+    Public Partial Class VertexInformation
+        Private Sub New()
+        End Sub
+
+        ''' <summary>
+        ''' One element per part of Format, in the order and at the offsets the format lays them out
+        ''' (position, blend weights, normal, point size, diffuse, specular, texture sets), ended by
+        ''' VertexDeclarationEnd.
+        ''' </summary>
+        Public Shared Function DeclaratorFromFormat(ByVal Format As VertexFormats) As VertexElement()
+            Dim list As New List(Of VertexElement)
+            Dim offset As Short = 0
+            For Each e As KeyValuePair(Of String, Integer) In FvfLayout.Elements(Format)
+                Dim type As DeclarationType = DeclarationType.Float3
+                Dim usage As DeclarationUsage
+                Dim index As Byte = 0
+                Select Case e.Key
+                    Case "P"
+                        type = If(e.Value = 16, DeclarationType.Float4, DeclarationType.Float3)
+                        usage = If((Format And VertexFormats.PositionMask) = VertexFormats.Transformed, DeclarationUsage.PositionTransformed, DeclarationUsage.Position)
+                    Case "B"
+                        type = CType(e.Value \ 4 - 1, DeclarationType)
+                        usage = DeclarationUsage.BlendWeight
+                    Case "N"
+                        usage = DeclarationUsage.Normal
+                    Case "S"
+                        type = DeclarationType.Float1
+                        usage = DeclarationUsage.PointSize
+                    Case "D", "Sp"
+                        type = DeclarationType.Color
+                        usage = DeclarationUsage.Color
+                        index = If(e.Key = "D", CByte(0), CByte(1))
+                    Case Else
+                        type = DeclarationType.Float2
+                        usage = DeclarationUsage.TextureCoordinate
+                        index = CByte(e.Key.Substring(1))
+                End Select
+                list.Add(New VertexElement(0, offset, type, DeclarationMethod.Default, usage, index))
+                offset += CShort(e.Value)
+            Next
+            list.Add(VertexElement.VertexDeclarationEnd)
+            Return list.ToArray()
+        End Function
+    End Class
+
 End Namespace
