@@ -38,6 +38,11 @@ Public Class ConsoleTests
         Assert.AreEqual("True", mobjConsole.Entries(0))
         Assert.AreEqual(New String() {"> nosuch", "Unknown command: nosuch"}, Enter("nosuch"))
         StringAssert.StartsWith("createvar failed", Enter("createvar")(1))
+        ' /n or -n, first or last, leaves only the echo.
+        Assert.AreEqual(New String() {"> getdir", Directory.GetCurrentDirectory()}, Enter("getdir"))
+        Assert.AreEqual(New String() {"> getdir /n"}, Enter("getdir /n"))
+        Enter("createvar i 0")
+        Assert.AreEqual(New String() {"> addvar i 1 -n"}, Enter("addvar i 1 -n"))
     End Sub
 
     <Test>

@@ -103,4 +103,17 @@ Public Class ToolsTests
         End Using
     End Sub
 
+    ' The material editor reads the viewport colour at its start and saves its settings on exit; the
+    ' next start still reads SlateBlue.
+    <Test>
+    Public Sub MaterialEditorViewportColourSurvivesARestart()
+        Dim objType As Type = GetType(xMaterialSystemEditor.MainForm).Assembly.GetType("xMaterialSystemEditor.My.MySettings")
+        Dim objSettings As Configuration.ApplicationSettingsBase = CType(objType.GetProperty("Default").GetValue(Nothing), Configuration.ApplicationSettingsBase)
+        For intStart As Integer = 1 To 2
+            Assert.AreEqual(Drawing.Color.SlateBlue, objSettings("ViewportBackgroundColor"))
+            objSettings.Save()
+            objSettings.Reload()
+        Next
+    End Sub
+
 End Class

@@ -209,9 +209,12 @@ Public Class Console
             End If
             intPrinted = mobjEntries.Count
             strResult = mobjCommandManager.ExecuteString(strLine)
+            ' The commands take /n or -n as their first or last argument to print nothing.
+            Dim strWords As String() = strLine.Trim.ToLower.Split(" "c)
+            If strWords.Length > 1 AndAlso (strWords(1) = "/n" Or strWords(1) = "-n" Or strWords(strWords.Length - 1) = "/n" Or strWords(strWords.Length - 1) = "-n") Then Return
         End If
 
-        ' A result is printed unless the command printed something itself.
+        ' A result is printed unless the command printed something itself or was told to be quiet.
         If mobjEntries.Count = intPrinted And Not String.IsNullOrEmpty(strResult) Then Print(strResult)
     End Sub
 

@@ -44,16 +44,13 @@ Namespace My
             End Get
         End Property
 
-        <Global.System.Configuration.UserScopedSettingAttribute(), _
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(), _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), _
          Global.System.Configuration.DefaultSettingValueAttribute("SlateBlue")> _
-        Public Property ViewportBackgroundColor() As Global.System.Drawing.Color
+        Public ReadOnly Property ViewportBackgroundColor() As Global.System.Drawing.Color
             Get
                 Return CType(Me("ViewportBackgroundColor"), Global.System.Drawing.Color)
             End Get
-            Set(ByVal value As Global.System.Drawing.Color)
-                Me("ViewportBackgroundColor") = value
-            End Set
         End Property
     End Class
 End Namespace
