@@ -1,8 +1,8 @@
 Imports Microsoft.DirectX.Direct3D
 
 ''' <summary>
-''' The textures the renderer has loaded, keyed by file name, whatever its case. Dispose disposes them; a texture that
-''' failed to load is kept as Nothing so it is not asked for again.
+''' The textures the renderer has loaded, keyed by file name, whatever its case. Dispose disposes
+''' them; a texture that failed to load is kept as Nothing so it is not asked for again.
 ''' </summary>
 Public Class TextureDictionary
     Inherits System.Collections.Generic.Dictionary(Of String, BaseTexture)
