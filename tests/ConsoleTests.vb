@@ -63,7 +63,7 @@ Public Class ConsoleTests
 
     <Test>
     Public Sub ScriptWithLoopRunsFullyTwice()
-        Dim strFile As String = Path.Combine(Path.GetTempPath(), "console_loop.txt")
+        Dim strFile As String = Path.Combine(Path.GetTempPath(), "console loop.txt")
         File.WriteAllText(strFile, "echo start" & vbLf & "createvar i 0 /n" & vbLf & "setvar i 0 /n" & vbLf & "beginloop" & vbLf & _
             "addvar i 1 /n" & vbLf & "echo [ getvar i ]" & vbLf & "iftrue [ equals [ getvar i ] 2 ] then exitloop" & vbLf & "endloop" & vbLf & "echo end")
         Enter("loadscript loop " & strFile)

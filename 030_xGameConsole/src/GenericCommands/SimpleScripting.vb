@@ -202,9 +202,9 @@ Namespace GenericCommands
         Public Function LoadScript(ByVal args() As String) As String
             If (mblnIsConnected) And (mobjManager IsNot Nothing) Then
                 If args Is Nothing Then Return Nothing
-                ' Takes exactly two arguments: the script name, then the file path. The path is
+                ' Takes two or more arguments: the script name, then the file path. The path is
                 ' rebuilt from every argument after the first, joined with spaces.
-                If args.Length <> 2 Then Return Nothing
+                If args.Length < 2 Then Return Nothing
                 args = mobjManager.ProcessArguments(args)
                 ' An existing name is kept and the file is not read.
                 If mobjScripts.ContainsKey(args(0)) Then Return Nothing
