@@ -72,6 +72,14 @@ Partial Public Class MotionBlurFade
         AddHandler Me.mobjForm.KeyDown, AddressOf Me.Form_KeyDown
         AddHandler Me.mobjForm.MouseMove, AddressOf Me.Form_MouseMove
 
+        CreateFadeAndObject(Me.mobjForm.ClientSize)
+    End Sub
+    ''' <summary>
+    ''' Turns lighting off and alpha blending on, then builds "VB", a see-through black quad over
+    ''' ClientSize, and "Obj", a 40 pixel yellow square round the origin. MotionBlurMultiRender
+    ''' draws the same two buffers.
+    ''' </summary>
+    Friend Shared Sub CreateFadeAndObject(ByVal ClientSize As Size)
         DXTools.Lights.EnableLighting(False)
         DXTools.Graphics.SetCullMode(Cull.None)
         With DXTools.Graphics.GetCurrentD3DDevice.RenderState
@@ -81,8 +89,8 @@ Partial Public Class MotionBlurFade
         End With
 
         Dim intFade As Integer = Color.FromArgb(32, Color.Black).ToArgb
-        Dim W As Single = Me.mobjForm.ClientSize.Width
-        Dim H As Single = Me.mobjForm.ClientSize.Height
+        Dim W As Single = ClientSize.Width
+        Dim H As Single = ClientSize.Height
         Dim Fade() As CustomVertex.PositionColored = {New CustomVertex.PositionColored(0, 0, 1, intFade), New CustomVertex.PositionColored(W, 0, 1, intFade), _
             New CustomVertex.PositionColored(W, H, 1, intFade), New CustomVertex.PositionColored(0, H, 1, intFade)}
         DXTools.VertexBuffers.CreateVertexBuffer("VB", GetType(CustomVertex.PositionColored), Fade, Usage.None, Pool.Managed, PrimitiveType.TriangleFan)

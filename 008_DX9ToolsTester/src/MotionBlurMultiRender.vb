@@ -71,25 +71,7 @@ Partial Public Class MotionBlurMultiRender
         AddHandler Me.mobjForm.KeyDown, AddressOf Me.Form_KeyDown
         AddHandler Me.mobjForm.MouseMove, AddressOf Me.Form_MouseMove
 
-        DXTools.Lights.EnableLighting(False)
-        DXTools.Graphics.SetCullMode(Cull.None)
-        With DXTools.Graphics.GetCurrentD3DDevice.RenderState
-            .AlphaBlendEnable = True
-            .SourceBlend = Blend.SourceAlpha
-            .DestinationBlend = Blend.InvSourceAlpha
-        End With
-
-        Dim intFade As Integer = Color.FromArgb(32, Color.Black).ToArgb
-        Dim W As Single = Me.mobjForm.ClientSize.Width
-        Dim H As Single = Me.mobjForm.ClientSize.Height
-        Dim Fade() As CustomVertex.PositionColored = {New CustomVertex.PositionColored(0, 0, 1, intFade), New CustomVertex.PositionColored(W, 0, 1, intFade), _
-            New CustomVertex.PositionColored(W, H, 1, intFade), New CustomVertex.PositionColored(0, H, 1, intFade)}
-        DXTools.VertexBuffers.CreateVertexBuffer("VB", GetType(CustomVertex.PositionColored), Fade, Usage.None, Pool.Managed, PrimitiveType.TriangleFan)
-
-        Dim intColor As Integer = Color.Yellow.ToArgb
-        Dim Obj() As CustomVertex.PositionColored = {New CustomVertex.PositionColored(-20, -20, 1, intColor), New CustomVertex.PositionColored(20, -20, 1, intColor), _
-            New CustomVertex.PositionColored(20, 20, 1, intColor), New CustomVertex.PositionColored(-20, 20, 1, intColor)}
-        DXTools.VertexBuffers.CreateVertexBuffer("Obj", GetType(CustomVertex.PositionColored), Obj, Usage.None, Pool.Managed, PrimitiveType.TriangleFan)
+        MotionBlurFade.CreateFadeAndObject(Me.mobjForm.ClientSize)
     End Sub
 #End Region
 
