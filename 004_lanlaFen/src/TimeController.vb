@@ -43,7 +43,8 @@ Public Class TimeController
                 ' 25. The Single product is rounded by CLng.
                 mlngCurrentTime += CLng((Time - mlngLastTime) * TimeStep)
             Catch overflowEx As OverflowException
-                mlngCurrentTime = Long.MinValue
+                ' Clamped to the limit in the direction of the step.
+                If TimeStep < 0 Then mlngCurrentTime = Long.MinValue Else mlngCurrentTime = Long.MaxValue
             End Try
             ' Earlier or equal times are ignored above, so the clock never moves backwards.
             mlngLastTime = Time ' store last time
