@@ -95,7 +95,7 @@ Public Structure Vector
 
 
     Public Shared Operator \(ByVal Left As Vector, ByVal Right As Single) As Vector
-        If Right = 0 Then
+        If CLng(Right) = 0 Then
             Return Nothing
         End If
         'long conversion to avoid overflow
@@ -107,8 +107,9 @@ Public Structure Vector
     End Operator
 
     Public Shared Operator \(ByVal Left As Single, ByVal Right As Vector) As Vector
-        ' A zero Left returns the zero vector without doing any division.
-        If Left = 0 Then
+        ' A zero Left, or a divisor component that rounds to zero, returns the zero vector without
+        ' doing any division.
+        If Left = 0 OrElse CLng(Right.X) = 0 OrElse CLng(Right.Y) = 0 OrElse CLng(Right.Z) = 0 Then
             Return Nothing
         End If
         'long conversion to avoid overflow
@@ -117,7 +118,7 @@ Public Structure Vector
     End Operator
 
     Public Shared Operator \(ByVal Left As Vector, ByVal Right As Vector) As Vector
-        If Right.X = 0 AndAlso Right.Y = 0 AndAlso Right.Z = 0 Then
+        If CLng(Right.X) = 0 OrElse CLng(Right.Y) = 0 OrElse CLng(Right.Z) = 0 Then
             Return Nothing
         End If
         ' Each component is rounded with CLng first, so (9.6, 3, 3) \ (2.4, 1, 1) gives (10\2, 3,
