@@ -303,7 +303,7 @@ Imports System.ComponentModel
 
         If Left Is Nothing Then
             Return New VectorObject
-        ElseIf Right = 0 Then
+        ElseIf CLng(Right) = 0 Then
             Return New VectorObject
         Else
             ' CLng rounds to the nearest whole number, with ties going to the even one, and \
@@ -328,7 +328,7 @@ Imports System.ComponentModel
 
         If Right Is Nothing Then
             Return New VectorObject
-        ElseIf Left = 0 Then
+        ElseIf Left = 0 OrElse CLng(Right.X) = 0 OrElse CLng(Right.Y) = 0 OrElse CLng(Right.Z) = 0 Then
             Return New VectorObject
         Else
             DividendLong = CLng(Left)
@@ -356,7 +356,7 @@ Imports System.ComponentModel
             Return Right
         ElseIf Not Left Is Nothing And Right Is Nothing Then
             Return Left
-        ElseIf Right.X = 0 AndAlso Right.Y = 0 AndAlso Right.Z = 0 Then
+        ElseIf CLng(Right.X) = 0 OrElse CLng(Right.Y) = 0 OrElse CLng(Right.Z) = 0 Then
             Return New VectorObject
         Else
             ' Example: (7,8,9) \ (2,3,4) gives (3,2,2).
@@ -441,6 +441,7 @@ Imports System.ComponentModel
     ''' of any kind in this function and even calling this function to test equality
     ''' screws things up.</remarks>
     Public Overloads Shared Operator =(ByVal Left As VectorObject, ByVal Right As VectorObject) As Boolean
+        If Left Is Nothing Or Right Is Nothing Then Return Left Is Nothing And Right Is Nothing
         ' Components are compared by value, so two separate instances with equal components
         ' are equal. A NaN component makes this False, even against the same instance. When
         ' the test fails, the operator falls through to the default False.
@@ -461,6 +462,7 @@ Imports System.ComponentModel
     ''' screws things up.
     ''' This function simply inverts the equality operator and inverts it.</remarks>
     Public Overloads Shared Operator <>(ByVal Left As VectorObject, ByVal Right As VectorObject) As Boolean
+        If Left Is Nothing Or Right Is Nothing Then Return Not (Left Is Nothing And Right Is Nothing)
         ' This is the exact negation of =, so for any pair exactly one of the two operators is
         ' True, NaN components included.
         If Left.X <> Right.X Or Left.Y <> Right.Y Or Left.Z <> Right.Z Then Return True
