@@ -533,7 +533,9 @@ Partial Public Module DrawingHelpers
     With objDevice.mobjSprite
       ' The center argument is the origin; centering is done by shifting the location above
       ' instead.
-      .Draw(CType(Textures.mobjTextures(Sprite.Texture), Microsoft.DirectX.Direct3D.Texture), Sprite.Rectangle, New Vector3, mpntSpriteLocation, Sprite.Color)
+      .Transform = Matrix.Scaling(mpntSpriteScaling.X, mpntSpriteScaling.Y, 1) * Matrix.Translation(mpntSpriteLocation.X, mpntSpriteLocation.Y, 0)
+      .Draw(CType(Textures.mobjTextures(Sprite.Texture), Microsoft.DirectX.Direct3D.Texture), Sprite.Rectangle, New Vector3, New Vector3, Sprite.Color)
+      .Transform = Matrix.Identity
 
     End With
     Return True
@@ -610,6 +612,9 @@ Public NotInheritable Class Font : Implements IDisposable
       ' The font is registered under its name. The old key is removed before the new one is added,
       ' so the font is listed under one name only.
       If Not Fonts.mobjFonts Is Nothing Then
+        If Fonts.mobjFonts.ContainsKey(Value) AndAlso Fonts.mobjFonts(Value) IsNot Me Then
+          Throw New ArgumentException("A font with that name already exists.", "Value")
+        End If
         'Remove old name.
         If Me.mstrName IsNot Nothing Then
           If Fonts.mobjFonts.ContainsKey(Me.mstrName) Then
