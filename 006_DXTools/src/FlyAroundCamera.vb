@@ -14,8 +14,8 @@ Partial Public Class FlyAroundCamera
 
     ''' <summary>
     ''' KeyDown is bound through WithEvents and Handles, so it follows whatever control is
-    ''' stored here. The mouse handlers are added once in the constructor, to the control passed
-    ''' in then.
+    ''' stored here. The mouse handlers are added in the constructor and moved by the Control
+    ''' property.
     ''' </summary>
     Protected Friend WithEvents mobjControl As Control
 
@@ -122,9 +122,16 @@ Partial Public Class FlyAroundCamera
             Return mobjControl
         End Get
         Set(ByVal Value As Control)
-            ' Assigning a new control moves the KeyDown handler to it. MouseDown and MouseMove
-            ' stay on the constructor's control.
+            ' Assigning a new control moves the KeyDown, MouseDown and MouseMove handlers to it.
+            If mobjControl IsNot Nothing Then
+                RemoveHandler mobjControl.MouseDown, AddressOf mobjControl_MouseDown
+                RemoveHandler mobjControl.MouseMove, AddressOf mobjControl_MouseMove
+            End If
             mobjControl = Value
+            If mobjControl IsNot Nothing Then
+                AddHandler mobjControl.MouseDown, AddressOf mobjControl_MouseDown
+                AddHandler mobjControl.MouseMove, AddressOf mobjControl_MouseMove
+            End If
         End Set
     End Property
 
@@ -134,7 +141,7 @@ Partial Public Class FlyAroundCamera
         mobjControl = Control
         mstrCamera = Camera
 
-        ' These are added by AddHandler, so changing Control later does not move them.
+        ' These are added by AddHandler, so the Control property moves them explicitly.
         AddHandler mobjControl.MouseDown, AddressOf mobjControl_MouseDown
         AddHandler mobjControl.MouseMove, AddressOf mobjControl_MouseMove
 
@@ -234,6 +241,10 @@ Partial Public Class FlyAroundCamera
 
                 ' Setting a WithEvents field to Nothing detaches the KeyDown handler from the
                 ' old control.
+                If mobjControl IsNot Nothing Then
+                    RemoveHandler mobjControl.MouseDown, AddressOf mobjControl_MouseDown
+                    RemoveHandler mobjControl.MouseMove, AddressOf mobjControl_MouseMove
+                End If
                 mobjControl = Nothing
 
             End If
