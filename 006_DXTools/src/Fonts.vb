@@ -34,6 +34,8 @@ Public Module Fonts
         ' new key.
         mobjFonts.Remove(Name)
         mobjFonts.Add(Value, objTempFont)
+        objTempFont.mstrName = Value
+        If mstrCurrentFont = Name Then mstrCurrentFont = Value
         Return True
     End Function
 
@@ -58,7 +60,7 @@ Public Module Fonts
 
     ''' <summary>
     ''' Returns False when the name is taken, the device is unknown (last error set), or Direct3D
-    ''' font creation throws (last error not set). A Nothing name throws from ContainsKey instead.
+    ''' font creation throws (last error set). A Nothing name throws from ContainsKey instead.
     ''' </summary>
     Public Function CreateFont(ByVal DeviceName As String, ByVal Name As String, ByVal Font As System.Drawing.Font, Optional ByVal MakeCurrent As Boolean = False, Optional ByRef FontReference As Font = Nothing) As Boolean
         'check if the name is already used for a font
@@ -73,13 +75,14 @@ Public Module Fonts
         Dim objDXTDev As GraphicsDevice = Graphics.mobjDevices(DeviceName)
         'now we are ready to go and create the new font
         Dim objTempFont As New Font
-        ' Exceptions are swallowed here, and GetLastError keeps whatever was reported before.
+        ' Exceptions are caught here and recorded as the last error.
         Try
             'do the font creation
             objTempFont.D3DFont = New Microsoft.DirectX.Direct3D.Font(objDXTDev.mobjDevice, Font)
             objTempFont.WinFont = Font
             objTempFont.mstrDeviceName = DeviceName
         Catch ex As Exception
+            SpecifyError("DXTools.Fonts.CreateFont", ex.Message)
             Return False
         End Try
 
@@ -233,7 +236,8 @@ Public Module Fonts
 
         'change the Collection
         mobjFonts(Name) = Value
-        ' The replaced font is not disposed, and the new font's mstrName is not set.
+        If Value IsNot Nothing Then Value.mstrName = Name
+        ' The replaced font is not disposed.
         Return True
     End Function
 
