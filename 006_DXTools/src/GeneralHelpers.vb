@@ -95,9 +95,9 @@ Public Module GeneralHelpers
             ReDim p0(2)
 
 
-            ' Negative factors are raised to 0; there is no upper limit.
-            If BumpFactor < 0 Then
-                BumpFactor = 0
+            ' Factors below 1 are raised to 1; there is no upper limit.
+            If BumpFactor < 1 Then
+                BumpFactor = 1
             End If
 
             Dim Texsize, Texheight As Integer
@@ -161,9 +161,8 @@ Public Module GeneralHelpers
                     p0(0).X = CSng(i)
                     p0(0).Y = CSng(j)
                     ' VB's "/" on a Byte and an Integer gives a Double, so a height of 128
-                    ' with the default BumpFactor 64 gives Z = 2.0. A BumpFactor of 0 gets
-                    ' past the clamp above, and this division then gives an infinite value
-                    ' (NaN for a height of 0) instead of throwing.
+                    ' with the default BumpFactor 64 gives Z = 2.0. The clamp above keeps
+                    ' BumpFactor at 1 or more, so this division stays finite.
                     p0(0).Z = CSng(HeightValues(i, j) / BumpFactor)
 
                     ' The last column has no right neighbour. It is taken as height 0 at X = i
