@@ -59,13 +59,13 @@ Public Class GraphicsDevice
             If Value Is Nothing Then Throw New ArgumentNullException("Value")
             ' Blank or whitespace-only names are rejected the same way as Nothing.
             If Value.Trim = String.Empty Then Throw New ArgumentNullException("Value")
+            If Graphics.mobjDevices Is Nothing = False AndAlso Graphics.mobjDevices.ContainsKey(Value) AndAlso Graphics.mobjDevices(Value) IsNot Me Then Throw New ArgumentException("A device with this name already exists.", "Value")
 
             If Graphics.mobjDevices Is Nothing = False Then
                 If mstrName Is Nothing = False Then
                     ' The old key is removed before the new one is added, so renaming to the
-                    ' same name does not hit a duplicate key. Adding a name already used by
-                    ' another device throws after this device has been removed under its old
-                    ' name.
+                    ' same name does not hit a duplicate key. A name already used by another
+                    ' device is refused above, before anything is changed.
                     If Graphics.mobjDevices.ContainsKey(mstrName) = True Then Graphics.mobjDevices.Remove(mstrName)
                 End If
             End If
