@@ -34,9 +34,9 @@ Public Module GraphicsHelpers
                 With .mobjDevice
                     ' Reads back buffer 0 of swap chain 0. The surface is released once it has
                     ' been written to disk.
-                    Dim objSurface As Direct3D.Surface = .GetBackBuffer(0, 0, BackBufferType.Mono)
-                    SurfaceLoader.Save(Filename, ImageFormat, objSurface)
-                    objSurface.Dispose()
+                    Using objSurface As Direct3D.Surface = .GetBackBuffer(0, 0, BackBufferType.Mono)
+                        SurfaceLoader.Save(Filename, ImageFormat, objSurface)
+                    End Using
                 End With
             Catch ex As Exception 'Use try/catch so we can catch criticl exceptions.
                 ' Any failure while reading or saving, such as a bad path or an unsupported
@@ -151,7 +151,9 @@ Public Module GraphicsHelpers
 
         ' MipMap must name an existing level. Level 0 is full size and each level halves it,
         ' so a 256-wide texture gives 64 at level 2.
-        Value = objTexture.GetSurfaceLevel(MipMap).Description.Width
+        Using objSurface As Direct3D.Surface = objTexture.GetSurfaceLevel(MipMap)
+            Value = objSurface.Description.Width
+        End Using
         Return True
     End Function
 
@@ -161,7 +163,9 @@ Public Module GraphicsHelpers
         Dim objTexture As Texture = Textures.ReturnTexture(Name)
         If objTexture Is Nothing Then Return False
 
-        Value = objTexture.GetSurfaceLevel(MipMap).Description.Height
+        Using objSurface As Direct3D.Surface = objTexture.GetSurfaceLevel(MipMap)
+            Value = objSurface.Description.Height
+        End Using
         Return True
     End Function
 
@@ -174,9 +178,11 @@ Public Module GraphicsHelpers
         Dim objTexture As Texture = Textures.ReturnTexture(Name)
         ' On a missing texture, Size is left untouched.
         If objTexture Is Nothing Then Return False
-        With objTexture.GetSurfaceLevel(MipMap).Description
-            Size = New Size(.Width, .Height)
-        End With
+        Using objSurface As Direct3D.Surface = objTexture.GetSurfaceLevel(MipMap)
+            With objSurface.Description
+                Size = New Size(.Width, .Height)
+            End With
+        End Using
         Return True
     End Function
 
@@ -185,10 +191,12 @@ Public Module GraphicsHelpers
         Dim objTexture As Texture = Textures.ReturnTexture(Name)
         ' On a missing texture, Width and Height are left untouched.
         If objTexture Is Nothing Then Return False
-        With objTexture.GetSurfaceLevel(MipMap).Description
-            Width = .Width
-            Height = .Height
-        End With
+        Using objSurface As Direct3D.Surface = objTexture.GetSurfaceLevel(MipMap)
+            With objSurface.Description
+                Width = .Width
+                Height = .Height
+            End With
+        End Using
         Return True
     End Function
 #End Region
