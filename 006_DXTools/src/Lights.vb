@@ -38,6 +38,10 @@ Public Class Light
             ' keyed by a blank string.
             If Value Is Nothing Then Throw New ArgumentNullException("Value")
             If Value.Trim = String.Empty Then Throw New ArgumentNullException("Value")
+            If Not Lights.mobjLights Is Nothing AndAlso Lights.mobjLights.ContainsKey(Value) _
+                AndAlso Not Lights.mobjLights.Item(Value) Is Me Then
+                Throw New ArgumentException("A light with that name already exists.", "Value")
+            End If
 
             'Prevent Memory Leaks... and also mess with the System to
             ' to a very (very) high magnitude... by "Cleaning-Up" the 
@@ -65,7 +69,7 @@ Public Class Light
             'Make the name change
             mstrName = Value
 
-            ' Dictionary.Add throws ArgumentException if another light already uses the new name.
+            ' A name held by another light was refused above, so this Add cannot throw.
             If Not Lights.mobjLights Is Nothing Then
                 'Assign new name
                 Lights.mobjLights.Add(mstrName, Me)
@@ -175,6 +179,12 @@ Public Module Lights
         ' exception.
         mobjLights.Remove(Name)
         mobjLights.Add(Value, olighttemp)
+        olighttemp.mstrName = Value
+        If mobjEnabledLights.ContainsKey(Name) = True Then
+            mobjEnabledLights.Remove(Name)
+            mobjEnabledLights.Add(Value, olighttemp)
+        End If
+        If mstrCurrentLight = Name Then mstrCurrentLight = Value
         Return True
 
     End Function
@@ -246,6 +256,11 @@ Public Module Lights
         End If
 
         mobjLights.Item(Name).mblnEnabled = Value
+        If Value = True Then
+            mobjEnabledLights.Item(Name) = mobjLights.Item(Name)
+        Else
+            mobjEnabledLights.Remove(Name)
+        End If
         Return True
     End Function
     ''' <summary>
@@ -382,6 +397,11 @@ Public Module Lights
         If Name Is Nothing Then Return False
         If mobjLights.ContainsKey(Name) = False Then Return False
         mobjLights.Item(Name) = Value
+        mobjEnabledLights.Remove(Name)
+        If Not Value Is Nothing Then
+            Value.mstrName = Name
+            If Value.mblnEnabled = True Then mobjEnabledLights.Add(Name, Value)
+        End If
 
         Return True
 

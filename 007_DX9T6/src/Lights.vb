@@ -104,6 +104,12 @@ Public Class Light
                 Throw New System.ArgumentNullException("Value")
             End If
 
+            ' A name held by another light is refused before any entry is touched.
+            If Lights.mobjLights IsNot Nothing AndAlso Lights.mobjLights.ContainsKey(Value) AndAlso _
+               Lights.mobjLights.Item(Value) IsNot Me Then
+                Throw New System.ArgumentException("A light with this name already exists.", "Value")
+            End If
+
             ' Remove object by its old key, if possible
             ' => Will not be called if Lights.mobjLights == Nothing
             If Lights.mobjLights IsNot Nothing AndAlso _
@@ -397,9 +403,10 @@ Public Module Lights
         If Name Is Nothing Then Return False
         If Not mobjLights.ContainsKey(Name) Then Return False
 
-        ' Only the stored object changes. The active list may still hold the previous object under
-        ' this name, and Value's own name is not updated.
+        ' Only the stored object and Value's own name change. The active list may still hold the
+        ' previous object under this name.
         mobjLights.Item(Name) = Value
+        If Value IsNot Nothing Then Value.mstrName = Name
 
         Return True
 
