@@ -149,6 +149,10 @@ Public Module Materials
 
         If mobjMaterials.ContainsKey(Name) = False Then Return False
 
+        If mobjDevice.mblnHasBeenInit = False Then
+            Return False
+        End If
+
         mobjDevice.mobjDevice.Material = mobjMaterials.Item(Name)
 
         Return True
