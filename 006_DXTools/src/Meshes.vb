@@ -1,15 +1,14 @@
 Imports Microsoft.DirectX.Direct3D
 
 ''' <summary>
-''' Holds the meshes by name. A key can differ from the mesh's own Name after ChangeMeshName.
+''' Holds the meshes by name.
 ''' </summary>
 Public Module Meshes
 
     Friend mobjMeshes As New Dictionary(Of String, Mesh)
 
     ''' <summary>
-    ''' Only the key changes. The mesh's mstrName keeps the old name, so a later Name assignment
-    ''' removes by the old key.
+    ''' The key and the mesh's own Name change together.
     ''' </summary>
     Public Function ChangeMeshName(ByRef Name As String, ByVal Value As String) As Boolean
 
@@ -20,6 +19,7 @@ Public Module Meshes
         Dim tmpMesh As Mesh = mobjMeshes.Item(Name)
         mobjMeshes.Remove(Name)
         mobjMeshes.Add(Value, tmpMesh)
+        tmpMesh.mstrName = Value
 
         Return True
 
@@ -59,7 +59,7 @@ Public Module Meshes
 
         If CallDispose = True Then
             For Each tmpMesh As Mesh In mobjMeshes.Values
-                If tmpMesh.Mesh.Disposed = False Then
+                If tmpMesh.Mesh IsNot Nothing AndAlso tmpMesh.Mesh.Disposed = False Then
                     tmpMesh.Mesh.Dispose()
                 End If
             Next
