@@ -303,11 +303,10 @@ Public Module Mouse
         Try
             ' Get the current states
             Dim StateOff As MouseState = dev.mobjDevice.CurrentMouseState
-            ' These values are the movement reported by the device, not a screen position. Each
-            ' axis is read through a separate CurrentMouseState query, so X and Y can come from
-            ' different polls.
-            XOffset = dev.mobjDevice.CurrentMouseState.X
-            YOffset = dev.mobjDevice.CurrentMouseState.Y
+            ' These values are the movement reported by the device, not a screen position. Both
+            ' axes are read from the same CurrentMouseState snapshot.
+            XOffset = StateOff.X
+            YOffset = StateOff.Y
         Catch
             Return False
         End Try
@@ -331,10 +330,10 @@ Public Module Mouse
         Try
             ' Get the current states
             Dim StateOff As MouseState = dev.mobjDevice.CurrentMouseState
-            ' X, Y and Z each come from their own state query.
-            XOffset = dev.mobjDevice.CurrentMouseState.X
-            YOffset = dev.mobjDevice.CurrentMouseState.Y
-            ZOffset = dev.mobjDevice.CurrentMouseState.Z
+            ' X, Y and Z all come from the same state snapshot.
+            XOffset = StateOff.X
+            YOffset = StateOff.Y
+            ZOffset = StateOff.Z
         Catch
             Return False
         End Try
@@ -359,8 +358,8 @@ Public Module Mouse
             ' Get the current states
             Dim StateOff As MouseState = dev.mobjDevice.CurrentMouseState
             ' The integer axis values widen to Single without loss of sign.
-            XOffset = dev.mobjDevice.CurrentMouseState.X
-            YOffset = dev.mobjDevice.CurrentMouseState.Y
+            XOffset = StateOff.X
+            YOffset = StateOff.Y
         Catch
             Return False
         End Try
@@ -384,9 +383,9 @@ Public Module Mouse
         Try
             ' Get the current states
             Dim StateOff As MouseState = dev.mobjDevice.CurrentMouseState
-            XOffset = dev.mobjDevice.CurrentMouseState.X
-            YOffset = dev.mobjDevice.CurrentMouseState.Y
-            ZOffset = dev.mobjDevice.CurrentMouseState.Z
+            XOffset = StateOff.X
+            YOffset = StateOff.Y
+            ZOffset = StateOff.Z
         Catch
             Return False
         End Try
