@@ -112,7 +112,8 @@ Public Module Textures
                     Dim Info As ImageInformation = TextureLoader.ImageInformationFromFile(Filename)
                     ' A ColorKey of 0 turns color keying off.
                     objTexture = TextureLoader.FromFile(.mobjDevice, Filename, Info.Width, Info.Height, MipLevels, Usage.None, Info.Format, Pool.Managed, Filter, MipFilter, ColorKey)
-                Catch
+                Catch ex As Exception
+                    General.SpecifyError(ex.Source, ex.Message)
                     Return Nothing
                 End Try
                 Return objTexture
@@ -133,7 +134,7 @@ Public Module Textures
                     ' Width and height of 0 together with Format.Unknown take the size and
                     ' format from the image data in the stream.
                     Temp = TextureLoader.FromStream(.mobjDevice, Stream, 0, 0, MipLevels, Usage.None, Format.Unknown, Pool.Managed, Filter, MipFilter, ColorKey)
-                Catch : Return Nothing : End Try
+                Catch ex As Exception : General.SpecifyError(ex.Source, ex.Message) : Return Nothing : End Try
                 Return Temp
             End With
         End If
@@ -156,7 +157,7 @@ Public Module Textures
         If mobjTextures.ContainsKey(Name) = False Then Return False
         ' By default the texture is disposed, so any reference the caller still holds becomes
         ' unusable.
-        If CallDispose = True Then mobjTextures.Item(Name).Dispose()
+        If CallDispose = True AndAlso mobjTextures.Item(Name) Is Nothing = False Then mobjTextures.Item(Name).Dispose()
         mobjTextures.Remove(Name)
         Return True
     End Function
@@ -221,7 +222,7 @@ Public Module Textures
             If Name Is Nothing Then Return False
             If mobjTextures.ContainsKey(Name) = False Then Return False
             ' Value is assigned only when the stored texture is of the requested type.
-            If TypeOf (mobjTextures.Item(Name)) Is Texture Then Value = mobjTextures.Item(Name)
+            If TypeOf (mobjTextures.Item(Name)) Is Texture Then Value = mobjTextures.Item(Name) Else Return False
             Return True
         Catch
             Return False
@@ -231,7 +232,7 @@ Public Module Textures
         Try
             If Name Is Nothing Then Return False
             If mobjTextures.ContainsKey(Name) = False Then Return False
-            If TypeOf (mobjTextures.Item(Name)) Is CubeTexture Then Value = mobjTextures.Item(Name)
+            If TypeOf (mobjTextures.Item(Name)) Is CubeTexture Then Value = mobjTextures.Item(Name) Else Return False
             Return True
         Catch
             Return False
@@ -241,7 +242,7 @@ Public Module Textures
         Try
             If Name Is Nothing Then Return False
             If mobjTextures.ContainsKey(Name) = False Then Return False
-            If TypeOf (mobjTextures.Item(Name)) Is VolumeTexture Then Value = mobjTextures.Item(Name)
+            If TypeOf (mobjTextures.Item(Name)) Is VolumeTexture Then Value = mobjTextures.Item(Name) Else Return False
             Return True
         Catch
             Return False
