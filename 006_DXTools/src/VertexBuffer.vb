@@ -25,6 +25,13 @@ Public NotInheritable Class VertexBuffer
             ' A name made only of whitespace is rejected the same way as Nothing.
             If Value.Trim = String.Empty Then Throw New System.ArgumentNullException("Value")
 
+            ' A name held by another buffer is rejected before anything is changed
+            If Not VertexBuffers.mobjVertexBuffers Is Nothing Then
+                If VertexBuffers.mobjVertexBuffers.ContainsKey(Value) AndAlso Not VertexBuffers.mobjVertexBuffers(Value) Is Me Then
+                    Throw New System.ArgumentException("An item with the same key has already been added.", "Value")
+                End If
+            End If
+
             ' Remove the old entry
             If Not VertexBuffers.mobjVertexBuffers Is Nothing Then
                 If Not mstrName Is Nothing Then
@@ -39,9 +46,8 @@ Public NotInheritable Class VertexBuffer
 
             ' Readd
             If Not VertexBuffers.mobjVertexBuffers Is Nothing Then
-                ' The old key is removed before this Add. If another buffer already holds the new
-                ' name, Add throws ArgumentException after the old entry is gone and mstrName has
-                ' changed.
+                ' The old key is removed before this Add. A new name held by another buffer was
+                ' rejected above, before the old entry was removed and mstrName changed.
                 VertexBuffers.mobjVertexBuffers.Add(mstrName, Me)
             End If
 
