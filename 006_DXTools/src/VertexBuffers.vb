@@ -151,6 +151,7 @@ Public Module VertexBuffers
 
     ' Add the item again
     mobjVertexBuffers.Add(Value, VB)
+    VB.mstrName = Value
 
     Return (True)
 
@@ -267,7 +268,12 @@ Public Module VertexBuffers
     VB.Buffer = New Microsoft.DirectX.Direct3D.VertexBuffer(VertType, Verts.Length, GetCurrentD3DDevice(), Usage, VBF, Pool)
     ' All vertices are copied at offset 0 with no lock flags. The buffer is created and filled
     ' before the entry is added, so an exception from either leaves the list unchanged.
-    VB.Buffer.SetData(Verts, 0, 0)
+    Try
+      VB.Buffer.SetData(Verts, 0, 0)
+    Catch
+      VB.Buffer.Dispose()
+      Throw
+    End Try
 
     VB.mstrName = Name
 
