@@ -56,6 +56,11 @@ Public Class Viewport
       ' Make sure items is populated
       If Not Viewports.mobjViewports Is Nothing Then
 
+        ' A name already used by another viewport is rejected before the list is touched
+        If Viewports.mobjViewports.ContainsKey(Value) AndAlso Not Viewports.mobjViewports(Value) Is Me Then
+          Throw New ArgumentException("A viewport with this name already exists.", "Value")
+        End If
+
         ' Remove the item
         If Not mstrName Is Nothing Then
           ' The old entry is found by the old name only. A wrapper whose name was never set skips
@@ -71,7 +76,7 @@ Public Class Viewport
         ' Add the item
         If Not Viewports.mobjViewports Is Nothing Then
           ' Setting Name also registers the viewport, so a wrapper not yet in the list is added
-          ' here. Value must not already be a key, because Add throws after the old key has been
+          ' here. Value is checked above, so Add does not throw after the old key has been
           ' removed.
           Viewports.mobjViewports.Add(mstrName, Me)
         End If
