@@ -79,6 +79,8 @@ Public Module Viewports
     ' new key, and existing references to it keep pointing at the listed entry.
     mobjViewports.Remove(Name)
     mobjViewports.Add(Value, VP)
+    VP.mstrName = Value
+    If Name = mstrCurrentViewport Then mstrCurrentViewport = Value
 
     Return (True)
 
@@ -223,14 +225,14 @@ Public Module Viewports
   ''' <remarks></remarks>
   Public Function RemoveViewport(ByVal Name As String) As Boolean
 
-    ' Make sure this is not the DefaultViewport /////////////////////////
-    If Name = DEFAULTVIEWPORT Then
-      Return (False)
-    End If
-
     ' Check to see if this is the current viewport //////////////////////
     If Name = CURRENTVIEWPORT Then
       Name = mstrCurrentViewport
+    End If
+
+    ' Make sure this is not the DefaultViewport /////////////////////////
+    If Name = DEFAULTVIEWPORT Then
+      Return (False)
     End If
 
     ' Check to see if the viewport exists ///////////////////////////////

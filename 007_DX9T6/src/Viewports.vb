@@ -183,9 +183,9 @@ Public Module Viewports
     ElseIf mobjViewports.ContainsKey(Name) = False Then
       Return False
     Else
-      ' Only an existing key is replaced, including the default. Value's name field is not
-      ' updated.
+      ' Only an existing key is replaced, including the default, and Value takes its name.
       mobjViewports(Name) = Value
+      If Value IsNot Nothing Then Value.mstrName = Name
       Return True
     End If
   End Function
