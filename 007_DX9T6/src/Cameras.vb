@@ -115,9 +115,10 @@ Public Module Cameras
 
         ' Remove camera, indexes will change
         mobjCameras.RemoveAt(Index)
+        If Index < mintCurrentCamera Then mintCurrentCamera -= 1
 
-        ' Cameras above Index have shifted down by one. mintCurrentCamera is reset only when it
-        ' equalled Index; otherwise it keeps its number.
+        ' Cameras above Index have shifted down by one. mintCurrentCamera is reset when it
+        ' equalled Index, and follows the shift when it was above Index.
         Return True
 
     End Function
@@ -359,10 +360,9 @@ Public Module Cameras
         Dim objOffset As Vector3
         Dim objPoint As Vector3
         With mobjCameras.Item(Index)
-            ' The side vector is the cross product of the view vector and Orientation, neither
-            ' normalized. An eye-to-target distance of 10, a unit up vector at right angles to the
-            ' view, and Distance 0.5 give an offset of length 5.
-            objOffset = Vector3.Cross(Vector3.Subtract(.LookAt, .TargetPosition.TargetPosition), .Orientation)
+            ' The side vector is the normalized cross product of Orientation and the view vector,
+            ' pointing right. Distance 0.5 gives an offset of length 0.5.
+            objOffset = Vector3.Normalize(Vector3.Cross(.Orientation, Vector3.Subtract(.LookAt, .TargetPosition.TargetPosition)))
             objOffset.Multiply(Distance)
             objPoint = .TargetPosition.TargetPosition
             objPoint.Add(objOffset)
