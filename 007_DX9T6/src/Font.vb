@@ -50,8 +50,11 @@ Public NotInheritable Class Font
       If Value.Trim() = String.Empty Then
         Throw New ArgumentNullException("Value")
       End If
-      ' Any entry under the old name is removed before the new key is added. Add throws if the new
-      ' name is already taken.
+      ' Any entry under the old name is removed before the new key is added. A name already taken
+      ' by another font throws before anything is changed.
+      If Fonts.mobjFonts IsNot Nothing AndAlso Fonts.mobjFonts.ContainsKey(Value) AndAlso Fonts.mobjFonts(Value) IsNot Me Then
+        Throw New ArgumentException("An item with the same key has already been added.", "Value")
+      End If
       If Fonts.mobjFonts IsNot Nothing Then
         If mstrName IsNot Nothing Then
           If Fonts.mobjFonts.ContainsKey(mstrName) = True Then Fonts.mobjFonts.Remove(mstrName)
