@@ -68,6 +68,7 @@ Public Module Fonts
         If Name Is Nothing Then Return False
         If mobjFonts.ContainsKey(Name) = False Then Return False
         ' Only names already present can be replaced. New names go through AddFont.
+        Value.mstrName = Name
         mobjFonts.Item(Name) = Value
         Return True
     End Function
