@@ -183,7 +183,7 @@ Public Module Graphics
   '''   has not yet been initialized or if the cameras class library is currently empty.
   ''' </returns>
   Public Function ApplyCamera() As Boolean
-    ApplyCamera(Cameras.mintCurrentCamera)
+    Return ApplyCamera(Cameras.mintCurrentCamera)
   End Function
 
   ''' <summary>
@@ -934,17 +934,20 @@ Public Module Graphics
         '  I tried placing this error in a Try/Catch block only to find that it didn't return 
         '  an exception.  Accordingly, I added the second lines of code to force that check.
         mobjDevice.TestCooperativeLevel()
+      Catch ex As DeviceNotResetException
+        'The device is ready to be reset, so continue on to the reset below.
       Catch ex As Exception
         'Either way, an exception is now called...
         Return False
       End Try
       Try
-        ' A True result or the listed code both return False and keep the lost flag set, so the
-        ' caller must retry later.
+        ' A True result means the device is usable again, so the lost flag is cleared. The listed
+        ' code returns False and keeps the lost flag set, so the caller must retry later.
         If mobjDevice.CheckCooperativeLevel(intResult) = True Then
-          'ok .. in theory we should never get here.  If we do, just forcibly return
+          'The device is usable again without a reset, so just forcibly return
           'a result from the entire function.
-          Return False
+          mblnDeviceLost = False
+          Return True
         ElseIf intResult = &H88760868 Then
           '  Either way, if the coop level can't be returned, I'm just going to similarly
           '  return a false value.
