@@ -138,8 +138,8 @@ Public Class Light
 
                 ' Add or remove from active lights, if necessary;
                 ' This is necessary so that the reference stays valid 
-                ' (=> Remove active state)
-                If Me.mblnActive Then Lights.mobjActiveLights.Remove(mstrName)
+                ' (=> Re-add under the new key)
+                If Me.mblnActive Then Lights.mobjActiveLights(mstrName) = Me
 
             End If
         End Set
