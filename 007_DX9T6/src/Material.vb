@@ -40,8 +40,11 @@ Public NotInheritable Class Material
       If Value.Trim() = String.Empty Then
         Throw New ArgumentNullException("Value")
       End If
-      ' The old key is removed before the new one is added. Add throws if another material already
-      ' holds the new name.
+      ' The old key is removed before the new one is added. An exception is thrown before any change
+      ' if another material already holds the new name.
+      If Materials.mobjMaterials IsNot Nothing AndAlso Materials.mobjMaterials.ContainsKey(Value) AndAlso Materials.mobjMaterials(Value) IsNot Me Then
+        Throw New ArgumentException("A material with the same name already exists.", "Value")
+      End If
       If Materials.mobjMaterials IsNot Nothing AndAlso mstrName IsNot Nothing AndAlso Materials.mobjMaterials.ContainsKey(mstrName) Then
         Materials.mobjMaterials.Remove(mstrName)
       End If
