@@ -85,6 +85,12 @@ Public NotInheritable Class Mesh
             If Value.Trim = String.Empty Then
                 Throw New System.ArgumentNullException("Value")
             End If
+            ' A name held by another stored mesh is refused before any entry is touched.
+            If Meshes.mobjMeshes IsNot Nothing AndAlso _
+               Meshes.mobjMeshes.ContainsKey(Value) AndAlso _
+               Meshes.mobjMeshes.Item(Value) IsNot Me Then
+                Throw New System.ArgumentException("An element with the same key already exists.", "Value")
+            End If
 
             ' Remove object by its old key, if possible
             ' => Will not be called if Meshes.mobjMeshes == Nothing
