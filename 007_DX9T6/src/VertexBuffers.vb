@@ -46,13 +46,19 @@ Public NotInheritable Class VertexBuffer
             If Value.Trim = String.Empty Then
                 Throw New System.ArgumentNullException("Value")
             End If
+            If VertexBuffers.mobjVertexBuffers IsNot Nothing AndAlso _
+               VertexBuffers.mobjVertexBuffers.ContainsKey(Value) AndAlso _
+               Not Object.ReferenceEquals(VertexBuffers.mobjVertexBuffers.Item(Value), Me) Then
+                Throw New System.ArgumentException("A vertex buffer with this name already exists.", "Value")
+            End If
 
             ' Remove object by its old key, if possible
             ' => Will not be called if VertexBuffers.mobjVertexBuffers == Nothing
             If VertexBuffers.mobjVertexBuffers IsNot Nothing AndAlso _
                mstrName IsNot Nothing Then
                 ' Dropping the old key first keeps a single entry for this object across a rename.
-                If VertexBuffers.mobjVertexBuffers.ContainsKey(mstrName) Then
+                If VertexBuffers.mobjVertexBuffers.ContainsKey(mstrName) AndAlso _
+                   Object.ReferenceEquals(VertexBuffers.mobjVertexBuffers.Item(mstrName), Me) Then
                     VertexBuffers.mobjVertexBuffers.Remove(mstrName)
                 End If
             End If
@@ -217,7 +223,8 @@ Public Module VertexBuffers
         If Name Is Nothing Then Return False
         If Not mobjVertexBuffers.ContainsKey(Name) Then Return False
 
-        ' The new object's own mstrName is not set here, so it keeps whatever name it had before.
+        ' The new object's own mstrName is set to the key it is stored under.
+        If Value IsNot Nothing Then Value.mstrName = Name
         mobjVertexBuffers.Item(Name) = Value
         Return True
 
