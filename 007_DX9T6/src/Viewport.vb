@@ -44,6 +44,13 @@ Public Class Viewport
                 Throw New System.ArgumentNullException("Value")
             End If
 
+            ' A name held by another viewport is rejected before the old key is removed
+            If Viewports.mobjViewports IsNot Nothing AndAlso _
+                Value <> mstrName AndAlso _
+                Viewports.mobjViewports.ContainsKey(Value) Then
+                Throw New System.ArgumentException("A viewport with this name already exists.", "Value")
+            End If
+
             ' Remove object by its old key, if possible
             ' => Will not be called if Viewports.mobjViewports == Nothing
             If Viewports.mobjViewports IsNot Nothing AndAlso _
