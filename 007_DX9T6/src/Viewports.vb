@@ -35,8 +35,11 @@ Public Module Viewports
     ' Nothing happens before init, since only InitGraphics creates the default viewport.
     If Graphics.mblnHasBeenInit = False Then Exit Sub
 
-    ' The default is held aside, then re-added after Clear. The current viewport name is not reset
-    ' here.
+    ' The default is held aside, then re-added after Clear. A current viewport name that is removed
+    ' falls back to the default.
+    If mstrCurrentViewport <> DEFAULTVIEWPORT AndAlso mobjViewports.ContainsKey(mstrCurrentViewport) = True Then
+      mstrCurrentViewport = DEFAULTVIEWPORT
+    End If
     Dim objViewport As Viewport = Nothing
     If mobjViewports.ContainsKey(DEFAULTVIEWPORT) = True Then
       objViewport = mobjViewports(DEFAULTVIEWPORT)
@@ -151,7 +154,7 @@ Public Module Viewports
   Public Function AddViewport(ByVal Name As String, ByVal Value As Viewport) As Boolean
     If Name Is Nothing Then
       Return False
-    ElseIf String.Compare(Name, DEFAULTVIEWPORT, False) = 0 Then
+    ElseIf String.Compare(Name, DEFAULTVIEWPORT, True) = 0 Then
       Return False
     ElseIf mobjViewports.ContainsKey(Name) = True Then
       Return False
