@@ -52,9 +52,9 @@ Start:
         Loop
         lngEnd = Now.Ticks - lngStart
         strResults = String.Empty
-        ' Milliseconds is only the part below one second, so an elapsed 1.0004 s shows 0 here
+        ' TotalMilliseconds covers the whole elapsed time, so an elapsed 1.0004 s shows 1000.4 here
         ' while Ticks shows 10,004,000.
-        strResults += "Total time (Milli): " + TimeSpan.FromTicks(lngEnd).Milliseconds.ToString + " - (Ticks: " + lngEnd.ToString + ")" + vbNewLine
+        strResults += "Total time (Milli): " + TimeSpan.FromTicks(lngEnd).TotalMilliseconds.ToString + " - (Ticks: " + lngEnd.ToString + ")" + vbNewLine
         strResults += "Total Iterations: " + intCount.ToString + vbNewLine
         strResults += "--------------------------" + vbNewLine
         strResults += "Your system is capable of creating and destroying " + intCount.ToString + " Vertex Buffers every 1 second." + vbNewLine
