@@ -102,7 +102,7 @@ Partial Public Class CubeMapping
         End With
 
         ' Selecting a face camera with keys 1-6 hides the box until C restores "Cam".
-        If DrawBox And (DXTools.Cameras.GetCurrentCamera = "Cam") Then
+        If DrawBox And mblnRenderCube And (DXTools.Cameras.GetCurrentCamera = "Cam") Then
 
             'Box Mesh
             objBox = DXTools.Meshes.ReturnMesh("Box")
@@ -197,6 +197,8 @@ Partial Public Class CubeMapping
         Dim intId As Integer
         Dim CamID As String
 
+        If Not mblnRenderCube Then Exit Sub
+
         'Start to render the cubemap
         mobjCubeMapRender.BeginCube(DXTools.Textures.ReturnCubeTexture("CubeMap"))
         For intId = 0 To 5
@@ -284,6 +286,7 @@ Partial Public Class CubeMapping
                 ' One 512x512 level per face, created as a render target in the default pool.
                 objMap = New CubeTexture(d, intSize, 1, Usage.RenderTarget, Format.X8R8G8B8, Pool.Default)
                 DXTools.Textures.AddTexture("CubeMap", objMap)
+                mblnRenderCube = True
             Catch
                 ' When creation fails, or cube maps are unsupported, no "CubeMap" texture is
                 ' registered.
