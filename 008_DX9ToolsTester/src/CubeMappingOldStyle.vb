@@ -199,6 +199,10 @@ Partial Public Class CubeMappingOldStyle
 
         '' Retrieve the cube map texture.
         objCubeTexture = DXTools.Textures.ReturnCubeTexture("CubeMap")
+        If objCubeTexture Is Nothing Then
+            objSurface.Dispose()
+            Exit Sub
+        End If
 
         '' Loop through each face of the cube map and
         '' render the scene to it.
@@ -210,6 +214,7 @@ Partial Public Class CubeMappingOldStyle
             Using objSurfTex
                 '' Set the current render target.
                 objDevice.SetRenderTarget(0, objSurfTex)
+                objDevice.Clear(ClearFlags.Target Or ClearFlags.ZBuffer, Color.Black, 1.0!, 0)
 
                 '' Set the camera.
                 Dim intCam As Integer = 1 + intFace
@@ -217,12 +222,15 @@ Partial Public Class CubeMappingOldStyle
                 DXTools.Cameras.ApplyCamera(strCam)
 
                 '' Draw the scene.
+                objDevice.BeginScene()
                 RenderScene(False)
+                objDevice.EndScene()
             End Using
         Next
 
         '' Reset the back buffer
         objDevice.SetRenderTarget(0, objSurface)
+        objSurface.Dispose()
 
     End Sub
 
