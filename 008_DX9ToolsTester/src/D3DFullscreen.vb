@@ -51,7 +51,7 @@ Public Class D3DFullscreen
         If DXTools.GeneralHelpers.ModeAvailible(0, 640, 480, Microsoft.DirectX.Direct3D.Format.X8R8G8B8) = True Then
             displayformat = Microsoft.DirectX.Direct3D.Format.X8R8G8B8
         ElseIf DXTools.GeneralHelpers.ModeAvailible(0, 640, 480, Microsoft.DirectX.Direct3D.Format.A8R8G8B8) = True Then
-            displayformat = Microsoft.DirectX.Direct3D.Format.A8B8G8R8
+            displayformat = Microsoft.DirectX.Direct3D.Format.A8R8G8B8
         ElseIf DXTools.GeneralHelpers.ModeAvailible(0, 640, 480, Microsoft.DirectX.Direct3D.Format.R8G8B8) = True Then
             displayformat = Microsoft.DirectX.Direct3D.Format.R8G8B8
         Else
