@@ -67,8 +67,13 @@ Public Class MultiD3DFullscreen
                 ' target to the extra swap chain so the same device draws the second monitor's
                 ' window.
                 If x <> 0 Then
-                    Dim srf As D3D.Surface = sc.GetBackBuffer(0, D3D.BackBufferType.Mono)
-                    objD3DDev.SetRenderTarget(0, srf)
+                    Using srf As D3D.Surface = sc.GetBackBuffer(0, D3D.BackBufferType.Mono)
+                        objD3DDev.SetRenderTarget(0, srf)
+                    End Using
+                Else
+                    Using srf As D3D.Surface = objD3DDev.GetBackBuffer(0, 0, D3D.BackBufferType.Mono)
+                        objD3DDev.SetRenderTarget(0, srf)
+                    End Using
                 End If
 
                 Graphics.BeginScene(DoClear:=True)
@@ -110,6 +115,9 @@ Public Class MultiD3DFullscreen
 
         mobjAdditionalForms = Nothing
 
+        If sc IsNot Nothing Then sc.Dispose()
+        sc = Nothing
+
         MyBase.DoCleanUp()
 
     End Sub
@@ -131,7 +139,7 @@ Public Class MultiD3DFullscreen
                 f = D3D.Format.A8R8G8B8
             Else
                 ' mblnInit stays False, so Run returns before entering the render loop.
-                MyBase.DoCleanUp()
+                DoCleanUp()
                 MsgBox("Error: A 640x480 diaplay format does not appear to be availible.")
                 mblnInit = False
                 Return
@@ -170,7 +178,7 @@ Public Class MultiD3DFullscreen
 
                 Dim strDevName As String = "Main" & intForm.ToString()
                 If Not Graphics.InitGraphics(strDevName, mobjAdditionalForms(intForm), Windowed, 640, 480, f, , intForm, False) Then
-                    MyBase.DoCleanUp()
+                    DoCleanUp()
                     MsgBox("Could not create device for """ & D3D.Manager.Adapters(intForm).Information.Description & """.")
                     mblnInit = False
                     Return
@@ -291,6 +299,14 @@ Public Class MultiEffect
             FX1.SetValue("WorldViewProj", matWorldViewProj)
             FX1.SetValue("TheTime", sngVertexShaderTimeCTR)
             Dim intPasses As Integer
+
+            intPasses = FX1.Begin(D3D.FX.None)
+            For intPass As Integer = 0 To intPasses - 1
+                FX1.BeginPass(intPass)
+                DrawingHelpers.DrawMesh("Sky")
+                FX1.EndPass()
+            Next
+            FX1.End()
 
             FX2.SetValue("WorldViewProj", matWorldViewProj)
             FX2.SetValue("TheTime", sngVertexShaderTimeCTR)
