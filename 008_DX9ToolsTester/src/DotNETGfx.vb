@@ -45,6 +45,7 @@ Public Class DotNETGfx
             With Graphics.FromImage(BB)
                 .Clear(Color.Black)
                 .DrawString("FPS: " & mobjFPS.FPS.ToString, mobjForm.Font, Brushes.White, 0, 0)
+                .Dispose()
             End With
             For Each Ctrl In Controls
                 ' The checkbox is never placed on the form. It is visible only because
@@ -80,7 +81,7 @@ Public Class DotNETGfx
         ' bitmap can't be drawn while locked.
         bd = BB.LockBits(Rect, System.Drawing.Imaging.ImageLockMode.ReadWrite, BB.PixelFormat)
         ptr = bd.Scan0
-        bytes = BB.Width * BB.Height * 3
+        bytes = bd.Stride * BB.Height
         Dim rgbvals As Byte() = New Byte(0 To bytes - 1) {}
         System.Runtime.InteropServices.Marshal.Copy(ptr, rgbvals, 0, bytes)
         Dim nOffset As Integer = bd.Stride \ BB.Width
@@ -102,18 +103,18 @@ Public Class DotNETGfx
         Dim Rect As New Rectangle(0, 0, BB.Width, BB.Height)
         bd = BB.LockBits(Rect, System.Drawing.Imaging.ImageLockMode.ReadWrite, BB.PixelFormat)
         ptr = bd.Scan0
-        bytes = BB.Width * BB.Height * 3
+        bytes = bd.Stride * BB.Height
         Dim rgbvals As Byte() = New Byte(0 To bytes - 1) {}
         System.Runtime.InteropServices.Marshal.Copy(ptr, rgbvals, 0, bytes)
         idx = 0
         For l = 0 To Img.GetUpperBound(0)
-            For k = 0 To 10
+            For k = 0 To Img.GetUpperBound(1)
                 ' FromArgb(Integer) unpacks one packed ARGB value.
                 Dim pixel = Color.FromArgb(Img(l, k))
+                idx = (Y + k) * bd.Stride + (X + l) * (bd.Stride \ bd.Width)
                 rgbvals(idx) = pixel.R
                 rgbvals(idx + 1) = pixel.G
                 rgbvals(idx + 2) = pixel.B
-                idx += bd.Stride \ bd.Width
             Next
         Next
         System.Runtime.InteropServices.Marshal.Copy(rgbvals, 0, ptr, bytes)
@@ -125,9 +126,11 @@ Public Class DotNETGfx
         Dim bytes As Integer
         Dim idx As Integer
         Dim ptr As IntPtr
-        bd = I.LockBits(New Rectangle(0, 0, I.Width, I.Height), System.Drawing.Imaging.ImageLockMode.ReadWrite, I.PixelFormat)
+        ' Locked as 32bpp ARGB whatever the file holds, so every pixel is 4 bytes and ToInt32 gives
+        ' the packed ARGB value.
+        bd = I.LockBits(New Rectangle(0, 0, I.Width, I.Height), System.Drawing.Imaging.ImageLockMode.ReadOnly, System.Drawing.Imaging.PixelFormat.Format32bppArgb)
         ptr = bd.Scan0
-        bytes = I.Width * I.Height * 3
+        bytes = bd.Stride * I.Height
         Dim rgbvals As Byte() = New Byte(0 To bytes - 1) {}
         System.Runtime.InteropServices.Marshal.Copy(ptr, rgbvals, 0, bytes)
         ' Sized Width by Height, so GetUpperBound(0) is Width - 1. DoInit uses that bound for the
@@ -136,10 +139,8 @@ Public Class DotNETGfx
         idx = 0
         For j = 0 To I.Width - 1
             For k = 0 To I.Height - 1
-                Result(j, k) = rgbvals(idx)
-                Result(j, k) = rgbvals(idx + 1)
-                Result(j, k) = rgbvals(idx + 2)
-                idx += 3
+                idx = k * bd.Stride + j * 4
+                Result(j, k) = System.BitConverter.ToInt32(rgbvals, idx)
             Next
         Next
         I.UnlockBits(bd)
