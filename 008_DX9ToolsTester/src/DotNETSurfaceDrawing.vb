@@ -72,6 +72,7 @@ Public Class DotNETSurfaceDrawing : Inherits DXTTesterExt.BaseExample : Implemen
             Dim fntSize As SizeF = .MeasureString("BMP Image", fnt)
             ' Half the surface size minus half the text size centres the string.
             .DrawString("BMP Image", fnt, Brushes.Green, SSize.Width \ 2 - fntSize.Width / 2, SSize.Height \ 2 - fntSize.Height / 2)
+            fnt.Dispose()
 
             Dim R As New Rectangle(0, 0, SSize.Width, SSize.Height)
             ' Cnt 0 to 10 gives 11 outlines, each one pixel further in, for an 11 px border.
