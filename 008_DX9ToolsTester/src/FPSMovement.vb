@@ -118,7 +118,7 @@ Partial Public Class FPSMovement
 
         If Pos.Y < CeilingDisp Then
             Pos.Y = CeilingDisp
-
+            mobjVelocity.Y = 0
             mblnCanJump = True
         ElseIf Pos.Y > 100 Then
             Pos.Y = 100
@@ -317,11 +317,11 @@ Partial Public Class FPSMovement
             Else
                 mobjVelocity.Y = DXTools.GeneralHelpers.RestrictValue(CSng(mobjVelocity.Y + 4), CSng(0), CSng(15))
             End If
-        Else
+        ElseIf Pos.Y > 0 Then
             Me.mblnCanJump = False
         End If
 
-        If Me.mobjVelocity.Y > 0.1 And Me.mobjVelocity.Y < -0.1 Then NewSpeed /= 3
+        If Me.mobjVelocity.Y > 0.1 Or Me.mobjVelocity.Y < -0.1 Then NewSpeed /= 3
 
         ' Crouching on the ground moves at a third of the speed.
         If Me.mblnCrouching And Me.mblnCanJump Then
