@@ -88,7 +88,11 @@ Public Class FullScreenSimulate
             .ShowInTaskbar = False
             .Show()
 
-            .Bounds = Screen.AllScreens(0).Bounds
+            If Screen.AllScreens(0).Primary Then
+                .Bounds = Screen.AllScreens(1).Bounds
+            Else
+                .Bounds = Screen.AllScreens(0).Bounds
+            End If
             .BringToFront()
             .Focus()
         End With
