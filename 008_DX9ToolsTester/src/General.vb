@@ -24,6 +24,7 @@ Public Module General
         ' array.
         Dim Buf(0 To CInt(Stm.Length - 1)) As Byte
         Dim Count As Integer = Stm.Read(Buf, 0, CInt(Stm.Length))
+        Stm.Close()
         ' Count limits the stream to the bytes actually read, even if Read returned fewer than
         ' Length.
         Dim MS As New MemoryStream(Buf, 0, Count)
