@@ -55,7 +55,7 @@ Public Class HandleKB(Of T)
         For Each Key As T In mobjKeyBinds.Keys
             Dim Bind As Keys = mobjKeyBinds.Item(Key)
             If mobjKeyStates.ContainsKey(Bind) = False Then mobjKeyStates.Add(Bind, False)
-            If mobjKeyStates.Item(Bind) = KeyState Then objKeys.Add(Bind, True)
+            If mobjKeyStates.Item(Bind) = KeyState Then objKeys.Item(Bind) = True
         Next
         Return objKeys
     End Function
