@@ -68,6 +68,7 @@ Public Class Lighting
             DXTools.Lights.SetLightInnerConeAngle("Light", CSng(Me.msngInner * (PI / 180)))
             DXTools.Lights.SetLightOuterConeAngle("Light", CSng(Me.msngOutter * (PI / 180)))
             DXTools.Lights.SetLightAttenuation("Light", Me.msngAttenuation(0), Me.msngAttenuation(1), Me.msngAttenuation(2))
+            MyLight.Light.Range = Me.msngRange
             DXTools.Lights.ApplyEnabledLights()
 
             DXTools.GraphicsHelpers.SetWorldMatrix(Matrix.Identity)
@@ -156,6 +157,7 @@ Public Class Lighting
         Me.msngAttenuation(0) = MyLight.Light.Attenuation0
         Me.msngAttenuation(1) = MyLight.Light.Attenuation1
         Me.msngAttenuation(2) = MyLight.Light.Attenuation2
+        Me.msngRange = MyLight.Light.Range
 
         ' The camera at (0, 500, 500) looks at the orbit centre with a 60 degree field of view.
         DXTools.Cameras.AddCamera("Cam", 0, 500, 500, 0, 500, 0, 0, 1, 0, CSng(PI / 3), 1, 10000)
