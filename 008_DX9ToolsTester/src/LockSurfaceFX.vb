@@ -81,8 +81,8 @@ Partial Public Class LockSurfaceFX
 	''' </summary>
 	Private Sub UpdateSurf()
 		Dim Tex As Texture = DXTools.Textures.ReturnTexture("CBX")
-		Dim Desc As SurfaceDescription = Tex.GetSurfaceLevel(0).Description
 		Dim Surf As Surface = Tex.GetSurfaceLevel(0)
+		Dim Desc As SurfaceDescription = Surf.Description
 		Dim Data(Desc.Width * Desc.Height * 4 - 1) As Byte
 		Dim R As Integer
 
@@ -99,6 +99,7 @@ Partial Public Class LockSurfaceFX
 		GS.Write(Data, 0, Data.Length)
 		GS = Nothing
 		Surf.UnlockRectangle()
+		Surf.Dispose()
 	End Sub
 
 	''' <summary>
