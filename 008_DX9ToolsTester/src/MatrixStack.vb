@@ -19,6 +19,8 @@ Public Class MatrixStack
         Dim Angle As Integer
         DoInit(True, False, DepthFormat.D16)
 
+        If mobjTimer Is Nothing Then Return
+
         mobjTimer.CaptureTime()
 
         Do While mobjForm.Created
@@ -113,7 +115,7 @@ Public Class MatrixStack
             RemoveHandler mobjForm.KeyDown, AddressOf Form_KeyDown
         End If
 
-        mobjStack.Dispose()
+        If Not mobjStack Is Nothing Then mobjStack.Dispose()
         mobjStack = Nothing
 
         RemoveHandler GetEvents.LoadMesh, AddressOf LoadMeshHandler
