@@ -67,8 +67,8 @@ Public Class SlideModifier
         For i = 0 To Width - 1
             ' d is copied before the inner loop shifts pixels toward the start of the run. It is
             ' then written where the shifting stops.
-            Dim d() As Byte = {Basedata(j + (Height - 1) * 4), Basedata(j + (Height - 1) * 4 + 1), Basedata(j + (Height - 1) * 4 + 2), Basedata(j + (Height - 1) * 4 + 3)}
-            For k = 0 To Height - 1 - 4
+            Dim d() As Byte = {Basedata(j), Basedata(j + 1), Basedata(j + 2), Basedata(j + 3)}
+            For k = 0 To Height - 2
                 Dim c() As Byte = {Basedata(j + 4), Basedata(j + 5), Basedata(j + 6), Basedata(j + 7)}
                 Basedata(j) = c(0)
                 Basedata(j + 1) = c(1)
@@ -81,6 +81,7 @@ Public Class SlideModifier
             Basedata(j + 1) = d(1)
             Basedata(j + 2) = d(2)
             Basedata(j + 3) = d(3)
+            j += 4
         Next i
 
         Return Basedata
