@@ -54,6 +54,7 @@ Public Class OffScreenSurface
 			'Get our surface that contains our ...normal...scene...
             mobjDev.StretchRectangle(mobjBackBuffer, New Rectangle(0, 0, mobjBackBuffer.Description.Width, mobjBackBuffer.Description.Height), _
 				BB, New Rectangle(0, 0, BB.Description.Width, BB.Description.Height), mintFilter)
+			BB.Dispose()
 
 			' The text is drawn after the copy back, so no effect is ever applied to it.
 			Dim sb As String = String.Empty
