@@ -70,13 +70,14 @@ Partial Public Class Quaternions
             DXTools.DrawingHelpers.DrawText(msg, 10, 10, Color.Yellow)
 
             'Show the actual values
-            msg = "Position: " & Color.Orange.ToString()
+            msg = "Position: " & mobjPosition.X.ToString() & ", " & mobjPosition.Y.ToString()
             ' Labels sit 20 pixels above the bottom edge: at the left, at the centre less 60, and
             ' at the right less 200.
             DXTools.DrawingHelpers.DrawText(msg, 0, mobjForm.ClientSize.Height - 20, Color.Orange)
-            msg = "Axis: " & Color.Red.ToString()
+            msg = "Axis: " & mobjAxis.X.ToString() & ", " & mobjAxis.Y.ToString()
             DXTools.DrawingHelpers.DrawText(msg, mobjForm.ClientSize.Width / 2 - 60, mobjForm.ClientSize.Height - 20, Color.Red)
-            msg = "Rotated Point: " & Color.Cyan.ToString()
+            Dim objRotated As Vector3 = Vector3.TransformCoordinate(New Vector3(0, 0, 0), rotMat)
+            msg = "Rotated Point: " & objRotated.X.ToString("0.#") & ", " & objRotated.Y.ToString("0.#")
             DXTools.DrawingHelpers.DrawText(msg, mobjForm.ClientSize.Width - 200, mobjForm.ClientSize.Height - 20, Color.Cyan)
 
             'Render
@@ -101,7 +102,7 @@ Partial Public Class Quaternions
     End Sub
 
     ''' <summary>
-    ''' Builds the three markers: "Pos" orange, "Axis" red and "Rotation" cyan, as the labels name them.
+    ''' Builds the three markers: "Pos" orange, "Axis" red and "Rotation" cyan, the colours their labels are drawn in.
     ''' </summary>
     Protected Overrides Sub DoInit(Optional ByVal Windowed As Boolean = True, Optional ByVal Software As Boolean = False, Optional ByVal Depth As DepthFormat = DepthFormat.D16)
         MyBase.DoInit(Windowed, Software, Depth)
