@@ -44,6 +44,7 @@ Public Class RTSViaStretchRect
             dev.StretchRectangle(sSource, _
                                  New Rectangle(0, 0, sSource.Description.Width, sSource.Description.Height), _
                                  sDestination, New Rectangle(0, 0, sDestination.Description.Width, sDestination.Description.Height), DX.Direct3D.TextureFilter.None)
+            sSource.Dispose()
 
 
             ' Clears the first render so only the box textured with the copy shows in the
