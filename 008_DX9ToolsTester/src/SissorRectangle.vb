@@ -16,6 +16,7 @@ Public Class SissorRectangle
 
     Public Sub Run() Implements IExample.Run
         DoInit(True)
+        If mobjTimer Is Nothing Then Exit Sub
 
         mobjTimer.CaptureTime()
 
@@ -109,7 +110,7 @@ Public Class SissorRectangle
             RemoveHandler mobjForm.KeyDown, AddressOf Form_KeyDown
         End If
 
-        mobjStack.Dispose()
+        If mobjStack IsNot Nothing Then mobjStack.Dispose()
         mobjStack = Nothing
 
         RemoveHandler DXTools.General.GetEvents.LoadMesh, AddressOf LoadMeshHandler
