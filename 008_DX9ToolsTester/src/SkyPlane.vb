@@ -32,7 +32,7 @@ Public Class SkyPlane
         Info &= "Z/X Strafe up and down" & vbNewLine
 
 
-        DXTools.GraphicsHelpers.SetTextureTransform(0, Direct3D.TextureTransform.Count1)
+        DXTools.GraphicsHelpers.SetTextureTransform(0, Direct3D.TextureTransform.Count2)
 
         Do While mobjForm.Created
             DXTools.Graphics.BeginScene(True, False, "{88CCE316-DCB1-4bc7-81C8-54649F8755A4}")
