@@ -72,6 +72,7 @@ Public Class StencilBuffer
         ' D24S8 supplies 8 stencil bits; with the D16 default the stencil tests below would have
         ' no buffer to act on.
         DoInit(True, False, DepthFormat.D24S8)
+        If mobjTimer Is Nothing Then Exit Sub
         mobjTimer.CaptureTime()
         Dim Rot As Integer
         Dim d As Direct3D.Device = DXTools.Graphics.GetCurrentD3DDevice()
@@ -132,7 +133,9 @@ Public Class StencilBuffer
 
         End If
 
-        mobjStack.Dispose()
+        If mobjStack Is Nothing = False Then
+            mobjStack.Dispose()
+        End If
         mobjStack = Nothing
 
         ' Without this, later LoadMesh events would still reach this example's handler.
