@@ -43,6 +43,7 @@ Public Class StretchRect
             ' The full back buffer is squeezed into 256x256. An 800x600 buffer, for example, is
             ' scaled by 0.32 across and about 0.43 down, so the preview is distorted.
             _device.StretchRectangle(bb, New Rectangle(0, 0, bb.Description.Width, bb.Description.Height), s, New Rectangle(0, 0, s.Description.Width, s.Description.Height), Direct3D.TextureFilter.None)
+            bb.Dispose()
 
             DXTools.Graphics.ClearScene()
 
