@@ -44,7 +44,9 @@ Partial Public Class SurfToBmp
             DXTools.Graphics.EndScene()
 
             ' Frm has no Paint handler, so the bitmap is drawn straight onto it once per frame.
-            Frm.CreateGraphics.DrawImage(mobjBMP, 0, 0)
+            Using objGfx As System.Drawing.Graphics = Frm.CreateGraphics
+                objGfx.DrawImage(mobjBMP, 0, 0)
+            End Using
 
             mobjFPS.Update(Now.Ticks)
 
@@ -58,8 +60,8 @@ Partial Public Class SurfToBmp
     Private Sub UpdateSurf()
         Dim abytData() As Byte
         Dim objTex As Microsoft.DirectX.Direct3D.Texture = DXTools.Textures.ReturnTexture("CBX")
-        Dim objDesc As Direct3D.SurfaceDescription = objTex.GetSurfaceLevel(0).Description
         Dim objSurf As Direct3D.Surface = objTex.GetSurfaceLevel(0)
+        Dim objDesc As Direct3D.SurfaceDescription = objSurf.Description
 
         ' Sized for 4 bytes per pixel, so a 64 by 64 level needs 16384 bytes.
         ReDim abytData(objDesc.Width * objDesc.Height * 4 - 1)
@@ -85,6 +87,7 @@ Partial Public Class SurfToBmp
         objStream.Write(abytData, 0, abytData.Length)
         objStream = Nothing
         objSurf.UnlockRectangle()
+        objSurf.Dispose()
     End Sub
 
     ''' <summary>
