@@ -60,9 +60,10 @@ Public Class VideoPlayer
         Pic.Size = Vid.Size
         ' Example: a 640x480 client area and a 320x240 video place the box at (160, 120).
         Pic.Location = New Point(mobjForm.ClientSize.Width \ 2 - Pic.Size.Width \ 2, mobjForm.ClientSize.Height \ 2 - (Pic.Size.Height \ 2))
-        ' Leaves the video stopped on its first frame.
+        ' Rewinds to the first frame and starts playback.
         Vid.Stop()
         Vid.SeekCurrentPosition(0, SeekPositionFlags.AbsolutePositioning)
+        Vid.Play()
 
 
     End Sub
