@@ -86,10 +86,17 @@ Public Class VideoTexture
   End Sub
 
   Private Sub RTT(ByVal Sender As Object, ByVal e As TextureRenderEventArgs)
-    Dim lDesc As SurfaceDescription = e.Texture.GetSurfaceLevel(0).Description()
+    Dim lSrc As Surface = e.Texture.GetSurfaceLevel(0)
+    Dim lDesc As SurfaceDescription = lSrc.Description()
     ' Created once, sized from the first frame; later frames are copied into that same texture.
-    If Tex Is Nothing Then Tex = New Texture(Graphics.GetCurrentD3DDevice, lDesc.Width, lDesc.Height + 1, 0, Usage.None, lDesc.Format, Pool.Managed)
-    SurfaceLoader.FromSurface(Tex.GetSurfaceLevel(0), e.Texture.GetSurfaceLevel(0), Filter.None, 0)
+    If Tex Is Nothing Then Tex = New Texture(Graphics.GetCurrentD3DDevice, lDesc.Width, lDesc.Height, 0, Usage.None, lDesc.Format, Pool.Managed)
+    Dim lDst As Surface = Tex.GetSurfaceLevel(0)
+    Try
+      SurfaceLoader.FromSurface(lDst, lSrc, Filter.None, 0)
+    Finally
+      lDst.Dispose()
+      lSrc.Dispose()
+    End Try
   End Sub
 
   Private Sub Form_Click(ByVal sender As Object, ByVal e As EventArgs)
