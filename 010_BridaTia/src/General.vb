@@ -4,9 +4,9 @@ Public Module General
 	Private WithEvents Frm As New MainForm
 	<STAThread()> _
 	Public Sub Main()
-		Frm.Show()
-		' Show returns at once, so this loop keeps Main running until the window's handle is
-		' destroyed and Created turns False.
+		Application.Run(Frm)
+		' Run pumps messages until the window closes, so by the time this loop is reached the
+		' window's handle is destroyed and Created is False.
 		Do While Frm.Created
 			Threading.Thread.Sleep(1000)
 		Loop
