@@ -162,8 +162,10 @@ Public Class StripTester
         For Each objEntry In mobjBalls
             objPen = If(objList.Contains(objEntry), Pens.Red, Pens.Green)
             g.DrawEllipse(objPen, objEntry.PositionX - objEntry.Radius, objEntry.PositionY - objEntry.Radius, objEntry.Radius * 2, objEntry.Radius * 2)
-            g.DrawString("Search Type: " + mintSearchType.ToString(), mobjForm.Font, New SolidBrush(mobjForm.ForeColor), 0, 0)
         Next
+        Using objBrush As New SolidBrush(mobjForm.ForeColor)
+            g.DrawString("Search Type: " + mintSearchType.ToString(), mobjForm.Font, objBrush, 0, 0)
+        End Using
         objList.Clear()
         objList = Nothing
 
@@ -171,6 +173,7 @@ Public Class StripTester
         g.DrawRectangle(Pens.Yellow, mobjRect.Left, mobjRect.Top, mobjRect.Width, mobjRect.Height)
 
         'Clean up.
+        g.Dispose()
         g = Nothing
 
     End Sub
@@ -202,7 +205,7 @@ Public Class StripTester
 
     Private Sub mobjForm_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles mobjForm.FormClosing
         ' Cleanup clears mobjForm, and that is what stops the loop in Run.
-        If e.CloseReason = CloseReason.UserClosing Then DoCleanUp()
+        DoCleanUp()
     End Sub
 
     Private Sub GridTester_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles mobjForm.KeyDown
