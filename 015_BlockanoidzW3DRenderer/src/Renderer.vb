@@ -30,6 +30,8 @@ Public Class Renderer
                 mobjGameWin = Nothing
                 mobjEngine = Nothing
                 mobjVaribles = Nothing
+                If mobjdefaultfont IsNot Nothing Then mobjdefaultfont.Dispose()
+                mobjdefaultfont = Nothing
             End If
 
         End If
@@ -118,6 +120,7 @@ Public Class Renderer
         mobjGameWin.Warp3D1.CreateScene(mobjGameWin.ClientSize.Width, mobjGameWin.ClientSize.Height)
         mobjGameWin.Warp3D1.SetBackgroundColor(Drawing.Color.Black.ToArgb)
 
+        If mobjdefaultfont IsNot Nothing Then mobjdefaultfont.Dispose()
         mobjdefaultfont = New Drawing.Font(My.Resources.DefaultRenderFont, 12, Drawing.FontStyle.Regular)
 
         ' Console lines are spaced by the 12-point font's pixel height.
