@@ -17,6 +17,8 @@ Public Class GDIGraphics
     Private Function InitGraphics(ByVal Args() As String) As String
         Args = mobjManager.ProcessArguments(Args)
 
+        DoCleanUp()
+
         mobjForm = New Windows.Forms.Form()
 
         With mobjForm
@@ -158,7 +160,7 @@ Public Class GDIGraphics
         If Not mobjBackBuffer Is Nothing Then
             mobjBackBuffer.Dispose()
         End If
-        mobjGraphics = Nothing
+        mobjBackBuffer = Nothing
 
         If Not mobjForm Is Nothing Then
             mobjForm.Dispose()
