@@ -22,7 +22,9 @@ Public Class GUIEditorPlugin
     End Sub
     Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
         MyBase.Dispose(disposing)
-        mobjForm.Close
+        If mobjForm IsNot Nothing Then
+            mobjForm.Close
+        End If
         mobjForm = Nothing
     End Sub
     Public Overrides Sub OnDisconnect()
