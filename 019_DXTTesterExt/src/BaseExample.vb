@@ -26,6 +26,7 @@ Protected Friend Overridable Function LoadResource(ByVal ResourceName As String,
     Dim buff(res.Length - 1) As Byte
     ' Read may return fewer bytes than requested, so only iCount bytes go into the stream.
     Dim iCount As Integer = res.Read(buff, 0, res.Length)
+    res.Close()
 
     ' write the required bytes to the MemoryStream
     Dim ms As New IO.MemoryStream(buff, 0, iCount)
