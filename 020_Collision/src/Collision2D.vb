@@ -58,20 +58,20 @@ Public Module Collision2D
         If PointCircle(A, Center, R) Then Return True
         If PointCircle(B, Center, R) Then Return True
         If PointCircle(C, Center, R) Then Return True
-        ' Accuracy must be at least 1. Because it is ByRef, the caller's variable ends one lower
+        ' Accuracy must be at least 1. The caller's variable keeps its value
         ' after the call. Example: 8 gives 45-degree steps at 0, 45 … 315.
         Dim P As Double = (System.Math.PI * 2) / Accuracy
-        Accuracy -= 1
-        Dim VertsX(0 To Accuracy),
-            VertsY(0 To Accuracy) As Single
-        For I As Integer = 0 To Accuracy
+        Dim Last As Integer = Accuracy - 1
+        Dim VertsX(0 To Last),
+            VertsY(0 To Last) As Single
+        For I As Integer = 0 To Last
             Dim D As Double = I * P
             VertsX(I) = Center.X + CSng(System.Math.Cos(D)) * R
             VertsY(I) = Center.Y + CSng(System.Math.Sin((System.Math.PI * 2) - D)) * R
         Next I
         Dim V As Vector2
         ' A circle lying inside the triangle is found here through its sampled rim points.
-        For I As Integer = 0 To Accuracy
+        For I As Integer = 0 To Last
             V = New Vector2(VertsX(I), VertsY(I))
             With V
                 If PointTriangle(V, A, B, C) Then Return True
@@ -85,6 +85,11 @@ Public Module Collision2D
         ' A vertical segment sets S to zero instead of dividing by zero.
         If P2.X = P1.X Then S *= 0.0F Else S *= (1.0F / (P2.X - P1.X))
         Dim P As Vector2
+        If P2.X = P1.X Then
+            P = New Vector2(P1.X, C.Y)
+            If (C.Y >= P1.Y And C.Y <= P2.Y Or C.Y < P1.Y And C.Y > P2.Y) And R * R >= GetSLength(C, P) Then Return True
+            Return PointCircle(P1, C, R) OrElse PointCircle(P2, C, R)
+        End If
         P.Y = (S * (S * C.Y + C.X - P2.X) + P2.Y) / (1.0F + S * S)
         P.X = C.X + S * (C.Y - P.Y)
         ' When P lies between the endpoints in X, only its distance decides; otherwise only the
