@@ -60,12 +60,13 @@ Partial Public Class CrossProduct
         braroRen.Cross(pA.X, pA.Y, 0, pB.X, pB.Y, 0, cX, cY, cZ)
         ' Circle of radius 5 centred at cX, cY; cZ is not drawn.
         objG.DrawEllipse(Pens.Green, cX - 5, cY - 5, 10, 10)
+        objG.Dispose()
         objG = Nothing
     End Sub
 
     Public Sub Run() Implements DXTTesterExt.IExample.Run
         DoInit()
-        ' Runs until FormClosing clears mobjForm on a user close.
+        ' Runs until FormClosing clears mobjForm.
         Do While Not mobjForm Is Nothing
             Application.DoEvents()
         Loop
@@ -73,9 +74,7 @@ Partial Public Class CrossProduct
     End Sub
 
     Private Sub mobjForm_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles mobjForm.FormClosing
-        If e.CloseReason = Windows.Forms.CloseReason.UserClosing Then
-            DoCleanUp()
-        End If
+        DoCleanUp()
     End Sub
 
     Private Sub GridTester_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles mobjForm.KeyDown
