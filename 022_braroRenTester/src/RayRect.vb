@@ -60,6 +60,7 @@ Partial Public Class RayRect
             objG.DrawEllipse(Pens.Green, IX - 5, IY - 5, 10, 10)
         End If
 
+        objG.Dispose()
         objG = Nothing
     End Sub
 
@@ -73,10 +74,8 @@ Partial Public Class RayRect
     End Sub
 
     Private Sub mobjForm_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles mobjForm.FormClosing
-        ' Only a user close clears mobjForm, which is what ends the Run loop.
-        If e.CloseReason = Windows.Forms.CloseReason.UserClosing Then
-            DoCleanUp()
-        End If
+        ' Any close clears mobjForm, which is what ends the Run loop.
+        DoCleanUp()
     End Sub
 
     Private Sub GridTester_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles mobjForm.KeyDown
