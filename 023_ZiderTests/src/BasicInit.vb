@@ -74,9 +74,9 @@ Public Class BasicInit
         DoCleanUp()
     End Sub
     Private Sub mobjForm_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles mobjForm.FormClosing
-        ' Closing by the user is cancelled and turned into a halt request, so Run returns and
-        ' its cleanup disposes the engine and the window.
-        e.Cancel = e.CloseReason = CloseReason.UserClosing
+        ' Closing by the user while the engine exists is cancelled and turned into a halt request,
+        ' so Run returns and its cleanup disposes the engine and the window.
+        e.Cancel = e.CloseReason = CloseReason.UserClosing AndAlso mobjEngine IsNot Nothing
         If e.Cancel AndAlso mobjEngine IsNot Nothing Then mobjEngine.Halt(False)
     End Sub
 End Class
