@@ -50,7 +50,7 @@ Public Class GeneralCommands
         ' With no arguments, or an empty list, all generations are collected.
         If args Is Nothing = False AndAlso args.Length <> 0 Then
             If IsNumeric(args(0)) Then
-                Gen = Integer.Parse(args(0))
+                If Not Integer.TryParse(args(0), Gen) Then Gen = -1
                 ' Valid generations run from 0 to GC.MaxGeneration. With a maximum of 2 that means
                 ' 0, 1 or 2.
                 If Gen >= 0 And Gen <= GC.MaxGeneration Then
