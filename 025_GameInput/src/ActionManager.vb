@@ -650,16 +650,22 @@ Public Class ActionManager
     Public Sub Load(ByVal File As String)
         Dim FileStream As System.IO.Stream
         FileStream = New System.IO.FileStream(File, System.IO.FileMode.Open)
-        Me.DoLoad(FileStream, False, False, False)
-        FileStream.Close()
-        FileStream = Nothing
+        Try
+            Me.DoLoad(FileStream, False, False, False)
+        Finally
+            FileStream.Close()
+            FileStream = Nothing
+        End Try
     End Sub
     Public Sub Load(ByVal File As String, ByVal Exclusive As Boolean, ByVal Foreground As Boolean)
         Dim FileStream As System.IO.Stream
         FileStream = New System.IO.FileStream(File, System.IO.FileMode.Open)
-        Me.DoLoad(FileStream, True, Exclusive, Foreground)
-        FileStream.Close()
-        FileStream = Nothing
+        Try
+            Me.DoLoad(FileStream, True, Exclusive, Foreground)
+        Finally
+            FileStream.Close()
+            FileStream = Nothing
+        End Try
     End Sub
 #End Region
 
