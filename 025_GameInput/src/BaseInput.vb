@@ -111,6 +111,7 @@ Public MustInherit Class BaseInput
 			Dim OldValue As Device = Me.mobjDevice
 			' The previous device is not disposed here; it is handed to DeviceChanged as OldValue.
 			Me.mobjDevice = Value
+			RebuildFlags()
 			Try
 				RaiseEvent DeviceChanged(OldValue, Me.mobjDevice)
 			Catch
@@ -242,10 +243,15 @@ Public MustInherit Class BaseInput
 		' device never accepted.
 		Try
 			' Set the cooperative level.
-			If mobjControl Is Nothing Then mobjDevice.Unacquire()
+			mobjDevice.Unacquire()
 			mobjDevice.SetCooperativeLevel(mobjControl, mintCoopFlags)
 		Catch ex As UnsupportedException
 			' If the UnsupportException is trapped it must be at design time.
+		Catch
+		End Try
+		' The level can only change while the device is released, so it is taken again here.
+		Try
+			mobjDevice.Acquire()
 		Catch
 		End Try
 	End Sub
