@@ -260,10 +260,10 @@ Partial Public Class GetInput
             Me.mobjMouseState = mobjMouse.CurrentMouseState
             Me.mobjPreviousMouseState = Me.mobjMouseState
         Catch ex As Exception
-
+            Exit Sub
         End Try
-        ' This line is reached whether or not the setup above threw, so the flag is always
-        ' cleared on return.
+        ' This line is reached only when the setup above did not throw, so the flag stays
+        ' set if any device could not be set up.
         Me.mblnInputLost = False
     End Sub
 
