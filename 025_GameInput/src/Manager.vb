@@ -17,7 +17,7 @@ Public Class Manager
     ''' Keyed by device name. The default property throws KeyNotFoundException for an unknown
     ''' name, while Aquire(Name) does nothing for one.
     ''' </summary>
-    Protected Friend mobjDevices As Dictionary(Of String, BaseInput)
+    Protected Friend mobjDevices As New Dictionary(Of String, BaseInput)
 
     Protected Friend mobjControl As System.Windows.Forms.Control
     Property Control() As System.Windows.Forms.Control
@@ -140,11 +140,13 @@ Public Class Manager
         For Each i In mobjDevices.Values
             i.Device.Acquire()
         Next
+        Return True
     End Function
 
     Function Aquire(ByVal Name As String) As Boolean
         If mobjDevices.ContainsKey(Name) Then
             mobjDevices(Name).Device.Acquire()
+            Return True
         End If
     End Function
 
