@@ -46,6 +46,7 @@ DONE:
             Try
                 Dim p As System.Reflection.PropertyInfo = Nothing
                 p = Obj.GetType().GetProperty(MemberName)
+                If p Is Nothing Then Throw New ArgumentException("Obj")
                 IA = System.Reflection.BindingFlags.SetProperty
             Catch ex2 As Exception
                 Throw New ArgumentException("Obj")
