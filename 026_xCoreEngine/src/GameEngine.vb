@@ -36,7 +36,7 @@ Public Class GameEngine
         If VaribleName Like "* *" Then Return False
         If VaribleName Like " *" Then Return False
         If VaribleName Like "* " Then Return False
-        If VaribleName Like "[a-z][A-Z][0-9][_]" Then Return False
+        If Not VaribleName Like "[a-zA-Z]*" Then Return False
 
         Dim I As Integer
         ' Only letters, digits and underscores pass, and the first character must be a letter:
