@@ -34,8 +34,8 @@ Namespace Timers
           mlngCurrentTime += ((Time - mlngLastTime) * CLng(TimeStep))
 
         Catch ex As OverflowException
-          'will overflow, set it to the minimal value
-          mlngCurrentTime = Int64.MinValue
+          'will overflow, clamp it to the limit in the direction of the step
+          If TimeStep < 0 Then mlngCurrentTime = Int64.MinValue Else mlngCurrentTime = Int64.MaxValue
         End Try
 
         'Was the time greater? Then increment the last time appropiately
