@@ -58,15 +58,15 @@ Public Class VaribleList(Of TKey)
 	End Property
 
 	''' <summary>
-	''' Every typed Add follows the same steps: check that the name is free, raise BeforeAdd,
-	''' store, then raise AfterAdd. It returns False for a duplicate name and for a cancelled
+	''' Every typed Add follows the same steps: check that the name is valid and free, raise BeforeAdd,
+	''' store, then raise AfterAdd. It returns False for an invalid or duplicate name and for a cancelled
 	''' add, and callers cannot tell the two apart. A Nothing name for a reference-type TKey
 	''' makes the Dictionary lookup throw ArgumentNullException.
 	''' </summary>
 	Public Function Add(ByVal VaribleName As TKey, ByVal Value As Color) As Boolean Implements IVaribleList(Of TKey, Color).Add
 		' Checks every type, so adding "x" as a Single fails when "x" already exists as an
 		' Integer.
-		If VaribleExists(VaribleName) Then
+		If VaribleExists(VaribleName) OrElse Not mobjValidateCallback(VaribleName) Then
 			Return False
 		End If
 		Dim blnCancel As Boolean = False
@@ -93,12 +93,11 @@ Public Class VaribleList(Of TKey)
 	End Function
 
 	''' <summary>
-	''' Every typed SetValue only changes an existing name and never creates one. VaribleExists
-	''' looks across all types. A name held under a different type therefore passes this check,
-	''' but indexing this dictionary then throws KeyNotFoundException.
+	''' Every typed SetValue only changes an existing name and never creates one. This one
+	''' checks its own dictionary, so a name held under a different type returns False.
 	''' </summary>
 	Public Function SetValue(ByVal VaribleName As TKey, ByVal Value As Color) As Boolean Implements IVaribleList(Of TKey, Color).SetValue
-		If Not (VaribleExists(VaribleName)) Then
+		If Not (mobjColVaribles.ContainsKey(VaribleName)) Then
 			Return False
 		End If
 		Dim blnCancel As Boolean = False
@@ -131,11 +130,10 @@ Public Class VaribleList(Of TKey)
 	End Function
 
 	''' <summary>
-	''' On False, Value keeps whatever the caller passed in. A name stored under another type
-	''' also reaches the lookup and throws KeyNotFoundException.
+	''' On False, Value keeps whatever the caller passed in, also for a name stored under another type.
 	''' </summary>
 	Public Function GetValue(ByVal VaribleName As TKey, ByRef Value As Color) As Boolean Implements IVaribleList(Of TKey, Color).GetValue
-		If Not (VaribleExists(VaribleName)) Then
+		If Not (mobjColVaribles.ContainsKey(VaribleName)) Then
 			Return False
 		End If
 		Value = mobjColVaribles(VaribleName)
@@ -147,7 +145,7 @@ Public Class VaribleList(Of TKey)
 	End Function
 
 	Private Function IVaribleList_ValidateVaribleName_Color(ByVal VaribleName As TKey) As Boolean Implements IVaribleList(Of TKey, Color).ValidateVaribleName
-		Return DoValidateVaribleName(VaribleName)
+		Return mobjValidateCallback(VaribleName)
 	End Function
 
 	''' <summary>
@@ -156,7 +154,7 @@ Public Class VaribleList(Of TKey)
 	''' typed as Object lands in the Object dictionary even when it holds a number.
 	''' </summary>
 	Public Function Add(ByVal VaribleName As TKey, ByVal Value As Integer) As Boolean Implements IVaribleList(Of TKey, Integer).Add
-		If VaribleExists(VaribleName) Then
+		If VaribleExists(VaribleName) OrElse Not mobjValidateCallback(VaribleName) Then
 			Return False
 		End If
 		Dim blnCancel As Boolean = False
@@ -176,7 +174,7 @@ Public Class VaribleList(Of TKey)
 	End Function
 
 	Public Function SetValue(ByVal VaribleName As TKey, ByVal Value As Integer) As Boolean Implements IVaribleList(Of TKey, Integer).SetValue
-		If Not (VaribleExists(VaribleName)) Then
+		If Not (mobjIntVaribles.ContainsKey(VaribleName)) Then
 			Return False
 		End If
 		Dim blnCancel As Boolean = False
@@ -205,7 +203,7 @@ Public Class VaribleList(Of TKey)
 	End Function
 
 	Public Function GetValue(ByVal VaribleName As TKey, ByRef Value As Integer) As Boolean Implements IVaribleList(Of TKey, Integer).GetValue
-		If Not (VaribleExists(VaribleName)) Then
+		If Not (mobjIntVaribles.ContainsKey(VaribleName)) Then
 			Return False
 		End If
 		Value = mobjIntVaribles(VaribleName)
@@ -220,11 +218,11 @@ Public Class VaribleList(Of TKey)
 	End Function
 
 	Private Function IVaribleList_ValidateVaribleName_Integer(ByVal VaribleName As TKey) As Boolean Implements IVaribleList(Of TKey, Integer).ValidateVaribleName
-		Return DoValidateVaribleName(VaribleName)
+		Return mobjValidateCallback(VaribleName)
 	End Function
 
 	Public Function Add(ByVal VaribleName As TKey, ByVal Value As Single) As Boolean Implements IVaribleList(Of TKey, Single).Add
-		If VaribleExists(VaribleName) Then
+		If VaribleExists(VaribleName) OrElse Not mobjValidateCallback(VaribleName) Then
 			Return False
 		End If
 		Dim blnCancel As Boolean = False
@@ -244,7 +242,7 @@ Public Class VaribleList(Of TKey)
 	End Function
 
 	Public Function SetValue(ByVal VaribleName As TKey, ByVal Value As Single) As Boolean Implements IVaribleList(Of TKey, Single).SetValue
-		If Not (VaribleExists(VaribleName)) Then
+		If Not (mobjSngVaribles.ContainsKey(VaribleName)) Then
 			Return False
 		End If
 		Dim blnCancel As Boolean = False
@@ -269,7 +267,7 @@ Public Class VaribleList(Of TKey)
 	End Function
 
 	Public Function GetValue(ByVal VaribleName As TKey, ByRef Value As Single) As Boolean Implements IVaribleList(Of TKey, Single).GetValue
-		If Not (VaribleExists(VaribleName)) Then
+		If Not (mobjSngVaribles.ContainsKey(VaribleName)) Then
 			Return False
 		End If
 		Value = mobjSngVaribles(VaribleName)
@@ -281,11 +279,11 @@ Public Class VaribleList(Of TKey)
 	End Function
 
 	Private Function IVaribleList_ValidateVaribleName_Single(ByVal VaribleName As TKey) As Boolean Implements IVaribleList(Of TKey, Single).ValidateVaribleName
-		Return DoValidateVaribleName(VaribleName)
+		Return mobjValidateCallback(VaribleName)
 	End Function
 
 	Public Function Add(ByVal VaribleName As TKey, ByVal Value As Int16) As Boolean Implements IVaribleList(Of TKey, Int16).Add
-		If VaribleExists(VaribleName) Then
+		If VaribleExists(VaribleName) OrElse Not mobjValidateCallback(VaribleName) Then
 			Return False
 		End If
 		Dim blnCancel As Boolean = False
@@ -305,7 +303,7 @@ Public Class VaribleList(Of TKey)
 	End Function
 
 	Public Function SetValue(ByVal VaribleName As TKey, ByVal Value As Int16) As Boolean Implements IVaribleList(Of TKey, Int16).SetValue
-		If Not (VaribleExists(VaribleName)) Then
+		If Not (mobjShtVaribles.ContainsKey(VaribleName)) Then
 			Return False
 		End If
 		Dim blnCancel As Boolean = False
@@ -330,7 +328,7 @@ Public Class VaribleList(Of TKey)
 	End Function
 
 	Public Function GetValue(ByVal VaribleName As TKey, ByRef Value As Int16) As Boolean Implements IVaribleList(Of TKey, Int16).GetValue
-		If Not (VaribleExists(VaribleName)) Then
+		If Not (mobjShtVaribles.ContainsKey(VaribleName)) Then
 			Return False
 		End If
 		Value = mobjShtVaribles(VaribleName)
@@ -342,11 +340,11 @@ Public Class VaribleList(Of TKey)
 	End Function
 
 	Private Function IVaribleList_ValidateVaribleName_Int16(ByVal VaribleName As TKey) As Boolean Implements IVaribleList(Of TKey, Int16).ValidateVaribleName
-		Return DoValidateVaribleName(VaribleName)
+		Return mobjValidateCallback(VaribleName)
 	End Function
 
 	Public Function Add(ByVal VaribleName As TKey, ByVal Value As Byte) As Boolean Implements IVaribleList(Of TKey, Byte).Add
-		If VaribleExists(VaribleName) Then
+		If VaribleExists(VaribleName) OrElse Not mobjValidateCallback(VaribleName) Then
 			Return False
 		End If
 		Dim blnCancel As Boolean = False
@@ -366,7 +364,7 @@ Public Class VaribleList(Of TKey)
 	End Function
 
 	Public Function SetValue(ByVal VaribleName As TKey, ByVal Value As Byte) As Boolean Implements IVaribleList(Of TKey, Byte).SetValue
-		If Not (VaribleExists(VaribleName)) Then
+		If Not (mobjBytVaribles.ContainsKey(VaribleName)) Then
 			Return False
 		End If
 		Dim blnCancel As Boolean = False
@@ -391,7 +389,7 @@ Public Class VaribleList(Of TKey)
 	End Function
 
 	Public Function GetValue(ByVal VaribleName As TKey, ByRef Value As Byte) As Boolean Implements IVaribleList(Of TKey, Byte).GetValue
-		If Not (VaribleExists(VaribleName)) Then
+		If Not (mobjBytVaribles.ContainsKey(VaribleName)) Then
 			Return False
 		End If
 		Value = mobjBytVaribles(VaribleName)
@@ -403,11 +401,11 @@ Public Class VaribleList(Of TKey)
 	End Function
 
 	Private Function IVaribleList_ValidateVaribleName_Byte(ByVal VaribleName As TKey) As Boolean Implements IVaribleList(Of TKey, Byte).ValidateVaribleName
-		Return DoValidateVaribleName(VaribleName)
+		Return mobjValidateCallback(VaribleName)
 	End Function
 
 	Public Function Add(ByVal VaribleName As TKey, ByVal Value As Double) As Boolean Implements IVaribleList(Of TKey, Double).Add
-		If VaribleExists(VaribleName) Then
+		If VaribleExists(VaribleName) OrElse Not mobjValidateCallback(VaribleName) Then
 			Return False
 		End If
 		Dim blnCancel As Boolean = False
@@ -427,7 +425,7 @@ Public Class VaribleList(Of TKey)
 	End Function
 
 	Public Function SetValue(ByVal VaribleName As TKey, ByVal Value As Double) As Boolean Implements IVaribleList(Of TKey, Double).SetValue
-		If Not (VaribleExists(VaribleName)) Then
+		If Not (mobjDblVaribles.ContainsKey(VaribleName)) Then
 			Return False
 		End If
 		Dim blnCancel As Boolean = False
@@ -452,7 +450,7 @@ Public Class VaribleList(Of TKey)
 	End Function
 
 	Public Function GetValue(ByVal VaribleName As TKey, ByRef Value As Double) As Boolean Implements IVaribleList(Of TKey, Double).GetValue
-		If Not (VaribleExists(VaribleName)) Then
+		If Not (mobjDblVaribles.ContainsKey(VaribleName)) Then
 			Return False
 		End If
 		Value = mobjDblVaribles(VaribleName)
@@ -464,11 +462,11 @@ Public Class VaribleList(Of TKey)
 	End Function
 
 	Private Function IVaribleList_ValidateVaribleName_Double(ByVal VaribleName As TKey) As Boolean Implements IVaribleList(Of TKey, Double).ValidateVaribleName
-		Return DoValidateVaribleName(VaribleName)
+		Return mobjValidateCallback(VaribleName)
 	End Function
 
 	Public Function Add(ByVal VaribleName As TKey, ByVal Value As String) As Boolean Implements IVaribleList(Of TKey, String).Add
-		If VaribleExists(VaribleName) Then
+		If VaribleExists(VaribleName) OrElse Not mobjValidateCallback(VaribleName) Then
 			Return False
 		End If
 		Dim blnCancel As Boolean = False
@@ -488,7 +486,7 @@ Public Class VaribleList(Of TKey)
 	End Function
 
 	Public Function SetValue(ByVal VaribleName As TKey, ByVal Value As String) As Boolean Implements IVaribleList(Of TKey, String).SetValue
-		If Not (VaribleExists(VaribleName)) Then
+		If Not (mobjStrVaribles.ContainsKey(VaribleName)) Then
 			Return False
 		End If
 		Dim blnCancel As Boolean = False
@@ -513,7 +511,7 @@ Public Class VaribleList(Of TKey)
 	End Function
 
 	Public Function GetValue(ByVal VaribleName As TKey, ByRef Value As String) As Boolean Implements IVaribleList(Of TKey, String).GetValue
-		If Not (VaribleExists(VaribleName)) Then
+		If Not (mobjStrVaribles.ContainsKey(VaribleName)) Then
 			Return False
 		End If
 		Value = mobjStrVaribles(VaribleName)
@@ -525,11 +523,11 @@ Public Class VaribleList(Of TKey)
 	End Function
 
 	Private Function IVaribleList_ValidateVaribleName_String(ByVal VaribleName As TKey) As Boolean Implements IVaribleList(Of TKey, String).ValidateVaribleName
-		Return DoValidateVaribleName(VaribleName)
+		Return mobjValidateCallback(VaribleName)
 	End Function
 
 	Public Function Add(ByVal VaribleName As TKey, ByVal Value As Object) As Boolean Implements IVaribleList(Of TKey, Object).Add
-		If VaribleExists(VaribleName) Then
+		If VaribleExists(VaribleName) OrElse Not mobjValidateCallback(VaribleName) Then
 			Return False
 		End If
 		Dim blnCancel As Boolean = False
@@ -549,7 +547,7 @@ Public Class VaribleList(Of TKey)
 	End Function
 
 	Public Function SetValue(ByVal VaribleName As TKey, ByVal Value As Object) As Boolean Implements IVaribleList(Of TKey, Object).SetValue
-		If Not (VaribleExists(VaribleName)) Then
+		If Not (mobjObjVaribles.ContainsKey(VaribleName)) Then
 			Return False
 		End If
 		Dim blnCancel As Boolean = False
@@ -574,7 +572,7 @@ Public Class VaribleList(Of TKey)
 	End Function
 
 	Public Function GetValue(ByVal VaribleName As TKey, ByRef Value As Object) As Boolean Implements IVaribleList(Of TKey, Object).GetValue
-		If Not (VaribleExists(VaribleName)) Then
+		If Not (mobjObjVaribles.ContainsKey(VaribleName)) Then
 			Return False
 		End If
 		Value = mobjObjVaribles(VaribleName)
@@ -586,11 +584,11 @@ Public Class VaribleList(Of TKey)
 	End Function
 
 	Private Function IVaribleList_ValidateVaribleName_Object(ByVal VaribleName As TKey) As Boolean Implements IVaribleList(Of TKey, Object).ValidateVaribleName
-		Return DoValidateVaribleName(VaribleName)
+		Return mobjValidateCallback(VaribleName)
 	End Function
 
 	Public Function Add(ByVal VaribleName As TKey, ByVal Value As Boolean) As Boolean Implements IVaribleList(Of TKey, Boolean).Add
-		If VaribleExists(VaribleName) Then
+		If VaribleExists(VaribleName) OrElse Not mobjValidateCallback(VaribleName) Then
 			Return False
 		End If
 		Dim blnCancel As Boolean = False
@@ -610,7 +608,7 @@ Public Class VaribleList(Of TKey)
 	End Function
 
 	Public Function SetValue(ByVal VaribleName As TKey, ByVal Value As Boolean) As Boolean Implements IVaribleList(Of TKey, Boolean).SetValue
-		If Not (VaribleExists(VaribleName)) Then
+		If Not (mobjBlnVaribles.ContainsKey(VaribleName)) Then
 			Return False
 		End If
 		Dim blnCancel As Boolean = False
@@ -635,7 +633,7 @@ Public Class VaribleList(Of TKey)
 	End Function
 
 	Public Function GetValue(ByVal VaribleName As TKey, ByRef Value As Boolean) As Boolean Implements IVaribleList(Of TKey, Boolean).GetValue
-		If Not (VaribleExists(VaribleName)) Then
+		If Not (mobjBlnVaribles.ContainsKey(VaribleName)) Then
 			Return False
 		End If
 		Value = mobjBlnVaribles(VaribleName)
@@ -647,7 +645,7 @@ Public Class VaribleList(Of TKey)
 	End Function
 
 	Private Function IVaribleList_ValidateVaribleName_Boolean(ByVal VaribleName As TKey) As Boolean Implements IVaribleList(Of TKey, Boolean).ValidateVaribleName
-		Return DoValidateVaribleName(VaribleName)
+		Return mobjValidateCallback(VaribleName)
 	End Function
 
 	''' <summary>

@@ -216,47 +216,46 @@ Public Class VaribleList(Of TKey)
 #End Region
 #Region "Get Value"
     ''' <summary>
-    ''' The name must have been added with an Integer. The existence check covers every store,
-    ''' so a name held by another type passes it and the dictionary lookup then throws
-    ''' KeyNotFoundException. When False is returned, Value is left unchanged.
+    ''' The name must have been added with an Integer; a name held by another type returns False.
+    ''' When False is returned, Value is left unchanged.
     ''' </summary>
     Public Function GetValue(ByVal VaribleName As TKey, ByRef Value As Integer) As Boolean Implements IVaribleList(Of TKey, Integer).GetValue
-        If Not VaribleExists(VaribleName) Then Return False
+        If Not VaribleExists(VaribleName) OrElse Not mobjIntVaribles.ContainsKey(VaribleName) Then Return False
         Value = mobjIntVaribles(VaribleName)
         Return True
     End Function
     Public Function GetValue(ByVal VaribleName As TKey, ByRef Value As Single) As Boolean Implements IVaribleList(Of TKey, Single).GetValue
-        If Not VaribleExists(VaribleName) Then Return False
+        If Not VaribleExists(VaribleName) OrElse Not mobjSngVaribles.ContainsKey(VaribleName) Then Return False
         Value = mobjSngVaribles(VaribleName)
         Return True
     End Function
     Public Function GetValue(ByVal VaribleName As TKey, ByRef Value As Short) As Boolean Implements IVaribleList(Of TKey, Short).GetValue
-        If Not VaribleExists(VaribleName) Then Return False
+        If Not VaribleExists(VaribleName) OrElse Not mobjShtVaribles.ContainsKey(VaribleName) Then Return False
         Value = mobjShtVaribles(VaribleName)
         Return True
     End Function
     Public Function GetValue(ByVal VaribleName As TKey, ByRef Value As Byte) As Boolean Implements IVaribleList(Of TKey, Byte).GetValue
-        If Not VaribleExists(VaribleName) Then Return False
+        If Not VaribleExists(VaribleName) OrElse Not mobjBytVaribles.ContainsKey(VaribleName) Then Return False
         Value = mobjBytVaribles(VaribleName)
         Return True
     End Function
     Public Function GetValue(ByVal VaribleName As TKey, ByRef Value As Double) As Boolean Implements IVaribleList(Of TKey, Double).GetValue
-        If Not VaribleExists(VaribleName) Then Return False
+        If Not VaribleExists(VaribleName) OrElse Not mobjDblVaribles.ContainsKey(VaribleName) Then Return False
         Value = mobjDblVaribles(VaribleName)
         Return True
     End Function
     Public Function GetValue(ByVal VaribleName As TKey, ByRef Value As String) As Boolean Implements IVaribleList(Of TKey, String).GetValue
-        If Not VaribleExists(VaribleName) Then Return False
+        If Not VaribleExists(VaribleName) OrElse Not mobjStrVaribles.ContainsKey(VaribleName) Then Return False
         Value = mobjStrVaribles(VaribleName)
         Return True
     End Function
     Public Function GetValue(ByVal VaribleName As TKey, ByRef Value As Object) As Boolean Implements IVaribleList(Of TKey, Object).GetValue
-        If Not VaribleExists(VaribleName) Then Return False
+        If Not VaribleExists(VaribleName) OrElse Not mobjObjVaribles.ContainsKey(VaribleName) Then Return False
         Value = mobjObjVaribles(VaribleName)
         Return True
     End Function
     Public Function GetValue(ByVal VaribleName As TKey, ByRef Value As Boolean) As Boolean Implements IVaribleList(Of TKey, Boolean).GetValue
-        If Not VaribleExists(VaribleName) Then Return False
+        If Not VaribleExists(VaribleName) OrElse Not mobjBlnVaribles.ContainsKey(VaribleName) Then Return False
         Value = mobjBlnVaribles(VaribleName)
         Return True
     End Function
