@@ -98,7 +98,8 @@ Public Class xCoreEngine
             End If
             If value < 0 Then
                 value = -1
-            ElseIf mobjComponents.Count - 1 < 0 Then
+            End If
+            If mobjComponents.Count - 1 < 0 Then
                 value = -1
                 Return
             Else
@@ -169,7 +170,13 @@ Public Class xCoreEngine
 
                 ' Goes through the property so the wrap to 0 and the change events apply; if a
                 ' handler cancels, the index stays put and the same component runs again.
-                ComponentIndex = mintComponentIndex + 1
+                ' After a removed slot the next component has moved into this index; past the end
+                ' the cycle restarts at 0.
+                If Not c Is Nothing Then
+                    ComponentIndex = mintComponentIndex + 1
+                ElseIf mintComponentIndex > mobjComponents.Count - 1 Then
+                    ComponentIndex = 0
+                End If
 
                 ' Removals can empty the list mid-run; stop without raising BeforeRunningChange or
                 ' RunningChanged.
