@@ -106,6 +106,8 @@ Public Class InputHandler
                 Exit For
             End If
         Next
+        mobjMouseButtonDown = MouseButtons.None
+        mobjMouseButtonDownOnControlID = String.Empty
     End Sub
 
     ''' <summary>
