@@ -44,8 +44,9 @@ Partial Public Class xFrippery
                ' Sender passes through unchanged; the args carry the control.
                RaiseEvent MouseDown(sender, New MouseEventArgs(ctrlOver, e.Button, e.Clicks, CInt(pntClient.X), CInt(pntClient.Y), e.Delta))
             Catch ex As Exception
+               System.Diagnostics.Trace.WriteLine("DoMouseDown: " & ex.ToString())
             End Try
-            ' Leaving even after a swallowed exception means at most one MouseDown per press, and
+            ' Leaving even after a caught exception means at most one MouseDown per press, and
             ' a failing handler never shifts the event to another control.
             Exit For
          End If
@@ -69,6 +70,7 @@ Partial Public Class xFrippery
                ' is raised.
                RaiseEvent MouseMove(sender, New MouseEventArgs(ctrlOver, e.Button, e.Clicks, CInt(pntClient.X), CInt(pntClient.Y), e.Delta))
             Catch ex As Exception
+               System.Diagnostics.Trace.WriteLine("DoMouseMove: " & ex.ToString())
             End Try
             Exit For
          End If
@@ -90,6 +92,7 @@ Partial Public Class xFrippery
 
                RaiseEvent MouseUp(sender, New MouseEventArgs(ctrlOver, e.Button, e.Clicks, CInt(pntClient.X), CInt(pntClient.Y), e.Delta))
             Catch ex As Exception
+               System.Diagnostics.Trace.WriteLine("DoMouseUp: " & ex.ToString())
             End Try
             Exit For
          End If
