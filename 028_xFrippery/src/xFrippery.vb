@@ -71,12 +71,14 @@ Public Class xFrippery : Implements IDisposable
       ' Create the stream reader object
       reader = New StreamReader(filename)
 
-      ' Load the ControlCollection from the xml directly from the stream
-      col = Load(reader.BaseStream)
-
-      ' Clean up
-      reader.Close()
-      reader = Nothing
+      Try
+         ' Load the ControlCollection from the xml directly from the stream
+         col = Load(reader.BaseStream)
+      Finally
+         ' Clean up
+         reader.Close()
+         reader = Nothing
+      End Try
 
       ' Return the control collection to the caller
       Return col
