@@ -80,7 +80,7 @@ Public Class CommandManager
 
     Public Function AliasExists(ByVal AliasName As String, _
                                 Optional ByVal CaseSensitive As Boolean = True) As Boolean
-        Return Not (DoAliasExists(AliasName) Is Nothing)
+        Return Not (DoAliasExists(AliasName, CaseSensitive) Is Nothing)
     End Function
 
 
