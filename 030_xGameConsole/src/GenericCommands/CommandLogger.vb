@@ -62,7 +62,12 @@ Namespace GenericCommands
             Args = Me.mobjManager.ProcessArguments(Args)
             Dim strTemp As String = String.Empty
             Dim strTemp2 As String = String.Join(" ", Args)
-            strTemp = System.IO.Path.GetDirectoryName(strTemp2)
+            Try
+                strTemp = System.IO.Path.GetDirectoryName(strTemp2)
+            Catch ex As ArgumentException
+                Print("Path does not appear to be valid. " & strTemp2)
+                Return mstrFile
+            End Try
             If strTemp <> String.Empty Then
                 'This is a path.
                 If Not Directory.Exists(strTemp) Then
