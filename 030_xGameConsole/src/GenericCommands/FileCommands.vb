@@ -68,7 +68,11 @@ Namespace GenericCommands
         Public Function SetCurrentDirectory(ByVal args() As String) As String
             If Not Me.mblnIsConnected Then Return Nothing
             Try
-                Directory.SetCurrentDirectory(args(0))
+                If args Is Nothing OrElse args.Length = 0 Then
+                    Print("No path was specified. ")
+                Else
+                    Directory.SetCurrentDirectory(args(0))
+                End If
             Catch ae As ArgumentNullException
                 Print("No path was specified. ")
             Catch ae As ArgumentException
