@@ -145,10 +145,10 @@ Namespace GenericCommands
             Print("------------------------------------------------")
             Dim s As String = ""
             For Each s In values
-                ' Max(20, n) - Min(20, n) is the gap between 20 and the name length. A 5-character
-                ' name gets 15 spaces, so its value starts at column 20. A 25-character name gets
-                ' 5 spaces and pushes its value further right.
-                Print(s & Space(Max(20, s.Length) - Min(20, s.Length)) & mobjVaribles(s))
+                ' Max(1, 20 - n) pads the name out to 20 characters. A 5-character name gets
+                ' 15 spaces, so its value starts at column 20. A name of 20 or more characters
+                ' gets a single space before its value.
+                Print(s & Space(Max(1, 20 - s.Length)) & mobjVaribles(s))
             Next
 
             PrintBlankLine()
