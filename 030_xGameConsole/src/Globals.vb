@@ -24,8 +24,8 @@ Public Module Helpers
 
         Next I
 
-        ' Each value is added with a leading Separator, so trimming drops the first one.
-        Return strTextBuffer.TrimStart(New Char() {Separator})
+        ' Each value is added with a leading Separator, so dropping the first character removes it.
+        Return If(strTextBuffer.Length > 0, strTextBuffer.Substring(1), strTextBuffer)
     End Function
 
     Public Function StringArrayToString(ByVal Values As System.Collections.Specialized.StringCollection, _
@@ -48,7 +48,7 @@ Public Module Helpers
 
         Next I
 
-        Return strTextBuffer.TrimStart(New Char() {Separator})
+        Return If(strTextBuffer.Length > 0, strTextBuffer.Substring(1), strTextBuffer)
     End Function
 
     Public Function StringCollectionToString(ByVal SC As System.Collections.Specialized.StringCollection, _
@@ -96,7 +96,7 @@ Public Module Helpers
 
         Next I
 
-        Return strTextBuffer.TrimStart(New Char() {Separator})
+        Return If(strTextBuffer.Length > 0, strTextBuffer.Substring(1), strTextBuffer)
     End Function
 
     Public Function StringArrayToString(ByVal Values() As String, _
@@ -113,7 +113,7 @@ Public Module Helpers
 
         Next I
 
-        Return strTextBuffer.TrimStart(New Char() {Separator})
+        Return If(strTextBuffer.Length > 0, strTextBuffer.Substring(1), strTextBuffer)
     End Function
 
 End Module
