@@ -57,7 +57,7 @@ Public Class VaribleList(Of TKey)
     ''' Only replaces an existing value; a missing name returns False and is not created.
     ''' </summary>
     Public Function SetValue(ByVal VaribleName As TKey, ByVal Value As Integer) As Boolean Implements IVaribleList(Of TKey, Integer).SetValue
-        If Not VaribleExists(VaribleName) Then Return False
+        If Not VaribleExists(VaribleName) OrElse Not mobjIntVaribles.ContainsKey(VaribleName) Then Return False
         mobjIntVaribles(VaribleName) = Value
         Return True
     End Function
@@ -67,7 +67,7 @@ Public Class VaribleList(Of TKey)
         Return True
     End Function
     Public Function SetValue(ByVal VaribleName As TKey, ByVal Value As Single) As Boolean Implements IVaribleList(Of TKey, Single).SetValue
-        If Not VaribleExists(VaribleName) Then Return False
+        If Not VaribleExists(VaribleName) OrElse Not mobjSngVaribles.ContainsKey(VaribleName) Then Return False
         mobjSngVaribles(VaribleName) = Value
         Return True
     End Function
@@ -81,7 +81,7 @@ Public Class VaribleList(Of TKey)
         Return True
     End Function
     Public Function SetValue(ByVal VaribleName As TKey, ByVal Value As Short) As Boolean Implements IVaribleList(Of TKey, Short).SetValue
-        If Not VaribleExists(VaribleName) Then Return False
+        If Not VaribleExists(VaribleName) OrElse Not mobjShtVaribles.ContainsKey(VaribleName) Then Return False
         mobjShtVaribles(VaribleName) = Value
         Return True
     End Function
@@ -95,7 +95,7 @@ Public Class VaribleList(Of TKey)
         Return True
     End Function
     Public Function SetValue(ByVal VaribleName As TKey, ByVal Value As Byte) As Boolean Implements IVaribleList(Of TKey, Byte).SetValue
-        If Not VaribleExists(VaribleName) Then Return False
+        If Not VaribleExists(VaribleName) OrElse Not mobjBytVaribles.ContainsKey(VaribleName) Then Return False
         mobjBytVaribles(VaribleName) = Value
         Return True
     End Function
@@ -105,7 +105,7 @@ Public Class VaribleList(Of TKey)
         Return True
     End Function
     Public Function SetValue(ByVal VaribleName As TKey, ByVal Value As Double) As Boolean Implements IVaribleList(Of TKey, Double).SetValue
-        If Not VaribleExists(VaribleName) Then Return False
+        If Not VaribleExists(VaribleName) OrElse Not mobjDblVaribles.ContainsKey(VaribleName) Then Return False
         mobjDblVaribles(VaribleName) = Value
         Return True
     End Function
@@ -115,7 +115,7 @@ Public Class VaribleList(Of TKey)
         Return True
     End Function
     Public Function SetValue(ByVal VaribleName As TKey, ByVal Value As String) As Boolean Implements IVaribleList(Of TKey, String).SetValue
-        If Not VaribleExists(VaribleName) Then Return False
+        If Not VaribleExists(VaribleName) OrElse Not mobjStrVaribles.ContainsKey(VaribleName) Then Return False
         mobjStrVaribles(VaribleName) = Value
         Return True
     End Function
@@ -125,7 +125,7 @@ Public Class VaribleList(Of TKey)
         Return True
     End Function
     Public Function SetValue(ByVal VaribleName As TKey, ByVal Value As Object) As Boolean Implements IVaribleList(Of TKey, Object).SetValue
-        If Not VaribleExists(VaribleName) Then Return False
+        If Not VaribleExists(VaribleName) OrElse Not mobjObjVaribles.ContainsKey(VaribleName) Then Return False
         mobjObjVaribles(VaribleName) = Value
         Return True
     End Function
@@ -135,7 +135,7 @@ Public Class VaribleList(Of TKey)
         Return True
     End Function
     Public Function SetValue(ByVal VaribleName As TKey, ByVal Value As Boolean) As Boolean Implements IVaribleList(Of TKey, Boolean).SetValue
-        If Not VaribleExists(VaribleName) Then Return False
+        If Not VaribleExists(VaribleName) OrElse Not mobjBlnVaribles.ContainsKey(VaribleName) Then Return False
         mobjBlnVaribles(VaribleName) = Value
         Return True
     End Function
@@ -160,7 +160,7 @@ Public Class VaribleList(Of TKey)
                                                                             IVaribleList(Of TKey, Short).ValidateVaribleName, _
                                                                             IVaribleList(Of TKey, String).ValidateVaribleName, _
                                                                             IVaribleList(Of TKey, Byte).ValidateVaribleName
-        Return DoValidateVaribleName(VaribleName)
+        Return mobjValidateCallback(VaribleName)
     End Function
 
     ''' <summary>
