@@ -63,6 +63,7 @@ Public Class ValueBinder(Of TTime)
             Try
                 objprop = Nothing
                 objprop = Obj.GetType.GetProperty(MemberName)
+                If objprop Is Nothing Then Throw (New ArgumentException("Obj"))
                 IA = Reflection.BindingFlags.SetProperty
             Catch ex1 As Exception
                 Throw (New ArgumentException("Obj"))
