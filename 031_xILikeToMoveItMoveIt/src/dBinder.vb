@@ -82,6 +82,7 @@ Public Class dBinder(Of T)
             Try
                 Dim objPI As System.Reflection.PropertyInfo = Nothing
                 objPI = Obj.GetType.GetProperty(MemberName)
+                If objPI Is Nothing Then Throw New ArgumentException("Obj")
                 objEntry.IA = System.Reflection.BindingFlags.SetProperty
             Catch ex As Exception
                 Throw New ArgumentException("Obj")
