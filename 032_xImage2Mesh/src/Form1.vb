@@ -9,12 +9,14 @@ Public Class Form1
         OpenFileDialog1.FileName = ""
 
         If OpenFileDialog1.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
+            Dim objOldImage As Image = pbImage.Image
             Try
                 pbImage.Image = New Bitmap(OpenFileDialog1.FileName)
             Catch
                 MsgBox("Problem loading image!", MsgBoxStyle.Exclamation)
                 pbImage.Image = Nothing
             End Try
+            If objOldImage IsNot Nothing Then objOldImage.Dispose()
         End If
     End Sub
 
