@@ -60,7 +60,7 @@ Public Class Effect
                 Return Nothing
             Else
                 ' Returns Nothing when the name has not been set or is not in the list.
-                If Me.mobjMSRef.mobjD3DEffects.ContainsKey(Me.mstrFX) Then
+                If Not IsNothing(Me.mstrFX) AndAlso Me.mobjMSRef.mobjD3DEffects.ContainsKey(Me.mstrFX) Then
                     Return Me.mobjMSRef.mobjD3DEffects.Item(Me.mstrFX)
                 Else
                     Return Nothing
