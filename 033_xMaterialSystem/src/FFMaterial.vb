@@ -117,7 +117,7 @@ Public Class FFMaterial
 
         ' Textures are released as references only and are not disposed. After this, Passes is
         ' Nothing and Begin and Apply throw.
-        Do While Me.mobjPasses.Count <> 0
+        Do While Me.mobjPasses IsNot Nothing AndAlso Me.mobjPasses.Count <> 0
             Me.mobjPasses(0).Texture = Nothing
             Me.mobjPasses.RemoveAt(0)
         Loop

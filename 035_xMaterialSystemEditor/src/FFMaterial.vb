@@ -20,7 +20,9 @@ Public Class FFMaterial
         If (mobjMaterial.Passes.Count = 0) Then
             nudPass.Enabled = False
             nudPass.Maximum = 0
+            Dim oldImage As Image = pbTexture.Image
             pbTexture.Image = Nothing
+            If (Not (oldImage Is Nothing)) Then oldImage.Dispose()
             pgProps.SelectedObject = Nothing
         Else
             nudPass.Enabled = True
