@@ -272,8 +272,8 @@ Partial Public Class MaterialSystem
 
                         If Not ab Then
                             Eff.SetValue(EH, t)
-                            ParmCount += 1
                         End If
+                        ParmCount += 1
 
                 End Select
 
@@ -429,11 +429,13 @@ Partial Public Class MaterialSystem
                           Direct3D.ShaderFlags.None)
         Dim SR As StreamReader = New StreamReader(FXFile)
 
-        LoadEffect(SR.BaseStream, Flags)
-
-        SR.Close()
-        SR.Dispose()
-        SR = Nothing
+        Try
+            LoadEffect(SR.BaseStream, Flags)
+        Finally
+            SR.Close()
+            SR.Dispose()
+            SR = Nothing
+        End Try
     End Sub
 
     Public Overloads Sub LoadEffect(ByVal FileStream As System.IO.Stream, Optional ByVal Flags As Direct3D.ShaderFlags = _
@@ -445,12 +447,12 @@ Partial Public Class MaterialSystem
         Doc.Load(FileStream)
 
 
-        ' Any other root element loads nothing and raises no error. Children of an "effects" root
-        ' are loaded with ShaderFlags.None; Flags reaches only a single "effect" root.
+        ' Any other root element loads nothing and raises no error. Flags is passed to each
+        ' "effect" element, whether it is the root or a child of an "effects" root.
         Select Case Doc.DocumentElement.Name.ToLower.Trim
             Case "effects"
                 For Each Child As XmlNode In Doc.DocumentElement.ChildNodes
-                    LoadEffect(Child)
+                    LoadEffect(Child, Flags)
                 Next Child
             Case "effect"
                 LoadEffect(Doc.DocumentElement, Flags)
@@ -519,10 +521,13 @@ Partial Public Class MaterialSystem
         Try
 
             If Not PoolName = String.Empty Then
-                EP = New Direct3D.EffectPool
-
-                ' Only the first pool created under a name is kept in the dictionary.
-                If Not Me.mobjPools.ContainsKey(PoolName) Then mobjPools.Add(PoolName, EP)
+                ' Effects naming the same pool share the instance kept in the dictionary.
+                If Me.mobjPools.ContainsKey(PoolName) Then
+                    EP = mobjPools(PoolName)
+                Else
+                    EP = New Direct3D.EffectPool
+                    mobjPools.Add(PoolName, EP)
+                End If
 
             End If
 
@@ -563,11 +568,13 @@ Partial Public Class MaterialSystem
     Public Sub LoadMaterial(ByVal MaterialFile As String)
         Dim SR As StreamReader = New StreamReader(MaterialFile)
 
-        DoLoadMaterial(SR.BaseStream, Path.GetDirectoryName(MaterialFile))
-
-        SR.Close()
-        SR.Dispose()
-        SR = Nothing
+        Try
+            DoLoadMaterial(SR.BaseStream, Path.GetDirectoryName(MaterialFile))
+        Finally
+            SR.Close()
+            SR.Dispose()
+            SR = Nothing
+        End Try
     End Sub
 
     Private Sub DoLoadMaterial(ByVal MaterialStream As System.IO.Stream, ByVal Path As String)
@@ -793,12 +800,12 @@ Partial Public Class MaterialSystem
         Dim Eff As Direct3D.Effect
         Try
             Dim EP As Direct3D.EffectPool = Nothing
-            ' An unknown pool name throws here, and it is caught below like a creation failure.
+            ' An unknown pool name throws here and, like a creation failure, reaches the caller.
             If Not String.IsNullOrEmpty(Pool) Then EP = mobjPools.Item(Pool)
 
             Eff = Direct3D.Effect.FromStream(mobjDevice, EffectStream, mobjIncLoader, Nothing, Flags, EP)
         Catch
-            Exit Sub
+            Throw
         End Try
         ' A key that is already used throws ArgumentException.
         mobjD3DEffects.Add(Key, Eff)
@@ -808,11 +815,13 @@ Partial Public Class MaterialSystem
                                     Direct3D.ShaderFlags, ByVal Pool As String)
         Dim SR As StreamReader = New StreamReader(EffectFile)
 
-        LoadEffect(Key, SR.BaseStream, Flags, Pool)
-
-        SR.Close()
-        SR.Dispose()
-        SR = Nothing
+        Try
+            LoadEffect(Key, SR.BaseStream, Flags, Pool)
+        Finally
+            SR.Close()
+            SR.Dispose()
+            SR = Nothing
+        End Try
 
     End Sub
 
@@ -866,7 +875,7 @@ Partial Public Class MaterialSystem
             ' Blocks are looked up by pass index. For example, blocks recorded for passes 0 and 1
             ' cover the first two passes of a three-pass technique, and pass 2 renders with
             ' whatever values are current.
-            If (i <= Mat.Parameters.Count - 1) Then
+            If Mat.Parameters.ContainsKey(i) Then
                 ' Applied before BeginPass so the pass starts with these values. Parameter changes
                 ' made by a handler inside the pass need CommitChanges on the effect to take
                 ' effect.
