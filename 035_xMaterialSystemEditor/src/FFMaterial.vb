@@ -59,11 +59,18 @@ Public Class FFMaterial
         If (Not (ff.Texture Is Nothing)) Then
             ' A PictureBox cannot show a Direct3D texture, so the texture is encoded as PNG into a
             ' stream that GDI+ can read into a Bitmap.
-            Dim gs As Microsoft.DirectX.GraphicsStream = Microsoft.DirectX.Direct3D.TextureLoader.SaveToStream(Microsoft.DirectX.Direct3D.ImageFileFormat.Png, ff.Texture)
-            Dim bm As New Bitmap(gs)
-            pbTexture.Image = bm
+            Dim oldImage As Image = pbTexture.Image
+            Using gs As Microsoft.DirectX.GraphicsStream = Microsoft.DirectX.Direct3D.TextureLoader.SaveToStream(Microsoft.DirectX.Direct3D.ImageFileFormat.Png, ff.Texture)
+                Using tmp As New Bitmap(gs)
+                    Dim bm As New Bitmap(tmp)
+                    pbTexture.Image = bm
+                End Using
+            End Using
+            If (Not (oldImage Is Nothing)) Then oldImage.Dispose()
         Else
+            Dim oldImage As Image = pbTexture.Image
             pbTexture.Image = Nothing
+            If (Not (oldImage Is Nothing)) Then oldImage.Dispose()
         End If
 
         pgProps.SelectedObject = ff
@@ -108,6 +115,8 @@ Public Class FFMaterial
 
         ' The new pass is appended last, so selecting Maximum moves to it.
         nudPass.Value = nudPass.Maximum
+        ' With a single pass the value stays at 0, so ValueChanged will not fire.
+        If (mobjMaterial.Passes.Count = 1) Then nudPass_ValueChanged(Me, Nothing)
     End Sub
 
     Private Sub btnRemovePass_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRemovePass.Click
