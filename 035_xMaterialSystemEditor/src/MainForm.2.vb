@@ -130,6 +130,7 @@ Public Class MainForm
         ReDim aryFileData(intFileLength - 1)
         'load the resource int the byte array
         intBytesRead = stmFileStream.Read(aryFileData, 0, stmFileStream.Length)
+        stmFileStream.Close()
         'return the memory stream
         Return New System.IO.MemoryStream(aryFileData, 0, intBytesRead)
     End Function
