@@ -153,7 +153,9 @@ Public Class xSceneLookUp
     ''' <param name="Y">The Y-axis position of the entry in the coordinate system.</param>
     ''' <remarks>This method is for dimension-less organizers only.</remarks>
     Public Sub Enqueue(ByVal Entry As IEntry, ByVal X As Single, ByVal Y As Single)
-        Me.mobjQueue.Enqueue(New QueueEntry(Entry, X, Y))
+        SyncLock Me.mobjQueue
+            Me.mobjQueue.Enqueue(New QueueEntry(Entry, X, Y))
+        End SyncLock
     End Sub
 
     ''' <summary>Queues an Entry in for addition to the current Organizer.</summary>
@@ -163,13 +165,17 @@ Public Class xSceneLookUp
     ''' <param name="Z">The Z-axis position of the entry in the coordinate system.</param>
     ''' <remarks>This method is for every organizer (except dimension-less ones) but available for dimension-less ones also (with a loose in speed due to calling conversion).</remarks>
     Public Sub Enqueue(ByVal Entry As IEntry, ByVal X As Single, ByVal Y As Single, ByVal Z As Single)
-        Me.mobjQueue.Enqueue(New QueueEntry(Entry, X, Y, Z))
+        SyncLock Me.mobjQueue
+            Me.mobjQueue.Enqueue(New QueueEntry(Entry, X, Y, Z))
+        End SyncLock
     End Sub
 
     ''' <summary>Queues an Entry in for addition to the current Organizer.</summary>
     ''' <param name="Entry">The Entry to queue.</param>
     Public Sub Enqueue(ByVal Entry As QueueEntry)
-        Me.mobjQueue.Enqueue(Entry)
+        SyncLock Me.mobjQueue
+            Me.mobjQueue.Enqueue(Entry)
+        End SyncLock
     End Sub
 
     ''' <summary>Queues an Entry in for addition to the current Organizer.</summary>
@@ -183,7 +189,9 @@ Public Class xSceneLookUp
             Return
         End If
         If TypeOf Item Is IEntry Then
-            Me.mobjQueue.Enqueue(New QueueEntry(CType(Item, IEntry), X, Y))
+            SyncLock Me.mobjQueue
+                Me.mobjQueue.Enqueue(New QueueEntry(CType(Item, IEntry), X, Y))
+            End SyncLock
         Else
             ' An item that does not implement IEntry is dropped silently unless
             ' ThrowExceptions is True.
@@ -203,7 +211,9 @@ Public Class xSceneLookUp
             Return
         End If
         If TypeOf Item Is IEntry Then
-            Me.mobjQueue.Enqueue(New QueueEntry(CType(Item, IEntry), X, Y, Z))
+            SyncLock Me.mobjQueue
+                Me.mobjQueue.Enqueue(New QueueEntry(CType(Item, IEntry), X, Y, Z))
+            End SyncLock
         Else
             If mblnThrowExceptions Then
                 Throw New InvalidCastException("Only objects implementing the IEntry interface can be added to the queue.")
@@ -216,7 +226,9 @@ Public Class xSceneLookUp
     ''' <exception cref="InvalidOperationException">The queue is empty.</exception>
     Public Function Dequeue() As QueueEntry
         ' An empty queue throws InvalidOperationException here, whatever ThrowExceptions says.
-        Return Me.mobjQueue.Dequeue
+        SyncLock Me.mobjQueue
+            Return Me.mobjQueue.Dequeue
+        End SyncLock
     End Function
 
     ''' <summary>Gets an instance of the underlying Queue.</summary>
@@ -293,6 +305,7 @@ Public Class xSceneLookUp
         Dim i, ii As Integer
         Dim objCurrent As QueueEntry
         Me.mblnIsRunning = True
+        Try
         ' The count is taken once, so entries enqueued during the run and entries rotated to
         ' the back do not lengthen it. The Count check also stops the loop if the queue
         ' empties early.
@@ -309,6 +322,7 @@ Public Class xSceneLookUp
             ' Skipped entries are moved to the back of the queue, not discarded, and are still
             ' queued after the run. For example, with 10 entries and Skip 3, i goes 0, 3, 6,
             ' 9, so 4 entries are added and 6 remain.
+            SyncLock Me.mobjQueue
             If mintSkip > Me.mobjQueue.Count Or mintSkip = 1 Then
             Else
                 For ii = 1 To mintSkip - 1
@@ -316,6 +330,7 @@ Public Class xSceneLookUp
                 Next
             End If
             objCurrent = Me.mobjQueue.Dequeue
+            End SyncLock
             Me.mobjOrganizer.AddEntry(objCurrent.Entry)
             ' i counts the entries passed over, not the entries added.
             i += Skip
@@ -325,7 +340,9 @@ Public Class xSceneLookUp
         End While
         ' The final 100 is reported even after a cancel or an early exit.
         mobjWorker.ReportProgress(100)
-        Me.mblnIsRunning = False
+        Finally
+            Me.mblnIsRunning = False
+        End Try
     End Sub
 
     Private Sub mobjWorker_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles mobjWorker.DoWork
