@@ -72,7 +72,7 @@ Partial Public Class Gravity
                     vbCrLf & "Press spacebar to reset to default state" & vbCrLf
 
             strDescription += "Simumation Time: " & mintPhisicsTime.ToString() & " - MS: " & _
-                         (mintPhisicsTime \ 10000).ToString() & vbCrLf
+                         (mintPhisicsTime * 1000 \ Stopwatch.Frequency).ToString() & vbCrLf
 
             strDescription += "Is Running: " & mblnRunSimulation.ToString()
 
