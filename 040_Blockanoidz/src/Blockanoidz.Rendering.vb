@@ -46,7 +46,7 @@ Partial Public Class Blockanoidz
                     Dim s As String = msg & Space(1)
                     s &= My.Resources.FilenameWas.Replace(My.Resources.StringReplacer, file) & Space(1)
                     s &= My.Resources.DoYouWantToQuit
-                    If mobjEngine.ShowError(s, MessageBoxButtons.YesNo, MessageBoxIcon.Error) = DialogResult.Yes Then mobjEngine.StopRunning() : ShouldReturn = True : Exit Sub
+                    If mobjEngine.ShowError(s, MessageBoxButtons.YesNo, MessageBoxIcon.Error) = DialogResult.Yes Then rdr.Dispose() : mobjEngine.StopRunning() : ShouldReturn = True : Exit Sub
                 End If
 
                 'Bug 3112
@@ -137,8 +137,7 @@ Partial Public Class Blockanoidz
         Dim sID As String = String.Empty
 
         sID = GetRendererToUse(mobjEngine.GameSettings.GameFile)
-        ' An empty ID (no tag or duplicate tags) returns True without loading a renderer, and
-        ' Initilize carries on.
+        ' An empty ID (no tag or duplicate tags) returns False, as no renderer can be loaded.
         If sID <> String.Empty Then
             Dim blnLoaded As Boolean = False
             Dim rendererfound As Boolean = False
@@ -161,6 +160,8 @@ Partial Public Class Blockanoidz
                     Return False
                 End If
             End If
+        Else
+            Return False
         End If
 
         Return True
