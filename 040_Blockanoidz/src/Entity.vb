@@ -187,6 +187,7 @@ Public Class Entity
                 ' The old value passed is the field as still stored, because the assignment
                 ' happens only after the veto check.
                 RaiseEvent BeforePositionXChange(Cancel, msngPositionX, Value)
+                RaiseEvent BeforePositionXChange_xSceneLookUp_IEntry(Cancel, msngPositionX, Value)
             Catch
 
             End Try
@@ -199,6 +200,7 @@ Public Class Entity
 
             Try
                 RaiseEvent PositionXChanged(OldValue, Value)
+                RaiseEvent PositionXChanged_xSceneLookUp_IEntry(OldValue, Value)
             Catch
 
             End Try
@@ -214,6 +216,7 @@ Public Class Entity
             Dim Cancel As Boolean = False
             Try
                 RaiseEvent BeforePositionYChange(Cancel, msngPositionY, Value)
+                RaiseEvent BeforePositionYChange_xSceneLookUp_IEntry(Cancel, msngPositionY, Value)
             Catch
 
             End Try
@@ -224,6 +227,7 @@ Public Class Entity
 
             Try
                 RaiseEvent PositionYChanged(OldValue, Value)
+                RaiseEvent PositionYChanged_xSceneLookUp_IEntry(OldValue, Value)
             Catch
 
             End Try
@@ -239,6 +243,7 @@ Public Class Entity
             Dim Cancel As Boolean = False
             Try
                 RaiseEvent BeforePositionZChange(Cancel, msngPositionZ, Value)
+                RaiseEvent BeforePositionZChange_xSceneLookUp_IEntry(Cancel, msngPositionZ, Value)
             Catch
 
             End Try
@@ -249,6 +254,7 @@ Public Class Entity
 
             Try
                 RaiseEvent PositionZChanged(OldValue, Value)
+                RaiseEvent PositionZChanged_xSceneLookUp_IEntry(OldValue, Value)
             Catch
 
             End Try
