@@ -25,8 +25,8 @@ Public Class EntityCollection
         Else
             ' Only reacts when the child now points at a parent other than this collection's
             ' owner; the child is then handed to that parent's Children.
-            If mobjParent IsNot newValue.Parent Then
-                Me.Remove(oldValue)
+            If mobjParent IsNot newValue Then
+                Me.Remove(sender)
                 newValue.Children.Add(sender)
             End If
         End If
@@ -123,6 +123,11 @@ Public Class EntityCollection
         End Get
         Set(value As IEntity)
             Dim lobjItem As Entity
+            Dim lobjOldItem As IEntity = MyBase.Item(index)
+            If TypeOf lobjOldItem Is Entity Then
+                lobjItem = CType(lobjOldItem, Entity)
+                RemoveHandler lobjItem.ParentChanged_Sender, AddressOf Me.HandleChildParentChange
+            End If
             MyBase.Item(index) = value
             If mobjParent IsNot Nothing Then
                 value.Parent = mobjParent
