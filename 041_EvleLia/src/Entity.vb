@@ -76,6 +76,10 @@ Public Class Entity : Implements IEntity : Implements IEntry
                 RaiseEvent BeforePositionXChange(blnCancel, msngPositionX, value)
             Catch
             End Try
+            Try
+                RaiseEvent BeforePositionXChange_IEntry(blnCancel, msngPositionX, value)
+            Catch
+            End Try
             ' Any one handler setting Cancel vetoes the change, and later handlers cannot clear it
             ' back to False unless they do so explicitly.
             If blnCancel = True Then Exit Property
@@ -87,6 +91,10 @@ Public Class Entity : Implements IEntity : Implements IEntry
             ' change, and its exception never reaches the caller.
             Try
                 RaiseEvent PositionXChanged(sngOld, value)
+            Catch
+            End Try
+            Try
+                RaiseEvent PositionXChanged_IEntry(sngOld, value)
             Catch
             End Try
         End Set
@@ -103,11 +111,19 @@ Public Class Entity : Implements IEntity : Implements IEntry
                 RaiseEvent BeforePositionYChange(blnCancel, msngPositionY, value)
             Catch
             End Try
+            Try
+                RaiseEvent BeforePositionYChange_IEntry(blnCancel, msngPositionY, value)
+            Catch
+            End Try
             If blnCancel = True Then Exit Property
             sngOld = msngPositionY
             msngPositionY = value
             Try
                 RaiseEvent PositionYChanged(sngOld, value)
+            Catch
+            End Try
+            Try
+                RaiseEvent PositionYChanged_IEntry(sngOld, value)
             Catch
             End Try
         End Set
@@ -124,11 +140,19 @@ Public Class Entity : Implements IEntity : Implements IEntry
                 RaiseEvent BeforePositionZChange(blnCancel, msngPositionZ, value)
             Catch
             End Try
+            Try
+                RaiseEvent BeforePositionZChange_IEntry(blnCancel, msngPositionZ, value)
+            Catch
+            End Try
             If blnCancel = True Then Exit Property
             sngOld = msngPositionZ
             msngPositionZ = value
             Try
                 RaiseEvent PositionZChanged(sngOld, value)
+            Catch
+            End Try
+            Try
+                RaiseEvent PositionZChanged_IEntry(sngOld, value)
             Catch
             End Try
         End Set
