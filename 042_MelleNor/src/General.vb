@@ -55,12 +55,14 @@ Public Module General
             End If
 
             Dim objTask As StartupTask = Nothing
-            ' Errors from constructing or connecting the task are swallowed, and startup
-            ' continues.
+            ' Errors from constructing or connecting the task are shown, and startup
+            ' ends without running the engine.
             Try
                 objTask = New StartupTask(e, strPath)
                 objTask.OnConnect(e)
-            Catch
+            Catch ex As Exception
+                e.ShowError(ex.Message, MessageBoxIcon.Error)
+                Return False
             End Try
 
             e.Components.Add(objTask, False)
