@@ -61,6 +61,9 @@ Public Class GetStandardInput : Implements IDisposable, IPlugin
             End If
             ' With an empty stack the handler starts with Nothing for Controls; the stack
             ' handlers fill it in once a menu arrives.
+            If Me.mobjInputHandler IsNot Nothing Then
+                Me.mobjInputHandler.Dispose()
+            End If
             Me.mobjInputHandler = New xFrippery.InputHandler(col)
 
             'attach stack events
@@ -96,7 +99,7 @@ Public Class GetStandardInput : Implements IDisposable, IPlugin
         mblnConnected = False
 
         ' Clearing the WithEvents control detaches the keyboard and mouse handlers. The input
-        ' handler is kept and is released only by Dispose.
+        ' handler is kept and is released by the next OnConnect or by Dispose.
         Me.mobjControl = Nothing
         Me.mobjEngine = Nothing
 
@@ -191,6 +194,9 @@ Public Class GetStandardInput : Implements IDisposable, IPlugin
     ''' </summary>
     Private Sub HandleStackEvents()
 
+        If mobjInputHandler Is Nothing Then
+            Return
+        End If
         If mobjEngine.MenuStack.Count Then
             mobjInputHandler.Controls = mobjEngine.MenuStack.Peek().Controls
         Else
@@ -235,6 +241,9 @@ Public Class GetStandardInput : Implements IDisposable, IPlugin
     Protected Overridable Sub Dispose(ByVal disposing As Boolean)
         If Not Me.disposedValue Then
             If disposing Then
+                If Me.mblnConnected Then
+                    OnDisconnect()
+                End If
                 ' Place any disposable objects here
                 If Me.mobjInputHandler IsNot Nothing Then
                     Me.mobjInputHandler.Dispose()
