@@ -37,8 +37,10 @@ Public Class GetUserInputTask
         MyBase.Dispose(disposing)
 
         ' mobjAM is Nothing after this, so Execute and ControlChanged must not run after disposal.
-        Me.mobjAM.Dispose()
-        Me.mobjAM = Nothing
+        If Me.mobjAM IsNot Nothing Then
+            Me.mobjAM.Dispose()
+            Me.mobjAM = Nothing
+        End If
     End Sub
 #End Region
 
