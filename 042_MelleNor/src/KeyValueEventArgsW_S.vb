@@ -57,7 +57,7 @@ Public Class KeyValueSourceChangeEventArgs(Of TKey, TValue, TSource)
     End Sub
 
     Public Sub New(ByVal Cancel As Boolean, ByVal OldValue As TValue, ByVal NewValue As TValue, ByVal Key As TKey, ByVal Source As TSource)
-        MyBase.New(Cancel, OldValue, NewValue)
+        MyBase.New(Cancel, OldValue, NewValue, Key)
         mSource = Source
     End Sub
 #End Region
