@@ -101,8 +101,8 @@ Public Class LayersCollection
         End If
 
         ' Removes e.Value, which a BeforeRemove listener may have swapped. True is returned
-        ' whenever the remove was not cancelled.
-        Me.mobjLayers.Remove(lobjLayerEventArgs.Value)
+        ' only when the layer was found and removed.
+        Dim lblnRemoved As Boolean = Me.mobjLayers.Remove(lobjLayerEventArgs.Value)
 
         Try
             RaiseEvent AfterRemove(Me, lobjLayerEventArgs)
@@ -110,7 +110,7 @@ Public Class LayersCollection
         End Try
         lobjLayerEventArgs = Nothing
 
-        Return True
+        Return lblnRemoved
     End Function
 
     Public Function GetEnumerator() As Collections.Generic.IEnumerator(Of Layer) Implements Collections.Generic.IEnumerable(Of Layer).GetEnumerator
@@ -161,6 +161,7 @@ Public Class LayersCollection
 
             ' Assigning the layer already at this index raises no events.
             If value Is lobjIndexLayerEventArgs.Value Then Return
+            lobjIndexLayerEventArgs.Value = value
 
             Try
                 RaiseEvent BeforeChange(Me, lobjIndexLayerEventArgs)
@@ -172,7 +173,7 @@ Public Class LayersCollection
             End If
 
 
-            If value Is lobjIndexLayerEventArgs.Value Then
+            If Me.mobjLayers.Item(index) Is lobjIndexLayerEventArgs.Value Then
                 Return
             End If
             Me.mobjLayers.Item(index) = lobjIndexLayerEventArgs.Value
