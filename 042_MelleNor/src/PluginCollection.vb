@@ -56,7 +56,7 @@ Public Class PluginCollection
         End If
 
         Try
-            objAssembly = System.Reflection.Assembly.LoadFile(File)
+            objAssembly = System.Reflection.Assembly.LoadFile(IO.Path.GetFullPath(File))
         Catch
             ' Any load failure becomes FileLoadException, and the original exception is not kept
             ' as inner exception.
