@@ -236,7 +236,7 @@ Public Class ResourceCollection(Of TKey, TValue, TSource)
     ''' </summary>
     Private Function System_Collections_Generic_ICollection_Remove(ByVal item As System.Collections.Generic.KeyValuePair(Of TKey, TValue)) As Boolean Implements System.Collections.Generic.ICollection(Of System.Collections.Generic.KeyValuePair(Of TKey, TValue)).Remove
         ' The entry is removed by key alone, and the pair's value is not compared.
-        Call Remove(item.Key)
+        Return Remove(item.Key)
     End Function
 
     ''' <summary>
