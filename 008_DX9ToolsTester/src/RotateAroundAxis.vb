@@ -90,19 +90,19 @@ Partial Public Class RotateAroundAxis
         Dim Info As String
 
         'Draw x,y info for position 
-        Info = "Position: " & Color.Orange.ToString
+        Info = "Position: " & mobjPosition.X.ToString & ", " & mobjPosition.Y.ToString
         ' The three labels share the bottom edge and are kept apart only by left, centre and
         ' right alignment.
         Fonts.SetFontFormatting(DX.Direct3D.DrawTextFormat.Bottom Or DX.Direct3D.DrawTextFormat.Left)
         Graphics.SetDrawColor(Color.Orange)
         DrawingHelpers.DrawText("Default", Info, mobjForm.ClientRectangle)
 
-        Info = "Axis: " & Color.Red.ToString
+        Info = "Axis: " & mobjAxis.X.ToString & ", " & mobjAxis.Y.ToString
         Fonts.SetFontFormatting(DX.Direct3D.DrawTextFormat.Bottom Or DX.Direct3D.DrawTextFormat.Center)
         Graphics.SetDrawColor(Color.Red)
         DrawingHelpers.DrawText("Default", Info, mobjForm.ClientRectangle)
 
-        Info = "Rotated Point: " & Color.Cyan.ToString
+        Info = "Rotated Point: " & mobjRAA.X.ToString("0.#") & ", " & mobjRAA.Y.ToString("0.#")
         Fonts.SetFontFormatting(DX.Direct3D.DrawTextFormat.Bottom Or DX.Direct3D.DrawTextFormat.Right)
         Graphics.SetDrawColor(Color.Cyan)
         DrawingHelpers.DrawText("Default", Info, mobjForm.ClientRectangle)
