@@ -44,7 +44,7 @@ Public Class VaribleList(Of TKey)
     ''' </summary>
     Public Overloads Function SetValue(ByVal VaribleName As TKey, ByVal Value As BaseRenderer) As Boolean Implements xCoreEngine.IVaribleList(Of TKey, BaseRenderer).SetValue
         'First check to see if this location exist in the list.
-        If Not VaribleExists(VaribleName) Then Return False
+        If Not mobjBRVaribles.ContainsKey(VaribleName) Then Return False
 
         'Going through the base class won't let us know what type of varible we are adding..
         'Thus add the new key and object to the dictonaries.
@@ -61,12 +61,12 @@ Public Class VaribleList(Of TKey)
     End Function
 
     ''' <summary>
-    ''' Returns False and leaves Value untouched for an unknown name. The name must have been
-    ''' added through the renderer overload for the indexer to find it.
+    ''' Returns False and leaves Value untouched for an unknown name, and for one added through
+    ''' another overload than the renderer one.
     ''' </summary>
     Public Overloads Function GetValue(ByVal VaribleName As TKey, ByRef Value As BaseRenderer) As Boolean Implements xCoreEngine.IVaribleList(Of TKey, BaseRenderer).GetValue
         'First check to see if this location exist in the list.
-        If Not VaribleExists(VaribleName) Then Return False
+        If Not mobjBRVaribles.ContainsKey(VaribleName) Then Return False
 
         Value = mobjBRVaribles(VaribleName)
 
@@ -78,7 +78,7 @@ Public Class VaribleList(Of TKey)
     End Function
 
     Private Function IRendererList_ValidateVaribleName(ByVal VaribleName As TKey) As Boolean Implements xCoreEngine.IVaribleList(Of TKey, BaseRenderer).ValidateVaribleName
-        Return MyBase.DoValidateVaribleName(VaribleName)
+        Return mobjValidateCallback(VaribleName)
     End Function
 
 #End Region
@@ -98,7 +98,7 @@ Public Class VaribleList(Of TKey)
 
     Public Overloads Function SetValue(ByVal VaribleName As TKey, ByVal Value As BaseInput) As Boolean Implements xCoreEngine.IVaribleList(Of TKey, BaseInput).SetValue
         'First check to see if this location exist in the list.
-        If Not VaribleExists(VaribleName) Then Return False
+        If Not mobjInputVaribles.ContainsKey(VaribleName) Then Return False
 
         'Going through the base class won't let us know what type of varible we are adding..
         'Thus add the new key and object to the dictonaries.
@@ -112,12 +112,12 @@ Public Class VaribleList(Of TKey)
     End Function
 
     ''' <summary>
-    ''' Returns False and leaves Value untouched for an unknown name. The name must have been
-    ''' added through the input overload.
+    ''' Returns False and leaves Value untouched for an unknown name, and for one added through
+    ''' another overload than the input one.
     ''' </summary>
     Public Overloads Function GetValue(ByVal VaribleName As TKey, ByRef Value As BaseInput) As Boolean Implements xCoreEngine.IVaribleList(Of TKey, BaseInput).GetValue
         'First check to see if this location exist in the list.
-        If Not VaribleExists(VaribleName) Then Return False
+        If Not mobjInputVaribles.ContainsKey(VaribleName) Then Return False
 
         Value = mobjInputVaribles(VaribleName)
 
@@ -129,7 +129,7 @@ Public Class VaribleList(Of TKey)
     End Function
 
     Private Function IInputList_ValidateVaribleName(ByVal VaribleName As TKey) As Boolean Implements xCoreEngine.IVaribleList(Of TKey, BaseInput).ValidateVaribleName
-        Return MyBase.DoValidateVaribleName(VaribleName)
+        Return mobjValidateCallback(VaribleName)
     End Function
 #End Region
 
