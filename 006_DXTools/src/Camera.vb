@@ -216,13 +216,14 @@ Public Module Cameras
             Return False
         End If
         ' Both keys are checked before anything is removed, so a failed rename leaves the
-        ' dictionary unchanged. The camera's own Name and mstrCurrentCamera are not updated.
+        ' dictionary unchanged. The camera's own Name is not updated.
         If mobjCameras.ContainsKey(Value) Then
             Return False
         End If
         Dim objCamera As Camera = mobjCameras(Name)
         Call mobjCameras.Remove(Name)
         Call mobjCameras.Add(Value, objCamera)
+        If mstrCurrentCamera = Name Then mstrCurrentCamera = Value
         Return True
     End Function
 
