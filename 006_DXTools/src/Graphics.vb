@@ -2368,9 +2368,11 @@ Public Module Graphics
 
                Try
                    Try
-                       ' An exception from TestCooperativeLevel ends the attempt with False,
-                       ' leaving the device flagged lost for a later retry.
+                       ' A device that is ready to be reset goes on to the reset below. Any other
+                       ' exception ends the attempt with False, leaving the device flagged lost for
+                       ' a later retry.
                        objDevice.mobjDevice.TestCooperativeLevel()
+                   Catch ex As DeviceNotResetException
                    Catch ex As Exception
                        Return False
                    End Try
@@ -2381,7 +2383,9 @@ Public Module Graphics
                            Return False
                        End If
                    Else
-                       Return False
+                       ' The device is usable again without a reset.
+                       objDevice.mblnDeviceLost = False
+                       Return True
                    End If
                Catch ex As Exception
                    Return False
