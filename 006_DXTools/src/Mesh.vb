@@ -53,6 +53,9 @@ Public Class Mesh
             If Value.Trim = String.Empty Then Throw New ArgumentNullException("Value")
             ' END REQUIRE
 
+            If Not mobjMeshes Is Nothing AndAlso mobjMeshes.ContainsKey(Value) AndAlso Not mobjMeshes(Value) Is Me Then
+                Throw New ArgumentException("A mesh with that name already exists.", "Value")
+            End If
             If Not mobjMeshes Is Nothing Then
                 If Not mstrName Is Nothing Then
                     If mobjMeshes.ContainsKey(mstrName) = True Then
