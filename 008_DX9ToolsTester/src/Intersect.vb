@@ -18,6 +18,7 @@ Partial Public Class Intersect
 
 	Public Sub Run() Implements DXTTesterExt.IExample.Run
 		DoInit()
+		If mobjForm Is Nothing Then Return
 		' Computed once before the loop, so the crosshair marks the middle of the client area
 		' at start and does not move on resize; a 640x480 area gives (320, 240).
 		Dim Center As New Vector2(mobjForm.ClientSize.Width / 2.0F, mobjForm.ClientSize.Height / 2.0F)

@@ -14,6 +14,7 @@ Public Class MultiProjection
         Dim g_matWorldMatrix As Matrix = Matrix.Identity
 
         Call DoInit(True)
+        If mobjForm Is Nothing Then Exit Sub
 
         g_d3dDevice = DXTools.Graphics.GetCurrentD3DDevice
 
