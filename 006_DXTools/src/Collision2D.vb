@@ -131,12 +131,11 @@ Public Module Collision2D
         Dim X(), Y() As Single
 
         ' Accuracy points are spaced evenly around the circle, so Accuracy must be above zero.
-        ' Accuracy is ByRef and is decreased here, so the caller's variable ends one lower
-        ' whenever no vertex hit.
+        ' The caller's Accuracy keeps its value.
         U = (Math.PI * 2) / Accuracy
-        Accuracy -= 1
-        ReDim X(Accuracy), Y(Accuracy)
-        For i = 0 To Accuracy
+        Dim Last As Integer = Accuracy - 1
+        ReDim X(Last), Y(Last)
+        For i = 0 To Last
             T = i * U
             X(i) = Center.X + (Convert.ToSingle(Math.Cos(T)) * R)
             ' Using 2π − T mirrors Sin in Y. With Accuracy = 4, i = 1 gives Y = Center.Y − R.
@@ -147,7 +146,7 @@ Public Module Collision2D
 
         ' Sampled circle points inside the triangle count as a hit. With none, the function
         ' returns the default False. More points narrow the gaps between samples.
-        For i = 0 To Accuracy
+        For i = 0 To Last
             P = New PointF(X(i), Y(i))
             If PointTriangle(P, A, B, C) Then Return True
         Next i
@@ -156,7 +155,8 @@ Public Module Collision2D
 #End Region
 
     Public Function LineCircle(ByRef P1 As PointF, ByRef P2 As PointF, ByRef C As PointF, ByRef R As Single) As Boolean
-        ' K becomes the slope dy/dx. Equal X values set K to 0 instead of dividing by zero.
+        ' K becomes the slope dy/dx. Equal X values set K to 0 instead of dividing by zero, and such a
+        ' vertical segment is tested on its own below.
         Dim K As Single = P2.Y - P1.Y
 
         Dim I As PointF
@@ -167,6 +167,11 @@ Public Module Collision2D
             K *= 1 / (P2.X - P1.X)
         End If
 
+        If P2.X = P1.X Then
+            I = New PointF(P1.X, C.Y)
+            If (C.Y >= P1.Y And C.Y <= P2.Y Or C.Y < P1.Y And C.Y > P2.Y) And R * R >= MathFunctions.GetSLength(C, I) Then Return True
+            Return PointCircle(P1.X, P1.Y, C.X, C.Y, R) OrElse PointCircle(P2.X, P2.Y, C.X, C.Y, R)
+        End If
         I.Y = (K * (K * C.Y + C.X - P2.X) + P2.Y) / (1 + K * K)
         I.X = C.X + K * (C.Y - I.Y)
 
