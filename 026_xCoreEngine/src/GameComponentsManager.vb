@@ -207,7 +207,7 @@ Public Class GameComponentsManager
 
         Dim itm As IGameComponent = mobjComponents(Index)
 
-        If CallDisconnect And itm.IsConnected Then
+        If CallDisconnect AndAlso itm IsNot Nothing AndAlso itm.IsConnected Then
             itm.OnDisconnect()
         End If
 
