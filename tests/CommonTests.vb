@@ -39,6 +39,13 @@ Public Class CommonTests
         Dim objCross As VectorObject = VectorObject.Cross(New VectorObject(1, 0, 0), New VectorObject(0, 1, 0))
         Assert.IsTrue(objCross = New VectorObject(0, 0, 1))
         Assert.AreEqual(4 + 4 + 9, VectorObject.Dot(objVector, New VectorObject(1, 2, 3)))
+
+        ' A divisor that rounds to zero gives the zero vector, and Nothing is unequal to a vector.
+        Assert.IsTrue((New VectorObject(4, 8, 12) \ 0.4F) = New VectorObject(0, 0, 0))
+        Assert.IsTrue((New VectorObject(7, 8, 9) \ New VectorObject(2, 0, 4)) = New VectorObject(0, 0, 0))
+        Dim objNothing As VectorObject = Nothing
+        Assert.IsFalse(objVector = objNothing)
+        Assert.IsTrue(objVector <> objNothing)
     End Sub
 
 End Class

@@ -55,6 +55,17 @@ Public Class CoreEngineTests
             objEngine.Run()
             Assert.AreEqual("b", String.Join(" ", objLog))
         End Using
+
+        ' Slots set to Nothing are dropped while running, and the component after each still runs.
+        objLog.Clear()
+        Using objEngine As New xCoreEngine.xCoreEngine
+            Dim objD As New Recorder With {.Name = "d", .Log = objLog, .StopAfter = 2}
+            objEngine.Components.AddRange(New xCoreEngine.IGameComponent() {New Recorder With {.Name = "a", .Log = objLog}, New Recorder, objD, New Recorder})
+            objEngine.Components(1) = Nothing
+            objEngine.Components(3) = Nothing
+            objEngine.Run()
+            Assert.AreEqual("a d a d", String.Join(" ", objLog))
+        End Using
     End Sub
 
     <Test>
@@ -99,6 +110,10 @@ Public Class CoreEngineTests
         Assert.IsFalse(objList.VaribleExists("lives"))
         Assert.IsTrue(objList.Remove("speed"))
         Assert.IsTrue(objList.Add("speed", "fast"))
+        ' A name held under another type is not found as an Integer, nor set as a colour.
+        Dim intSpeed As Integer
+        Assert.IsFalse(objList.GetValue("speed", intSpeed))
+        Assert.IsFalse(objList.SetValue("speed", Drawing.Color.Red))
     End Sub
 
     ' 021's example as the 008 host runs it: the window opens, and closing it stops the engine so

@@ -108,6 +108,12 @@ End Class
         Assert.AreEqual(20.0F, dev.Lights(1).Range)
         Assert.IsTrue(dev.Lights(1).Enabled)
         Assert.IsFalse(dev.Lights(2).Enabled)
+        ' Lights switched on and off reach the device at the next apply.
+        Assert.IsTrue(Lights.SetLightEnabled("Off", True))
+        Assert.IsTrue(Lights.SetLightEnabled("Sun", False))
+        Assert.IsTrue(Lights.ApplyEnabledLights())
+        Assert.AreEqual(20.0F, dev.Lights(0).Range)
+        Assert.AreEqual(50.0F, dev.Lights(1).Range)
         Lights.RemoveAllLights(True)
     End Sub
 

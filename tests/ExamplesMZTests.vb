@@ -106,11 +106,11 @@ Public Class ExamplesMZTests
         Assert.AreNotEqual("DXTools.DrawingHelpers.DrawMesh", strError)
     End Sub
 
-    ' VideoTexture starts playing: Space pauses and plays again, S stops, and Space leaves a stopped
-    ' video stopped.
-    <Test>
-    Public Sub VideoTextureSpacePausesAndPlaysButLeavesAStoppedVideo()
-        Dim objExample As DXTTesterExt.IExample = ExamplesTests.Loaded()("VideoTexture")
+    ' Both video examples start playing: Space pauses and plays again, S stops, and Space leaves a
+    ' stopped video stopped.
+    <TestCase("VideoTexture"), TestCase("VideoPlayer")>
+    Public Sub VideoExamplesSpacePausesAndPlaysButLeavesAStoppedVideo(ByVal Name As String)
+        Dim objExample As DXTTesterExt.IExample = ExamplesTests.Loaded()(Name)
         Dim objStates As New List(Of StateFlags)
         ExamplesTests.RunWhile(objExample, Sub(T)
                                                Dim objForm As Form = Form(objExample)

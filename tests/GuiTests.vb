@@ -76,6 +76,13 @@ Public Class GuiTests
         handler.DoMouseDown(Nothing, New Windows.Forms.MouseEventArgs(MouseButtons.Left, 1, 250, 190, 0))
         handler.DoMouseUp(Nothing, New Windows.Forms.MouseEventArgs(MouseButtons.Right, 1, 250, 190, 0))
         Assert.AreEqual(1, clicks.Count)
+
+        ' After a click, a press over no control and a release over the button is no click.
+        handler.DoMouseDown(Nothing, New Windows.Forms.MouseEventArgs(MouseButtons.Left, 1, 250, 190, 0))
+        handler.DoMouseUp(Nothing, New Windows.Forms.MouseEventArgs(MouseButtons.Left, 1, 250, 190, 0))
+        handler.DoMouseDown(Nothing, New Windows.Forms.MouseEventArgs(MouseButtons.Left, 1, 2000, 2000, 0))
+        handler.DoMouseUp(Nothing, New Windows.Forms.MouseEventArgs(MouseButtons.Left, 1, 250, 190, 0))
+        Assert.AreEqual(2, clicks.Count)
     End Sub
 
 End Class

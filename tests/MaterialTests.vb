@@ -46,6 +46,12 @@ Public Class MaterialTests
         Assert.AreEqual(New ColorValue(1.0F, 0.2F, 0.0F, 1.0F), Eff.GetValueColor("TintColor"))
         Assert.AreEqual(0.5F, Eff.GetValueFloat("Strength"))
         Assert.AreSame(mobjTexture, Eff.GetValue("BaseTexture"))
+
+        ' A material that sets parameters for its second pass only renders too.
+        MS.LoadMaterial(New IO.MemoryStream(Text.Encoding.UTF8.GetBytes("<material><name>Late</name><effect>Tinted</effect><pass index=""1""><Strength type=""float"" value=""0.5""/></pass></material>")))
+        mobjEvents.Clear()
+        MS.RenderEffect(Me, "Late", FX.None)
+        CollectionAssert.Contains(mobjEvents, "pass")
     End Sub
 
     <Test>

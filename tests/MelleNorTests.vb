@@ -141,7 +141,7 @@ Public Class MelleNorTests
         End Try
     End Sub
 
-    ' A renderer id no renderer has is refused with a message, and the game does not start.
+    ' A renderer id no renderer has, or no renderer tag, is refused, and the game does not start.
     <Test>
     Public Sub UnknownRendererIdIsRefused()
         Dim objEngine As MelleNor.ZiderGameEngine = RunGame("mellenortest-wrongrenderer.xml", Sub(E, T) If T = 5 Then E.StopRunning())
@@ -149,6 +149,14 @@ Public Class MelleNorTests
             Assert.IsNull(objEngine.Renderer)
             Assert.IsFalse(objEngine.Game.IsInitilized)
             CollectionAssert.AreEqual(New String() {"Could not find the renderer named in the game file."}, mobjMessages)
+        Finally
+            EndGame(objEngine)
+        End Try
+        IO.File.WriteAllText("mellenortest-norenderer.xml", IO.File.ReadAllText("blockanoidz.xml").Replace("<renderer>BlockanoidzDX</renderer>", ""))
+        objEngine = RunGame("mellenortest-norenderer.xml", Sub(E, T) If T = 5 Then E.StopRunning())
+        Try
+            Assert.IsNull(objEngine.Renderer)
+            Assert.IsFalse(objEngine.Game.IsInitilized)
         Finally
             EndGame(objEngine)
         End Try
