@@ -10,7 +10,7 @@ Imports D3D = Microsoft.DirectX.Direct3D
 <TestFixture>
 Public Class ExamplesTests
 
-    ' The examples of issue 10 (A to L). Those that need two adapters only show a message on one.
+    ' The host's examples from A to L. Those that need two adapters only show a message on one.
     Public Shared ReadOnly ExamplesAL() As String = {"Billboard", "BuildRectangleStrips", "BumpLens", "CameraRotate", _
         "CardInfo", "Carousel", "CreateIBSpeedTest", "CreateShape", "CreateVBSpeedTest", "CubeMapping", "CubeMappingOldStyle", _
         "D3DFullscreen", "D3DWindowed", "MultiD3DFullscreen", "MultiEffect", "FullScreenSimulate", "Dot3Bump", _
