@@ -39,7 +39,7 @@ Public Class GetPlayerInput
         ' as already down and is not sent again.
         Static kscheck(255) As Boolean
         Dim ks As DirectX.DirectInput.KeyboardState, timeNow As Long
-        Dim HasChanged As Boolean, HasLeftCTRL As Boolean, hasLeftShift As Boolean
+        Dim blnAlt As Boolean, blnCtrl As Boolean, blnShift As Boolean
         Dim i As Integer, k As Microsoft.DirectX.DirectInput.Key
 
         ks = Nothing
@@ -55,14 +55,14 @@ Public Class GetPlayerInput
             ' Modifiers are read from the same snapshot as the keys, so each sent key carries the
             ' modifier state at that scan.
             ks = GetCurrentKeys()
-            hasLeftShift = False
-            HasLeftCTRL = False
-            HasChanged = False
-            ' Either Shift key counts; the flag name covers both sides.
-            If ks(Key.LeftShift) Or ks(Key.RightShift) Then hasLeftShift = True
-            If ks(Key.LeftControl) Or ks(Key.RightControl) Then HasLeftCTRL = True
-            ' Either Alt key sets HasChanged, which is passed to SendKey as its fourth argument.
-            If ks(Key.LeftAlt) Or ks(Key.RightAlt) Then HasChanged = True
+            blnShift = False
+            blnCtrl = False
+            blnAlt = False
+            ' Either Shift key counts.
+            If ks(Key.LeftShift) Or ks(Key.RightShift) Then blnShift = True
+            If ks(Key.LeftControl) Or ks(Key.RightControl) Then blnCtrl = True
+            ' Either Alt key counts.
+            If ks(Key.LeftAlt) Or ks(Key.RightAlt) Then blnAlt = True
 
             ' Scans key codes 1 to 237; kscheck has 256 slots, so every index fits.
             For i = 1 To 237
@@ -72,7 +72,7 @@ Public Class GetPlayerInput
                 If ks(k) And (kscheck(i) = False) Then
                     ' Sent only on the up-to-down transition. A held key is sent once and not
                     ' repeated until it is released.
-                    mobjCIT.SendKey(k, HasLeftCTRL, hasLeftShift, HasChanged)
+                    mobjCIT.SendKey(k, blnCtrl, blnShift, blnAlt)
                     kscheck(i) = True
 
                     'Key was up
