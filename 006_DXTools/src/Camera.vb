@@ -123,7 +123,7 @@ Public Module Cameras
             If Not objDevice.mblnHasBeenInit Then
                 Return False
             End If
-            Dim blnFovW As Single
+            Dim sngAspectRatio As Single
             Dim objCamera As Camera
             Dim objViewport As Viewport
             ' Passing this value resolves to the current camera. Every name-taking method below
@@ -142,8 +142,8 @@ Public Module Cameras
             ' VB's / operator divides as Double, so integer viewport sizes keep their
             ' fraction: 800 / 600 gives about 1.333. A zero height gives infinity here rather
             ' than an exception.
-            blnFovW = objViewport.Viewport.Width / objViewport.Viewport.Height
-            objDevice.mobjDevice.Transform.Projection = Matrix.PerspectiveFovLH(objCamera.FieldOfView, blnFovW, objCamera.NearPlane, objCamera.FarPlane)
+            sngAspectRatio = objViewport.Viewport.Width / objViewport.Viewport.Height
+            objDevice.mobjDevice.Transform.Projection = Matrix.PerspectiveFovLH(objCamera.FieldOfView, sngAspectRatio, objCamera.NearPlane, objCamera.FarPlane)
             Return True
         End If
     End Function
@@ -161,7 +161,7 @@ Public Module Cameras
             If Not objDevice.mblnHasBeenInit Then
                 Return False
             End If
-            Dim blnFovW As Single
+            Dim sngAspectRatio As Single
             Dim objCamera As Camera
             Dim objViewport As Viewport
             If Name = CURRENTCAMERA Then
@@ -172,8 +172,8 @@ Public Module Cameras
             End If
             objCamera = mobjCameras(Name)
             objViewport = mobjViewports(mstrCurrentViewport)
-            blnFovW = objViewport.Viewport.Width / objViewport.Viewport.Height
-            M = Matrix.PerspectiveFovLH(objCamera.FieldOfView, blnFovW, objCamera.NearPlane, objCamera.FarPlane)
+            sngAspectRatio = objViewport.Viewport.Width / objViewport.Viewport.Height
+            M = Matrix.PerspectiveFovLH(objCamera.FieldOfView, sngAspectRatio, objCamera.NearPlane, objCamera.FarPlane)
             Return True
         End If
     End Function
