@@ -218,7 +218,7 @@ Public Module Graphics
       ' The aspect comes from the current viewport; 800x600 gives 1.333. The division is floating
       ' point, so a zero height yields an infinite value, not an exception.
       Viewport = Viewports.mobjViewports(Viewports.mstrCurrentViewport)
-      Aspect = CSng(Viewport.b.Width / Viewport.b.Height)
+      Aspect = CSng(Viewport.D3DViewport.Width / Viewport.D3DViewport.Height)
       mobjDevice.Transform.Projection = _
         Matrix.PerspectiveFovLH(objCamera.FieldOfView, _
                                 Aspect, _
@@ -635,8 +635,8 @@ Public Module Graphics
       ' Only the default viewport's size follows the client area. Other viewports keep their
       ' rectangles.
       objViewport = Viewports.mobjViewports(Viewports.DEFAULTVIEWPORT)
-      objViewport.b.Width = mobjRenderTargetControl.ClientSize.Width
-      objViewport.b.Height = mobjRenderTargetControl.ClientSize.Height
+      objViewport.D3DViewport.Width = mobjRenderTargetControl.ClientSize.Width
+      objViewport.D3DViewport.Height = mobjRenderTargetControl.ClientSize.Height
     End If
   End Sub
 
@@ -758,7 +758,7 @@ Public Module Graphics
       ' current viewport.
       Dim objViewport As New Viewport
       objViewport.BackgroundColor = Color.Black
-      objViewport.b = mobjDevice.Viewport
+      objViewport.D3DViewport = mobjDevice.Viewport
       objViewport.mstrName = Viewports.DEFAULTVIEWPORT
       Viewports.mobjViewports.Add(Viewports.DEFAULTVIEWPORT, objViewport)
       Viewports.mstrCurrentViewport = Viewports.DEFAULTVIEWPORT
@@ -834,7 +834,7 @@ Public Module Graphics
     If mblnBeginScene = True Then Return False
     If mblnHasBeenInit = False Then Return False
     ' The viewport is set before clearing, so Clear only touches the current viewport's rectangle.
-    mobjDevice.Viewport = Viewports.mobjViewports(Viewports.mstrCurrentViewport).b
+    mobjDevice.Viewport = Viewports.mobjViewports(Viewports.mstrCurrentViewport).D3DViewport
     If DoClear = True Then ClearScene()
 
     mobjDevice.BeginScene()
@@ -850,7 +850,7 @@ Public Module Graphics
       Dim Aspect As Single
       Dim tmpViewport As Viewport
       tmpViewport = Viewports.mobjViewports(Viewports.mstrCurrentViewport)
-      Aspect = CSng(tmpViewport.b.Width / tmpViewport.b.Height)
+      Aspect = CSng(tmpViewport.D3DViewport.Width / tmpViewport.D3DViewport.Height)
       '  Now set the projection into the device...
       mobjDevice.Transform.Projection = Matrix.PerspectiveFovLH(tmpCamera.FieldOfView, _
                                                                  Aspect, _
