@@ -195,10 +195,10 @@ Public Class DotNETGfx
             .PlayStyle = xILikeToMoveItMoveIt.TrackPlayStyle.LoopWithReverse
             ' One millisecond in TimeSpan ticks: 10,000 ticks of 100 ns. The keys therefore fall
             ' at 0, 6 and 12 seconds.
-            Dim SecondNano As Long = TimeSpan.FromMilliseconds(1).Ticks
+            Dim Millisecond As Long = TimeSpan.FromMilliseconds(1).Ticks
             ' Values go 0, then client width minus the image's last x index, then back to 0. For a
             ' 622 px client and a 40 px wide image, the peak is 622 - 39 = 583.
-            .Add(New Long() {0, SecondNano * 6000, SecondNano * 12000}, New Single() {0, mobjForm.ClientSize.Width - Imgs("CBX").GetUpperBound(0), 0})
+            .Add(New Long() {0, Millisecond * 6000, Millisecond * 12000}, New Single() {0, mobjForm.ClientSize.Width - Imgs("CBX").GetUpperBound(0), 0})
         End With
         mobjAni.Add("X", mobjTrack1)
         mobjSingleBindList.Add(Me, "XValue", mobjTrack1, AddressOf xILikeToMoveItMoveIt.AnimationHelpers.GetTrackValue)
