@@ -106,14 +106,14 @@ Partial Public Class CubeMapping
 
             'Box Mesh
             objBox = DXTools.Meshes.ReturnMesh("Box")
-            objVB = CType(objBox.Mesh, BaseMesh).VertexBuffer
+            objVB = objBox.Mesh.VertexBuffer
 
             Try
-                objIB = CType(objBox.Mesh, BaseMesh).IndexBuffer
+                objIB = objBox.Mesh.IndexBuffer
                 Try
                     '----First, setup vertex buffer and vertex format
-                    d.SetStreamSource(0, objVB, 0, VertexInformation.GetFormatSize(CType(objBox.Mesh, BaseMesh).VertexFormat))
-                    DXTools.Graphics.SetVertexFormat(CType(objBox.Mesh, BaseMesh).VertexFormat)
+                    d.SetStreamSource(0, objVB, 0, VertexInformation.GetFormatSize(objBox.Mesh.VertexFormat))
+                    DXTools.Graphics.SetVertexFormat(objBox.Mesh.VertexFormat)
 
                     '----Setup the index buffer
                     d.Indices = objIB
@@ -175,7 +175,7 @@ Partial Public Class CubeMapping
                     DXTools.GraphicsHelpers.SetWorldMatrix(objM)
 
                     'Draw the mesh
-                    d.DrawIndexedPrimitives(PrimitiveType.TriangleList, 0, 0, CType(objBox.Mesh, BaseMesh).NumberVertices, 0, CType(objBox.Mesh, BaseMesh).NumberFaces)
+                    d.DrawIndexedPrimitives(PrimitiveType.TriangleList, 0, 0, objBox.Mesh.NumberVertices, 0, objBox.Mesh.NumberFaces)
 
                 Finally
                     If Not (objIB Is Nothing) Then

@@ -170,7 +170,7 @@ Public Class MultiD3DFullscreen
                 Dim d As D3D.Device = Graphics.GetCurrentD3DDevice
                 ' The parameters are cloned so that changing the window handle leaves the
                 ' device's own presentation parameters untouched.
-                Dim pp As D3D.PresentParameters = CType(DirectCast(d, D3D.Device).PresentationParameters.Clone(), D3D.PresentParameters)
+                Dim pp As D3D.PresentParameters = CType(d.PresentationParameters.Clone(), D3D.PresentParameters)
                 pp.DeviceWindowHandle = mobjAdditionalForms(intForm).Handle
 
                 sc = New D3D.SwapChain(d, pp)

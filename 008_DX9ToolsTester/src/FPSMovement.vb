@@ -315,7 +315,7 @@ Partial Public Class FPSMovement
             If Pos.Y = 0 Then
                 mobjVelocity.Y = 10
             Else
-                mobjVelocity.Y = DXTools.GeneralHelpers.RestrictValue(CSng(mobjVelocity.Y + 4), CSng(0), CSng(15))
+                mobjVelocity.Y = DXTools.GeneralHelpers.RestrictValue(mobjVelocity.Y + 4, 0, 15)
             End If
         ElseIf Pos.Y > 0 Then
             Me.mblnCanJump = False

@@ -190,7 +190,7 @@ Public Class MaterialSystemTester
         ' the device's current transforms.
         Matrix = DX9.Transform.World * DX9.Transform.View * DX9.Transform.Projection
 
-        CType(e.Effect, BaseEffect).SetValue("WorldViewProjectionMatrix", Matrix)
+        e.Effect.SetValue("WorldViewProjectionMatrix", Matrix)
     End Sub
 #End Region
 

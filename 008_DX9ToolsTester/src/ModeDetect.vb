@@ -89,7 +89,7 @@ Public Class ModeDetect
 
         ' Enum ToString gives the format's name, so a line reads like "640, 480, X8R8G8B8 Is
         ' avalible."
-        strTemp = W.ToString & ", " & H.ToString & ", " & CType(Fmt, Format).ToString
+        strTemp = W.ToString & ", " & H.ToString & ", " & Fmt.ToString
 
         If ModeAvailible(0, W, H, Fmt) Then
             Return strTemp & " Is avalible."

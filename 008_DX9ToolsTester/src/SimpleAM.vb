@@ -54,7 +54,7 @@ Public Class SimpleAM
             ' the array length.
             For I As Integer = 0 To mobjKeys.Length - 1
                 'Every Key corresponds to an Action
-                Str &= CType(I, Actions).ToString & " -> " & CStr(mobjKeys(I).ToString) & vbNewLine
+                Str &= CType(I, Actions).ToString & " -> " & mobjKeys(I).ToString & vbNewLine
             Next I
             Str &= vbNewLine
 
