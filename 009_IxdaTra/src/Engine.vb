@@ -312,7 +312,7 @@ Public Class Engine
         mlngLastTotalRunTime = lngTotalRunTime
         mlngTotalLoopCount += 1
         If mlngTotalLoopCount = Long.MaxValue Then mlngTotalLoopCount = 0
-        mlngAverageTotalRunTime = CLng(lngTotalRunTime \ mlngTotalLoopCount)
+        mlngAverageTotalRunTime = lngTotalRunTime \ mlngTotalLoopCount
     End Sub
     ''' <summary>
     ''' Blocks until halted. If the engine is running and paused, this call resumes it instead; if
