@@ -62,7 +62,7 @@ Public Class Engine
     ''' without being disposed. The static FPS counters in DoRender are not cleared.
     ''' </summary>
     Public Sub Reset()
-        For i = 0 To 4
+        For i = EngineTaskPriority.CanExist To EngineTaskPriority.MustExecute
             mobjTasks(i).Clear()
         Next
         mblnRunning = False
@@ -215,8 +215,8 @@ Public Class Engine
     Public Function GetTasks(ByVal Priority As Integer) As IEngineTask()
         ' The enum overload does not check its range, so integers are checked here against the
         ' five levels 0 to 4.
-        If Priority < 0 Then Throw New ArgumentOutOfRangeException("Priority")
-        If Priority > 4 Then Throw New ArgumentOutOfRangeException("Priority")
+        If Priority < EngineTaskPriority.Min Then Throw New ArgumentOutOfRangeException("Priority")
+        If Priority > EngineTaskPriority.Max Then Throw New ArgumentOutOfRangeException("Priority")
         Return GetTasks(CType(Priority, EngineTaskPriority))
     End Function
     Public Function GetTasks(ByVal Priority As EngineTaskPriority) As IEngineTask()
@@ -475,8 +475,8 @@ Public Class Engine
     End Property
     Public ReadOnly Property TotalTaskCount(ByVal Priority As Integer) As Integer
         Get
-            If Priority < 0 Then Throw New ArgumentOutOfRangeException("Priority")
-            If Priority > 4 Then Throw New ArgumentOutOfRangeException("Priority")
+            If Priority < EngineTaskPriority.Min Then Throw New ArgumentOutOfRangeException("Priority")
+            If Priority > EngineTaskPriority.Max Then Throw New ArgumentOutOfRangeException("Priority")
             Return mobjTasks(Priority).Count
         End Get
     End Property
