@@ -210,7 +210,7 @@ Public Class StripTester
 
     Private Sub GridTester_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles mobjForm.KeyDown
         Select Case e.KeyCode
-            Case 27 ' escape
+            Case Keys.Escape
                 mobjForm.Close()
             Case Keys.Space
                 ' Space cycles All, Box, Line, Point and back to All.
