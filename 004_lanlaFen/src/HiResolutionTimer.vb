@@ -1,7 +1,6 @@
 Option Explicit On
 Option Strict On
 
-Imports System.Runtime.InteropServices
 Imports System.ComponentModel
 
 Public Class HiResolutionTimer
