@@ -390,8 +390,8 @@ Public Module Graphics
         Dim intLoop As Integer
         ' The vertex format is taken from the mesh's own vertex buffer so the device reads its
         ' vertices with the matching layout.
-        .VertexFormat = CType(objMesh.mobjMesh, BaseMesh).VertexBuffer.Description.VertexFormat
-        For intLoop = 0 To CType(objMesh.mobjMesh, BaseMesh).NumberAttributes - 1
+        .VertexFormat = objMesh.mobjMesh.VertexBuffer.Description.VertexFormat
+        For intLoop = 0 To objMesh.mobjMesh.NumberAttributes - 1
           ' An exception while fetching or applying this subset's material or texture is
           ' swallowed. The subset is still drawn with whatever the device already had bound.
           Try
@@ -400,7 +400,7 @@ Public Module Graphics
           Catch ex As Exception
 
           End Try
-          CType(objMesh.mobjMesh, BaseMesh).DrawSubset(intLoop)
+          objMesh.mobjMesh.DrawSubset(intLoop)
         Next
       End With
       Return True
