@@ -457,11 +457,11 @@ Public Class CommandManager
         ' resumes after the matching "]". For "say [ add 1 2 ] x", the args
         ' {"[","add","1","2","]","x"} become {result of "add 1 2","x"}.
         While Args.Count > 0
-            Dim osc As String = Args.Item(0)
+            Dim strToken As String = Args.Item(0)
 
             ' Brackets are recognised only as whole tokens, because arguments are split on single
             ' spaces. "[add" stays a literal argument.
-            If osc = StartFunction Then
+            If strToken = StartFunction Then
                 Args.RemoveAt(0)
                 ' Without a closing "]", the nested tokens come back unexecuted and are appended
                 ' as plain arguments. Only the "[" is dropped.
@@ -470,7 +470,7 @@ Public Class CommandManager
                     outArgs.AddRange(tArgs)
                 Catch ex As ArgumentNullException
                 End Try
-            ElseIf osc = EndFunction Then
+            ElseIf strToken = EndFunction Then
                 Args.RemoveAt(0)
 
                 Dim rt As String
@@ -508,7 +508,7 @@ Public Class CommandManager
 
         commandText = commandText.Trim
         Dim tPosition As Integer
-        Dim reason As String = ""
+        Dim strName As String = ""
         Dim args As String()
 
         If commandText = "" Then
@@ -521,7 +521,7 @@ Public Class CommandManager
         tPosition = commandText.IndexOf(Space(1))
 
         If tPosition > 0 Then
-            reason = commandText.Substring(0, tPosition)
+            strName = commandText.Substring(0, tPosition)
 
             Dim iargs As String = commandText.Remove(0, tPosition + 1)
             ' Consecutive spaces yield empty arguments: "go  north" gives {"", "north"}. Only
@@ -529,19 +529,19 @@ Public Class CommandManager
             ' name.
             args = iargs.Split(" "c)
         Else
-            reason = commandText
+            strName = commandText
             args = Nothing
         End If
 
-        c.Name = reason
+        c.Name = strName
         c.Arguments = args
 
         ' Commands are checked first, so a command shadows an alias of the same name.
-        c.Callback = Me.DoCommandExists(reason)
+        c.Callback = Me.DoCommandExists(strName)
 
         If c.Callback Is Nothing And CheckAliases Then
             'Check for alias
-            Dim ReturnValue = DoAliasExists(reason)
+            Dim ReturnValue = DoAliasExists(strName)
             If ReturnValue IsNot Nothing Then
                 ' The alias target is looked up only among commands, never among aliases. An alias
                 ' that points to another alias resolves to no callback. The target is a command
