@@ -344,7 +344,7 @@ Public Class AnimationReader(Of TTime)
         Dim value As Single
         Dim pl As TrackPlayStyle
         Dim tl As TimeDefinition
-        Dim objxobjTrack As Track(Of TTime)
+        Dim objTrack As Track(Of TTime)
 
         'Raise an exception if we don't have a means to convert TTime
         If TimeConv Is Nothing And mobjTimeConverter Is Nothing Then
@@ -362,10 +362,10 @@ Public Class AnimationReader(Of TTime)
             Exit Sub
         Else
 
-            Dim traceName As String = String.Empty  'Holds the name read for the animation and for each track.
+            Dim strName As String = String.Empty  'Holds the name read for the animation and for each track.
             Dim isEnabled As Boolean = True         'used to determine if this track is enabled.
 
-            If Not ReadAnimationAttributes(objXMLDoc.DocumentElement, traceName, tl) Then
+            If Not ReadAnimationAttributes(objXMLDoc.DocumentElement, strName, tl) Then
                 objXMLDoc = Nothing
                 Throw New System.IO.FileLoadException("Animation did not contain adequate attribute data.")
             End If
@@ -375,11 +375,11 @@ Public Class AnimationReader(Of TTime)
                 Select Case objXMLAniRoot.Name.Trim.ToLower
                     Case "track"
                         ' Create a new track!
-                        If ReadTrackAttributes(objXMLAniRoot, traceName, isEnabled, pl) Then
-                            objxobjTrack = New Track(Of TTime)
+                        If ReadTrackAttributes(objXMLAniRoot, strName, isEnabled, pl) Then
+                            objTrack = New Track(Of TTime)
                             objKeyList = New List(Of IKey(Of TTime))
-                            objxobjTrack.mblnEnabled = isEnabled
-                            objxobjTrack.mintPlayStyle = pl
+                            objTrack.mblnEnabled = isEnabled
+                            objTrack.mintPlayStyle = pl
                             ' Every child of a Track is read as a key whatever its element
                             ' name; one lacking the key attributes aborts the whole read.
                             For Each objXMLTrackRoot In objXMLAniRoot.ChildNodes
@@ -401,11 +401,11 @@ Public Class AnimationReader(Of TTime)
                             ' Keys are buffered first, so the track receives them already
                             ' ordered by Index.
                             For cntr = 0 To objKeyList.Count - 1
-                                objxobjTrack.Add(objKeyList(cntr))
+                                objTrack.Add(objKeyList(cntr))
                             Next
                             ' Each track is delivered as soon as it is complete, so an error
                             ' in a later track leaves the earlier ones already added.
-                            mobjAddTrack(traceName, objxobjTrack)
+                            mobjAddTrack(strName, objTrack)
                         Else
                             objXMLDoc = Nothing
                             Throw New System.IO.FileLoadException("Track did not contain adequate attribute data.")
