@@ -145,7 +145,7 @@ Public Class AnimationWriter(Of TTime, TKey)
             Case TimeDefinition.Days
                 Return (dblTicks / TimeSpan.TicksPerDay).ToString
             Case Else
-                Return CObj(Value).ToString
+                Return Value.ToString
         End Select
     End Function
 End Class
