@@ -261,16 +261,16 @@ Partial Public Class MaterialSystem
 
                         ' Raise the new thing!
                         Dim t As BaseTexture = Nothing
-                        Dim ab As Boolean = False
+                        Dim Cancel As Boolean = False
 
                         ' Exceptions from the host's handler are swallowed. A handler that sets
                         ' Cancel leaves the parameter out of the block.
                         Try
-                            RaiseEvent LoadTexture(ParamNode.InnerText, t, ab)
+                            RaiseEvent LoadTexture(ParamNode.InnerText, t, Cancel)
                         Catch
                         End Try
 
-                        If Not ab Then
+                        If Not Cancel Then
                             Eff.SetValue(EH, t)
                         End If
                         ParmCount += 1
@@ -380,10 +380,10 @@ Partial Public Class MaterialSystem
 
         ' Same rule as the Integer overload: non-numeric text keeps the prior value and still
         ' returns True.
-        Dim IntVal As Single = Value
-        If IsNumeric(StrVal) Then IntVal = CSng(StrVal)
+        Dim SngVal As Single = Value
+        If IsNumeric(StrVal) Then SngVal = CSng(StrVal)
 
-        Value = IntVal
+        Value = SngVal
 
         Return True
     End Function
