@@ -863,7 +863,7 @@ Partial Public Class MaterialSystem
         Eff = E.Effect
         ' The technique is set before SetupEffect runs, so values the handler sets apply to every
         ' pass.
-        Eff.Technique = CType(E, Effect).Technique
+        Eff.Technique = E.Technique
 
         Try
             RaiseEvent SetupEffect(sender, E)
