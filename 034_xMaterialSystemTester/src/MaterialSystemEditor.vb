@@ -86,22 +86,22 @@ Public Class FFMaterialSystemTester
         Dim decl As VertexDeclaration
         Dim objDevice As Device
         Dim veElems() As VertexElement
-        Dim MList As New DXTools.Mesh()
+        Dim objGearMesh As New DXTools.Mesh()
 
         Graphics.SetVertexFormat(VertexFormats.Position Or VertexFormats.Texture1)
 
-        With MList
-            Dim X As Microsoft.DirectX.Direct3D.Mesh = Microsoft.DirectX.Direct3D.Mesh.FromStream(LoadResource("Gear.X", "DX9Tools_Tester."), MeshFlags.Managed, Graphics.GetCurrentD3DDevice())
+        With objGearMesh
+            Dim objTempMesh As Microsoft.DirectX.Direct3D.Mesh = Microsoft.DirectX.Direct3D.Mesh.FromStream(LoadResource("Gear.X", "DX9Tools_Tester."), MeshFlags.Managed, Graphics.GetCurrentD3DDevice())
             ' The clone has only a position and one texture coordinate, matching the vertex format
             ' and declaration set below. The loaded mesh is no longer needed once cloned and is
             ' disposed.
-            .Mesh = X.Clone(MeshFlags.Managed, VertexFormats.Position Or VertexFormats.Texture1, Graphics.GetCurrentD3DDevice())
+            .Mesh = objTempMesh.Clone(MeshFlags.Managed, VertexFormats.Position Or VertexFormats.Texture1, Graphics.GetCurrentD3DDevice())
 
-            X.Dispose()
-            X = Nothing
+            objTempMesh.Dispose()
+            objTempMesh = Nothing
         End With
 
-        Meshes.AddMesh("Gear", MList)
+        Meshes.AddMesh("Gear", objGearMesh)
 
 
         ' Colour comes from the material and its textures alone, with no lighting applied.
@@ -233,19 +233,19 @@ Public Class MaterialSystemEditor
         Dim decl As VertexDeclaration
         Dim objDevice As Device
         Dim veElems() As VertexElement
-        Dim MList As New DXTools.Mesh()
+        Dim objGearMesh As New DXTools.Mesh()
 
         Graphics.SetVertexFormat(VertexFormats.Position Or VertexFormats.Texture1)
 
-        With MList
-            Dim X As Microsoft.DirectX.Direct3D.Mesh = Microsoft.DirectX.Direct3D.Mesh.FromStream(LoadResource("Gear.X", "DX9Tools_Tester."), MeshFlags.Managed, Graphics.GetCurrentD3DDevice())
-            .Mesh = X.Clone(MeshFlags.Managed, VertexFormats.Position Or VertexFormats.Texture1, Graphics.GetCurrentD3DDevice())
+        With objGearMesh
+            Dim objTempMesh As Microsoft.DirectX.Direct3D.Mesh = Microsoft.DirectX.Direct3D.Mesh.FromStream(LoadResource("Gear.X", "DX9Tools_Tester."), MeshFlags.Managed, Graphics.GetCurrentD3DDevice())
+            .Mesh = objTempMesh.Clone(MeshFlags.Managed, VertexFormats.Position Or VertexFormats.Texture1, Graphics.GetCurrentD3DDevice())
 
-            X.Dispose()
-            X = Nothing
+            objTempMesh.Dispose()
+            objTempMesh = Nothing
         End With
 
-        Meshes.AddMesh("Gear", MList)
+        Meshes.AddMesh("Gear", objGearMesh)
 
 
         Lights.EnableLighting(False)

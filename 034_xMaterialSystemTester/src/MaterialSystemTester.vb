@@ -20,7 +20,7 @@ Public Class MaterialSystemTester
         mobjForm.Show()
 
         '-- Render
-        Dim tstWaitToExit As Long
+        Dim lngLast As Long
         Dim fltAngle As Single
         Dim matWorld As DirectX.Matrix
         Dim strDraw As String
@@ -34,7 +34,7 @@ Public Class MaterialSystemTester
             ' A tick is 100 ns, so 333333 ticks is about 33 ms. The gear turns about 30 times a
             ' second, while the scene is redrawn on every pass. The timestamp starts at 0, so the
             ' first pass turns it at once.
-            If Now.Ticks > (tstWaitToExit + 333333) Then
+            If Now.Ticks > (lngLast + 333333) Then
                 ' The world matrix is rebuilt from identity each step, so the growing angle gives
                 ' the full rotation.
                 matWorld = DirectX.Matrix.Identity
@@ -44,7 +44,7 @@ Public Class MaterialSystemTester
                 matWorld *= DirectX.Matrix.RotationYawPitchRoll(fltAngle, fltAngle, 0)
                 DXTools.GraphicsHelpers.SetWorldMatrix(matWorld)
 
-                tstWaitToExit = Now.Ticks
+                lngLast = Now.Ticks
             End If
 
             '-- Render the Gear with our wonderful material system.
@@ -121,17 +121,17 @@ Public Class MaterialSystemTester
         DXTools.Cameras.AddCamera("Cam", 0, 0, -150, 0, 0, 0, 0, 1, 0, CSng(Math.PI / 2), 1, 10000)
 
         '-- VertexDef
-        Dim VB(2) As D3D.VertexElement
-        VB(0) = New D3D.VertexElement(0, 0, D3D.DeclarationType.Float3, D3D.DeclarationMethod.Default, D3D.DeclarationUsage.Position, 0)
+        Dim veElems(2) As D3D.VertexElement
+        veElems(0) = New D3D.VertexElement(0, 0, D3D.DeclarationType.Float3, D3D.DeclarationMethod.Default, D3D.DeclarationUsage.Position, 0)
         ' Offset 12 is the size of the Float3 position (3 x 4 bytes).
-        VB(1) = New D3D.VertexElement(0, 12, D3D.DeclarationType.Float2, D3D.DeclarationMethod.Default, D3D.DeclarationUsage.TextureCoordinate, 0)
-        VB(2) = D3D.VertexElement.VertexDeclarationEnd
+        veElems(1) = New D3D.VertexElement(0, 12, D3D.DeclarationType.Float2, D3D.DeclarationMethod.Default, D3D.DeclarationUsage.TextureCoordinate, 0)
+        veElems(2) = D3D.VertexElement.VertexDeclarationEnd
 
         '-- Set VertexFormat
         Dim objDevice As D3D.Device = DXTools.Graphics.GetCurrentD3DDevice
         ' This declaration replaces the vertex format set before loading, so it must keep matching
         ' the cloned mesh.
-        objDevice.VertexDeclaration = New D3D.VertexDeclaration(objDevice, VB)
+        objDevice.VertexDeclaration = New D3D.VertexDeclaration(objDevice, veElems)
     End Sub
 
     Public Sub LoadTextureHandler(ByVal File As String, ByRef T As DirectX.Direct3D.BaseTexture)
