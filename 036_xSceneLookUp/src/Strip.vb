@@ -46,19 +46,19 @@ Public Class Strip
         ' 100 and width 25 there are five strips, and the last one spans 100 to 125, past MaxX.
         ReDim mobjStrips(intGridSize)
         Dim Z As Integer
-        Dim Q As Single
-        Dim X, Y, XX As Single
-        Dim YY As Single
+        Dim maxX As Single
+        Dim minX, minY, minZ As Single
+        Dim maxY As Single
         For Z = 0 To mobjStrips.Length - 1
             ' Strip Z covers X from MinX + Z * width to MinX + (Z + 1) * width. Every strip takes
             ' the full Y and Z extent of the bounds, so only X separates them.
-            X = mobjBounds.MinX + (Z * msngStripWidth)
-            Y = mobjBounds.MinY
-            XX = mobjBounds.MinZ
-            Q = mobjBounds.MinX + (Z * msngStripWidth + msngStripWidth)
-            YY = mobjBounds.MaxY
-            Dim ZZ As Single = mobjBounds.MaxZ
-            mobjStrips(Z) = New StripBlock(X, Y, XX, Q, YY, ZZ)
+            minX = mobjBounds.MinX + (Z * msngStripWidth)
+            minY = mobjBounds.MinY
+            minZ = mobjBounds.MinZ
+            maxX = mobjBounds.MinX + (Z * msngStripWidth + msngStripWidth)
+            maxY = mobjBounds.MaxY
+            Dim maxZ As Single = mobjBounds.MaxZ
+            mobjStrips(Z) = New StripBlock(minX, minY, minZ, maxX, maxY, maxZ)
         Next
     End Sub
 #End Region
