@@ -52,11 +52,11 @@ Partial Public Class Gravity
             DXTools.GraphicsHelpers.SetProjectionMatrix(mobjForm.ClientRectangle, 0, 10000)
 
             For Each ball As Ball3D In mobjBalls
-                Dim intWorld As Matrix = Matrix.Identity()
+                Dim matWorld As Matrix = Matrix.Identity()
                 ' Only a translation is applied, so the ball mesh is drawn at the ball's position.
-                intWorld.Multiply(Matrix.Translation(ball.XPosition, ball.YPosition, ball.ZPosition))
+                matWorld.Multiply(Matrix.Translation(ball.XPosition, ball.YPosition, ball.ZPosition))
 
-                DXTools.GraphicsHelpers.SetWorldMatrix(intWorld)
+                DXTools.GraphicsHelpers.SetWorldMatrix(matWorld)
                 DXTools.DrawingHelpers.DrawVertexBuffer("Ball")
             Next
 
@@ -190,7 +190,7 @@ Partial Public Class Gravity
     ''' <summary>
     ''' This keeps the duration of the last finished run, which the status text shows.
     ''' </summary>
-    Private Sub mobjPhisics_WorkCompleted(ByVal sender As Object, ByVal e As System.EventArgs) Handles mobjPhisics.SimulationCompleted
+    Private Sub mobjPhisics_SimulationCompleted(ByVal sender As Object, ByVal e As System.EventArgs) Handles mobjPhisics.SimulationCompleted
         mobjPhisicsSW.Stop()
         mintPhisicsTime = mobjPhisicsSW.ElapsedTicks
     End Sub
