@@ -443,7 +443,7 @@ Public Class GUI
         End If
     End Sub
 
-    Private Sub mobjGUI_MouseMouse(ByVal sender As Object, ByVal e As xFrippery.MouseEventArgs) Handles mobjGUI.MouseMove
+    Private Sub mobjGUI_MouseMove(ByVal sender As Object, ByVal e As xFrippery.MouseEventArgs) Handles mobjGUI.MouseMove
         mobjForm.Text = "MouseMove -> " & e.Control.Name & " - X: " & e.X.ToString & " Y: " & e.Y.ToString
     End Sub
 
