@@ -383,7 +383,7 @@ Public Class GUI
         ' The effect takes a single combined matrix, so world, view and projection are multiplied
         ' here in that order.
         World = ScaleM * DevObject.Transform.View * DevObject.Transform.Projection
-        CType(e.Effect, Direct3D.BaseEffect).SetValue("WorldViewProjectionMatrix", World)
+        e.Effect.SetValue("WorldViewProjectionMatrix", World)
     End Sub
 
     Private Sub mobjGUI_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mobjGUI.Click
