@@ -255,12 +255,12 @@ Partial Public Class Blockanoidz
         ' keeps any value set before the exception.
         Try : RaiseEvent BeforeRendererChange(cancel, mobjRenderer, Value) : Catch : End Try
         If cancel = True Then Exit Sub
-        Dim ere As IRenderer = mobjRenderer
+        Dim objOldRenderer As IRenderer = mobjRenderer
         mobjRenderer = Value
-        Try : RaiseEvent RendererChanged(ere, mobjRenderer) : Catch : End Try
+        Try : RaiseEvent RendererChanged(objOldRenderer, mobjRenderer) : Catch : End Try
         ' The engine is given the new renderer only after RendererChanged has been raised.
         mobjEngine.Renderer = mobjRenderer
-        ere = Nothing
+        objOldRenderer = Nothing
     End Sub
 #End Region 'Changing Renderer
 
