@@ -245,9 +245,9 @@
                 'normal assembly
 
                 'Get a list of all the non abstract, clases that implement the IGame Interface
-                Dim game As ObjectModel.ReadOnlyCollection(Of Type) = Nothing
-                game = General.FilterTypes(oAssembly.GetExportedTypes(), GetType(IGame))
-                For Each classObject As Type In game
+                Dim types As ObjectModel.ReadOnlyCollection(Of Type) = Nothing
+                types = General.FilterTypes(oAssembly.GetExportedTypes(), GetType(IGame))
+                For Each classObject As Type In types
                     Dim newGame As Object = Nothing
                     Try
                         ' Each game type is created only to read Name, Description and
