@@ -62,8 +62,7 @@ Public Class FFMaterial
             Dim oldImage As Image = pbTexture.Image
             Using gs As Microsoft.DirectX.GraphicsStream = Microsoft.DirectX.Direct3D.TextureLoader.SaveToStream(Microsoft.DirectX.Direct3D.ImageFileFormat.Png, ff.Texture)
                 Using tmp As New Bitmap(gs)
-                    Dim bm As New Bitmap(tmp)
-                    pbTexture.Image = bm
+                    pbTexture.Image = New Bitmap(tmp)
                 End Using
             End Using
             If (Not (oldImage Is Nothing)) Then oldImage.Dispose()
