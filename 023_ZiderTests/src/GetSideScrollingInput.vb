@@ -40,46 +40,46 @@ Public Class GetSideScrollingInput
     ' Static, so press state survives between calls and a key is sent once per press, not on
     ' every poll while held. Indexed by key code, so codes must stay below 256.
     Static blnLastState(255) As Boolean
-    Dim objStargetKeys As KeyboardState = Nothing
+    Dim objCurrentKeys As KeyboardState = Nothing
     Dim blnShift As Boolean
-    Dim lngTimeDifference As Long
+    Dim lngTimeNow As Long
     Dim blnCtrl As Boolean
     Dim blnAlt As Boolean
     Dim intLCV As Integer
     Dim objcurKey As Key
 
-    lngTimeDifference = Me.mobjEngine.Timer.GetTimeInfo(LanlaFen.TimeInformation.NowTicks)
+    lngTimeNow = Me.mobjEngine.Timer.GetTimeInfo(LanlaFen.TimeInformation.NowTicks)
 
     ' Polls only after the interval has passed since the last poll, so polling rate does not
     ' follow frame rate.
-    If lngTimeDifference > (Me.mintLastTime + Me.mintInterval) Then
+    If lngTimeNow > (Me.mintLastTime + Me.mintInterval) Then
       MyBase.Update()
-      objStargetKeys = MyBase.GetCurrentKeys()
+      objCurrentKeys = MyBase.GetCurrentKeys()
       blnShift = False
       blnCtrl = False
       blnAlt = False
 
-      If objStargetKeys(Key.LeftShift) Or objStargetKeys(Key.RightShift) Then blnShift = True
-      If objStargetKeys(Key.LeftControl) Or objStargetKeys(Key.RightControl) Then blnCtrl = True
-      If objStargetKeys(Key.LeftAlt) Or objStargetKeys(Key.RightAlt) Then blnAlt = True
+      If objCurrentKeys(Key.LeftShift) Or objCurrentKeys(Key.RightShift) Then blnShift = True
+      If objCurrentKeys(Key.LeftControl) Or objCurrentKeys(Key.RightControl) Then blnCtrl = True
+      If objCurrentKeys(Key.LeftAlt) Or objCurrentKeys(Key.RightAlt) Then blnAlt = True
 
       ' Keys above MediaSelect are never sent.
       For intLCV = 1 To Key.MediaSelect
         objcurKey = CType(intLCV, Key)
 
-        If objStargetKeys(objcurKey) = True And blnLastState(objcurKey) = False Then
+        If objCurrentKeys(objcurKey) = True And blnLastState(objcurKey) = False Then
           Me.mobjCIT.SendKey(objcurKey, blnCtrl, blnShift, blnAlt)
           blnLastState(objcurKey) = True
-        ElseIf objStargetKeys(objcurKey) = False Then
+        ElseIf objCurrentKeys(objcurKey) = False Then
           blnLastState(objcurKey) = False
         End If
       Next intLCV
 
       ' Time is recorded only when a poll ran.
-      Me.mintLastTime = lngTimeDifference
+      Me.mintLastTime = lngTimeNow
     End If
 
-    objStargetKeys = Nothing
+    objCurrentKeys = Nothing
   End Sub 'GetConsoleInput()
 #End Region
 

@@ -6,17 +6,16 @@ Public Class IdleTask
   Private mlngLastTime As Long
 
   Public Overrides Sub Execute(ByVal sender As Object, ByVal e As IxdaTra.EngineTaskExecuteEventArgs)
-    Dim lngdiff As Long
+    Dim lngNow As Long
 
     MyBase.Execute(sender, e)
 
-    ' Despite its name, holds the current tick count, not a difference.
-    lngdiff = e.Engine.Timer.GetTimeInfo(TimeInformation.NowTicks)
+    lngNow = e.Engine.Timer.GetTimeInfo(TimeInformation.NowTicks)
 
     ' Pumps window messages at most once per timer interval.
-    If lngdiff > mlngLastTime + e.Engine.Timer.GetTimeInfo(TimeInformation.IntervalTicks) Then
+    If lngNow > mlngLastTime + e.Engine.Timer.GetTimeInfo(TimeInformation.IntervalTicks) Then
       Application.DoEvents()
-      mlngLastTime = lngdiff
-    End If 'lngdiff > mlngLastTime + e.Engine.Timer.GetTimeInfo(TimeInformation.IntervalTicks)
+      mlngLastTime = lngNow
+    End If 'lngNow > mlngLastTime + e.Engine.Timer.GetTimeInfo(TimeInformation.IntervalTicks)
   End Sub
 End Class
