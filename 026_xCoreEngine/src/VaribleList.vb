@@ -716,52 +716,51 @@ Public Class VaribleList(Of TKey)
 		Catch
 		End Try
 		If blnCancel Then Exit Function
-		' From here on this flag means "something was removed", not "cancelled".
-		blnCancel = False
+		Dim blnRemoved As Boolean = False
 		If mobjIntVaribles.ContainsKey(VaribleName) Then
 			mobjIntVaribles.Remove(VaribleName)
-			blnCancel = True
+			blnRemoved = True
 		End If
 		If mobjSngVaribles.ContainsKey(VaribleName) Then
 			mobjSngVaribles.Remove(VaribleName)
-			blnCancel = True
+			blnRemoved = True
 		End If
 		If mobjShtVaribles.ContainsKey(VaribleName) Then
 			mobjShtVaribles.Remove(VaribleName)
-			blnCancel = True
+			blnRemoved = True
 		End If
 		If mobjBytVaribles.ContainsKey(VaribleName) Then
 			mobjBytVaribles.Remove(VaribleName)
-			blnCancel = True
+			blnRemoved = True
 		End If
 		If mobjDblVaribles.ContainsKey(VaribleName) Then
 			mobjDblVaribles.Remove(VaribleName)
-			blnCancel = True
+			blnRemoved = True
 		End If
 		If mobjStrVaribles.ContainsKey(VaribleName) Then
 			mobjStrVaribles.Remove(VaribleName)
-			blnCancel = True
+			blnRemoved = True
 		End If
 		If mobjObjVaribles.ContainsKey(VaribleName) Then
 			mobjObjVaribles.Remove(VaribleName)
-			blnCancel = True
+			blnRemoved = True
 		End If
 		If mobjBlnVaribles.ContainsKey(VaribleName) Then
 			mobjBlnVaribles.Remove(VaribleName)
-			blnCancel = True
+			blnRemoved = True
 		End If
 		If mobjColVaribles.ContainsKey(VaribleName) Then
 			mobjColVaribles.Remove(VaribleName)
-			blnCancel = True
+			blnRemoved = True
 		End If
 		' AfterRemove fires only when an entry was actually removed.
-		If blnCancel Then
+		If blnRemoved Then
 			Try
 				RaiseEvent AfterRemove(VaribleName)
 			Catch
 			End Try
 		End If
-		Return blnCancel
+		Return blnRemoved
 	End Function
 
 	''' <summary>
