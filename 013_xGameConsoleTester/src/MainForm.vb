@@ -34,7 +34,7 @@ Public Class MainForm
         mobjExtenderManager.Add(New CustomCommands(mobjConsole), True)
     End Sub
 
-    Private Sub txtInout_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtInput.KeyPress
+    Private Sub txtInput_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtInput.KeyPress
         If e.KeyChar = Microsoft.VisualBasic.ChrW(Keys.Return) Then
             ' Enter submits like the button; Nothing is safe here because btnSubmit_Click never
             ' reads e.
