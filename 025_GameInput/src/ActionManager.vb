@@ -74,7 +74,7 @@ Public Class ActionManager
         ' action for a device that was never created is dropped without an error.
         If Not mobjDevices.ContainsKey(Device) Then Exit Sub
         ' Input device
-        Instance = CType(mobjDevices.Item(Device), BaseInput)
+        Instance = mobjDevices.Item(Device)
 
         ' Determine the type of action from source
         Value = Nothing
@@ -282,7 +282,7 @@ Public Class ActionManager
                 ' negative numbers are rejected.
                 Return -1
             Else
-                Return CInt(Value)
+                Return Value
             End If
         Else
             Return -1
@@ -319,7 +319,7 @@ Public Class ActionManager
             If Value < 0 Then
                 Return -1
             Else
-                Return CInt(Value)
+                Return Value
             End If
         Else
             Return -1
