@@ -65,7 +65,7 @@ Public Class GUIReader
         Dim cInList As New ControlCollection
         ' The root must be named xfrippery, in any case. Any other root gives an empty collection,
         ' not Nothing.
-        If xmlDoc.DocumentElement.Name.ToLower.ToString = "xfrippery" Then
+        If xmlDoc.DocumentElement.Name.ToLower = "xfrippery" Then
             cInList = LoadControls(xmlDoc.DocumentElement)
         End If
         xmlDoc = Nothing

@@ -48,7 +48,7 @@ Public Class xFrippery : Implements IDisposable
       doc.Load(stream)
 
       ' Make sure that we have loaded a valid xFrippery xml file.
-      If doc.DocumentElement.Name.ToLower().ToString() = "xfrippery" Then col = LoadControls(doc.DocumentElement)
+      If doc.DocumentElement.Name.ToLower() = "xfrippery" Then col = LoadControls(doc.DocumentElement)
 
       doc = Nothing
       Return col
@@ -153,7 +153,7 @@ Public Class xFrippery : Implements IDisposable
                   aBottom = AnchorStyles.None
                End If
 
-               ctrl.Anchor = CType(aTop Or aLeft Or aRight Or aBottom, AnchorStyles)
+               ctrl.Anchor = aTop Or aLeft Or aRight Or aBottom
 
             Case "bounds"
                Dim value As String
