@@ -198,7 +198,7 @@ Public Class xCoreEngine
     ''' override both together.
     ''' </summary>
     Public Overridable Function GetSystemTimeFrequency() As Long
-        Return &H989680
+        Return TimeSpan.TicksPerSecond
     End Function
 
     Public Overridable Function GetSystemTime() As Long
