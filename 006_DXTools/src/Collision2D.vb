@@ -155,23 +155,20 @@ Public Module Collision2D
 #End Region
 
     Public Function LineCircle(ByRef P1 As PointF, ByRef P2 As PointF, ByRef C As PointF, ByRef R As Single) As Boolean
-        ' K becomes the slope dy/dx. Equal X values set K to 0 instead of dividing by zero, and such a
-        ' vertical segment is tested on its own below.
+        ' K becomes the slope dy/dx. A vertical segment (equal X values) has none and is tested along
+        ' its length instead.
         Dim K As Single = P2.Y - P1.Y
 
         Dim I As PointF
 
         If P2.X = P1.X Then
-            K *= 0
+            I = New PointF(P1.X, C.Y)
+            If (C.Y >= P1.Y And C.Y <= P2.Y Or C.Y < P1.Y And C.Y > P2.Y) And R * R >= MathFunctions.GetSLength(C, I) Then Return True
+            Return PointCircle(P1.X, P1.Y, C.X, C.Y, R) OrElse PointCircle(P2.X, P2.Y, C.X, C.Y, R)
         Else
             K *= 1 / (P2.X - P1.X)
         End If
 
-        If P2.X = P1.X Then
-            I = New PointF(P1.X, C.Y)
-            If (C.Y >= P1.Y And C.Y <= P2.Y Or C.Y < P1.Y And C.Y > P2.Y) And R * R >= MathFunctions.GetSLength(C, I) Then Return True
-            Return PointCircle(P1.X, P1.Y, C.X, C.Y, R) OrElse PointCircle(P2.X, P2.Y, C.X, C.Y, R)
-        End If
         I.Y = (K * (K * C.Y + C.X - P2.X) + P2.Y) / (1 + K * K)
         I.X = C.X + K * (C.Y - I.Y)
 
