@@ -17,6 +17,13 @@ Imports D3D = Microsoft.DirectX.Direct3D
         Near(New Vector3(1, -1, 0), MathHelpers.RotateAroundAxis(New Vector3(1, 0, 0), New Vector3(1, 0, 1), New Vector3(0, CSng(Math.PI / 2), 0)))
     End Sub
 
+    <Test> Public Sub BuildMatrix_TurnsAboutTheNamedAxes()
+        ' RotationX a quarter turn tips +Y to +Z; RotationY turns +Z to +X.
+        Dim q As Single = CSng(Math.PI / 2)
+        Near(New Vector3(0, 0, 1), Vector3.TransformCoordinate(New Vector3(0, 1, 0), GraphicsHelpers.BuildMatrix(1, 1, 1, 0, 0, 0, q, 0, 0)))
+        Near(New Vector3(1, 0, 0), Vector3.TransformCoordinate(New Vector3(0, 0, 1), GraphicsHelpers.BuildMatrix(1, 1, 1, 0, 0, 0, 0, q, 0)))
+    End Sub
+
     <Test> Public Sub CreatePlaneAndBox_BuildTheirTriangles()
         Dim plane() As Vector3 = GeoHelpers.CreatePlane(New RectangleF(0, 0, 4, 2), 2, 4, 3)
         Assert.AreEqual(2 * 4 * 6, plane.Length)

@@ -70,8 +70,8 @@ Public Module GraphicsHelpers
         objMatrix.Multiply(Matrix.Scaling(ScaleX, ScaleY, ScaleZ))
         'The axis is a temporary offset from the (0, 0, 0)
         objMatrix.Multiply(Matrix.Translation(AxisX, AxisY, AxisZ))
-        'We rotate the matrix around this temporary axis
-        objMatrix.Multiply(Matrix.RotationYawPitchRoll(RotationX, RotationY, RotationZ))
+        'We rotate the matrix around this temporary axis; yaw turns about Y and pitch about X
+        objMatrix.Multiply(Matrix.RotationYawPitchRoll(RotationY, RotationX, RotationZ))
 
         'Now lets translate back to our real origin coordinates
         objMatrix.Multiply(Matrix.Translation(TranslationX, TranslationY, TranslationZ))
@@ -97,8 +97,8 @@ Public Module GraphicsHelpers
     'Does the same thing as above however it uses vectors
     Public Function BuildMatrix(ByVal Axis As Vector3, ByVal Scale As Vector3, _
     ByVal Translation As Vector3, ByVal Rotation As Vector3, ByVal Base As Matrix) As Matrix
-        ' The vector forms pass X, Y and Z through in order. Rotation.X, .Y and .Z reach the
-        ' same yaw, pitch and roll slots as the scalar form.
+        ' The vector forms pass X, Y and Z through in order, so Rotation.X, .Y and .Z turn about
+        ' the same axes as in the scalar form.
         Return BuildMatrix(Axis.X, Axis.Y, Axis.Z, Scale.X, Scale.Y, Scale.Z, _
         Translation.X, Translation.Y, Translation.Z, Rotation.X, Rotation.Y, Rotation.Z, Base)
     End Function
