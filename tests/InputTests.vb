@@ -75,6 +75,17 @@ Public Class InputTests
         ' Each task stays at the level it was added at.
         Assert.AreEqual(1, engine.TotalTaskCount(EngineTaskPriority.Low))
         Assert.AreEqual(1, engine.TotalTaskCount(EngineTaskPriority.MustExecute))
+
+        ' A Run after Halt(True) still reaches the lower levels.
+        high.Steps.Clear() : low.Steps.Clear()
+        high.Steps.Add(Sub(en) en.Halt(True))
+        low.Steps.Add(Sub(en) Exit Sub)
+        engine.Run()
+        Dim lowTicks As Integer = low.Ticks
+        high.Steps(0) = Sub(en) Exit Sub
+        low.Steps(0) = Sub(en) en.Halt()
+        engine.Run()
+        Assert.AreEqual(lowTicks + 1, low.Ticks)
     End Sub
 
     <Test>

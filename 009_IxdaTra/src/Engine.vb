@@ -331,6 +331,7 @@ Public Class Engine
         End If
 
         mblnRunning = True
+        mblnImmediateStop = False
         'Main loop
         Do
             Dim blnHaltExecution As Boolean = False
