@@ -23,6 +23,16 @@ Public Class GuiTests
         Assert.IsTrue(btn.Font.Bold)
         Assert.AreEqual(Drawing.Color.FromArgb(255, 255, 0, 128), btn.TextColor)
         Assert.AreEqual("icon", btn.Children(0).Name)
+
+        ' A clone keeps the alignment and visibility, and its font outlives the original.
+        btn.Visible = False
+        Dim copy As xFrippery.Control = CType(btn.Clone(), xFrippery.Control)
+        btn.Dispose()
+        Assert.IsFalse(copy.Visible)
+        Assert.AreEqual(Drawing.ContentAlignment.MiddleLeft, copy.TextAlignment)
+        Using bmp As New Drawing.Bitmap(1, 1), g As Drawing.Graphics = Drawing.Graphics.FromImage(bmp)
+            Assert.Greater(g.MeasureString(copy.Text, copy.Font).Width, 0)
+        End Using
     End Sub
 
     <Test>

@@ -943,8 +943,8 @@ Public Class Control
             Next
         End If
 
-        ' Same Font instance, not a copy.
-        objControl.mobjFont = mobjFont
+        ' A copy of the Font, since Dispose disposes each control's own.
+        If Not mobjFont Is Nothing Then objControl.mobjFont = CType(mobjFont.Clone(), Font)
         objControl.mstrMaterial = mstrMaterial
         objControl.mstrName = mstrName
         ' Through WithEvents the copy follows this parent's resizing, yet it is not in the
@@ -952,6 +952,8 @@ Public Class Control
         objControl.mobjParent = mobjParent
         objControl.mobjTextColor = mobjTextColor
         objControl.mstrText = mstrText
+        objControl.mblnVisible = mblnVisible
+        objControl.mintTextAlignment = mintTextAlignment
 
         Return objControl
 
