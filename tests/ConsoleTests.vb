@@ -37,6 +37,7 @@ Public Class ConsoleTests
         Assert.AreEqual(New String() {"> equals a a", "True"}, Enter("equals a a"))
         Assert.AreEqual("True", mobjConsole.Entries(0))
         Assert.AreEqual(New String() {"> nosuch", "Unknown command: nosuch"}, Enter("nosuch"))
+        Assert.AreEqual(New String() {"> echo", ""}, Enter("echo"))
         StringAssert.StartsWith("createvar failed", Enter("createvar")(1))
         ' /n or -n, first or last, leaves only the echo.
         Assert.AreEqual(New String() {"> getdir", Directory.GetCurrentDirectory()}, Enter("getdir"))

@@ -456,7 +456,7 @@ Namespace GenericCommands
                 If Not Me.mobjManager.AutoProcessArguments Then args = Me.mobjManager.ProcessArguments(args)
 
                 ' Make sure first argument is not supressor
-                If args(0).Trim.ToLower <> "/n" And args(0).Trim.ToLower <> "-n" Then
+                If args Is Nothing OrElse args.Length = 0 OrElse (args(0).Trim.ToLower <> "/n" And args(0).Trim.ToLower <> "-n") Then
                     If args Is Nothing Then
                         Print("")
                     ElseIf args.Length > 0 Then
