@@ -42,6 +42,14 @@ Public Class SceneTests
         Using objScene As New xSceneLookUp.xSceneLookUp
             objScene.Organizer.AddEntry(Box(1, 1, 1))
             Assert.AreEqual(1, objScene.Organizer.GetEntries(500, 500, 500).Count)
+            ' A BeforeAddEntry handler can refuse an entry; AfterAddEntry reports each one added.
+            Dim objAdded As New List(Of IEntry), objKept As Entry = Box(2, 2, 1)
+            AddHandler objScene.Organizer.BeforeAddEntry, Sub(S, E) E.Cancel = E.Value.PositionX > 100
+            AddHandler objScene.Organizer.AfterAddEntry, Sub(S, E) objAdded.Add(E.Value)
+            objScene.Organizer.AddEntry(Box(200, 2, 1))
+            objScene.Organizer.AddEntry(objKept)
+            Assert.AreEqual({objKept}, objAdded.ToArray())
+            Assert.AreEqual(2, objScene.Organizer.GetAllEntries().Count)
             Dim objStrip As New Strip()
             objScene.Organizer = objStrip
             Assert.AreSame(objStrip, objScene.Organizer)

@@ -234,6 +234,9 @@ Public Class Grid
     ''' <param name="Entry">Entry to be added to block entries</param>
     Public Sub AddEntry(ByVal Entry As IEntry) Implements IOrganizer.AddEntry
         If Entry Is Nothing Then Throw New System.ArgumentNullException("Entry")
+        Dim objArgs As New EntryEventArgs(Entry)
+        RaiseEvent BeforeAddEntry(Me, objArgs)
+        If objArgs.Cancel Then Exit Sub
 
         ' The entry's extent is its local Min and Max offset by its position. An entry with MinX
         ' -5 and MaxX 5 at PositionX 30 covers 25 to 35, which with size 25 is cells 1 to 1.
@@ -264,6 +267,7 @@ Public Class Grid
                 Next
             End If
         Next
+        RaiseEvent AfterAddEntry(Me, New EntryEventArgs(Entry))
     End Sub
 
     ''' <summary>

@@ -90,10 +90,14 @@ Public Class Sequential : Implements Global.xSceneLookUp.IOrganizer : Implements
     End Function
 
     ''' <summary>
-    ''' Nothing and duplicates are stored as given.
+    ''' Nothing and duplicates are stored as given. A BeforeAddEntry handler can cancel the add.
     ''' </summary>
     Public Sub AddEntry(ByVal Entry As Global.xSceneLookUp.IEntry) Implements Global.xSceneLookUp.IOrganizer.AddEntry
+        Dim objArgs As New EntryEventArgs(Entry)
+        RaiseEvent BeforeAddEntry(Me, objArgs)
+        If objArgs.Cancel Then Exit Sub
         mobjEntries.Add(Entry)
+        RaiseEvent AfterAddEntry(Me, New EntryEventArgs(Entry))
     End Sub
 
     Public Function GetEntries(ByVal X1 As Single, ByVal Y1 As Single, ByVal Z1 As Single, ByVal X2 As Single, ByVal Y2 As Single, ByVal Z2 As Single, ByVal IsBoundingBox As Boolean) As System.Collections.Generic.List(Of IEntry) Implements Global.xSceneLookUp.IOrganizer.GetEntries

@@ -144,6 +144,9 @@ Public Class Strip
         If Entry Is Nothing Then
             Throw New ArgumentNullException("Entry")
         End If
+        Dim objArgs As New EntryEventArgs(Entry)
+        RaiseEvent BeforeAddEntry(Me, objArgs)
+        If objArgs.Cancel Then Exit Sub
 
         ' The entry's extent is local MinX and MaxX shifted by PositionX. For PositionX 40, MinX
         ' -5, MaxX 20 and width 25, that is 35 to 60, which covers strips 1 and 2.
@@ -170,6 +173,7 @@ Public Class Strip
         Next
 
 
+        RaiseEvent AfterAddEntry(Me, New EntryEventArgs(Entry))
     End Sub
     ''' <summary>
     ''' Only X1 and X2 pick the strips, and Y and Z are not checked. X1 must not exceed X2, or the
