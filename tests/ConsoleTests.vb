@@ -65,12 +65,20 @@ Public Class ConsoleTests
     <Test>
     Public Sub ScriptWithLoopRunsFullyTwice()
         Dim strFile As String = Path.Combine(Path.GetTempPath(), "console loop.txt")
+        ' The outer loop echoes at its top, then runs an inner loop that is left at once.
         File.WriteAllText(strFile, "echo start" & vbLf & "createvar i 0 /n" & vbLf & "setvar i 0 /n" & vbLf & "beginloop" & vbLf & _
-            "addvar i 1 /n" & vbLf & "echo [ getvar i ]" & vbLf & "iftrue [ equals [ getvar i ] 2 ] then exitloop" & vbLf & "endloop" & vbLf & "echo end")
+            "echo [ getvar i ]" & vbLf & "beginloop" & vbLf & "exitloop" & vbLf & "endloop" & vbLf & _
+            "addvar i 1 /n" & vbLf & "iftrue [ equals [ getvar i ] 2 ] then exitloop" & vbLf & "endloop" & vbLf & "echo end")
         Enter("loadscript loop " & strFile)
-        Dim strRun() As String = {"start", "1", "2", "end"}
+        Dim strRun() As String = {"start", "0", "1", "end"}
         Assert.AreEqual(strRun, Enter("executescript loop").Skip(1).ToArray())
         Assert.AreEqual(strRun, Enter("executescript loop").Skip(1).ToArray())
+        ' A script that runs another leaves no script executing once it ends.
+        Dim strOuter As String = Path.Combine(Path.GetTempPath(), "console outer.txt")
+        File.WriteAllText(strOuter, "executescript loop" & vbLf & "echo done")
+        Enter("loadscript outer " & strOuter)
+        Assert.AreEqual(strRun.Concat({"done"}).ToArray(), Enter("executescript outer").Skip(1).ToArray())
+        Assert.AreEqual(New String() {"> exitloop"}, Enter("exitloop"))
     End Sub
 
     <Test>

@@ -122,6 +122,8 @@ Namespace GenericCommands
         <VisibleToUsers(False), Category("Scripting"), Description("Exits a loop.")> _
         Public Function ExitLoop(ByVal args() As String) As String
             If mobjExecutingScript Is Nothing Then Return Nothing
+            ' The loop being left drops its entry, so an enclosing endloop jumps to its own start.
+            If mobjExecutingScript.mobjLoops.Count > 0 Then mobjExecutingScript.mobjLoops.Pop()
             ' Scans from this line to the nearest following endloop. Setting the pointer to that
             ' line means Execute's increment lands just after it, so the endloop line itself is
             ' not run.
@@ -167,9 +169,9 @@ Namespace GenericCommands
                 If args.Length <> 1 Then Return Nothing
                 args = mobjManager.ProcessArguments(args)
                 If mobjScripts.ContainsKey(args(0)) Then
-                    ' A Static local is shared by every call of this method. It holds the script
-                    ' that was executing before and is copied back once the named script finishes.
-                    Static Script As Script = Nothing
+                    ' Each call keeps its own copy of the script that was executing before, and
+                    ' copies it back once the named script finishes, so nested calls unwind in turn.
+                    Dim Script As Script = Nothing
                     Script = mobjExecutingScript
                     mobjExecutingScript = mobjScripts(args(0))
                     mobjExecutingScript.Execute(mobjManager)
