@@ -62,6 +62,9 @@ Public Class SceneTests
         Dim objBelow As New Entry(-2, -2, -2, -1, -1, -1)
         Assert.AreEqual({1.0F, 1, 1, 2, 2, 2}, {objAbove.MinX, objAbove.MinY, objAbove.MinZ, objAbove.MaxX, objAbove.MaxY, objAbove.MaxZ})
         Assert.AreEqual({-2.0F, -2, -2, -1, -1, -1}, {objBelow.MinX, objBelow.MinY, objBelow.MinZ, objBelow.MaxX, objBelow.MaxY, objBelow.MaxZ})
+        ' A Min given above its Max swaps with it.
+        Dim objSwapped As New Entry(7, 1, 1, 3, 2, 2)
+        Assert.AreEqual({3.0F, 7}, {objSwapped.MinX, objSwapped.MaxX})
     End Sub
 
     <Test>

@@ -23,11 +23,15 @@ Public Class Entry
   ''' <summary>
   ''' The six assignments always go through the property setters, so they always raise events and
   ''' clamp against the limits current at that moment. On each axis Max is written first when the
-  ''' new Min lies above the current Max, so neither value is clamped by the old box.
+  ''' new Min lies above the current Max, so neither value is clamped by the old box. A Min given
+  ''' above its Max is swapped with it first, since the setters would clamp the pair to one value.
   ''' RaiseEvents governs only the swaps below. All limits start at zero on a new Entry.
   ''' </summary>
   Public Sub SetMinMax(ByVal MinX As Single, ByVal MinY As Single, ByVal MinZ As Single, ByVal MaxX As Single, ByVal MaxY As Single, ByVal MaxZ As Single, Optional ByVal RaiseEvents As Boolean = True)
     Dim sngReturn As Single
+    If MinX > MaxX Then sngReturn = MinX : MinX = MaxX : MaxX = sngReturn
+    If MinY > MaxY Then sngReturn = MinY : MinY = MaxY : MaxY = sngReturn
+    If MinZ > MaxZ Then sngReturn = MinZ : MinZ = MaxZ : MaxZ = sngReturn
     If MinX > msngMaxX Then Me.MaxX = MaxX
     Me.MinX = MinX
     Me.MaxX = MaxX
