@@ -58,6 +58,18 @@ Public Class PhysicsTests
         Assert.IsFalse(CheckForCollision(objBall, 50, -20, 0, 50, -5, 0, objBox))
     End Sub
 
+    ' A body whose weight can't be read, so a step over it fails.
+    Private Class WeightlessBody
+        Inherits xSomatic.PhisicsObject
+        Public Overrides Property Weight As Single
+            Get
+                Throw New InvalidOperationException("No weight")
+            End Get
+            Set(value As Single)
+            End Set
+        End Property
+    End Class
+
     <Test>
     Public Sub BallFallsOntoASolidBoxAndStops()
         Dim objGround As New Box3D(CollisionStyle.Solid, 0, 10, 0, 100, 110, 0) With {.Weight = 0}
@@ -65,9 +77,13 @@ Public Class PhysicsTests
         Dim intCompleted As Integer
         Dim objPhysics As New xSomatic.xSomatic
         AddHandler objPhysics.SimulationCompleted, Sub() intCompleted += 1
+        ' A force alone is accepted, even when wrong types throw.
+        objPhysics.ThrowExceptions = True
         objPhysics.AddToSimulation(objGround)
         objPhysics.AddToSimulation(New xSomatic.ForceObject(0, 1, 0))
         objPhysics.AddToSimulation(objBall)
+        ' With no background step to stop, Halt leaves the in-place runs going.
+        objPhysics.Halt()
         For intStep As Integer = 1 To 40
             objPhysics.Run(1, False)
         Next
@@ -76,6 +92,17 @@ Public Class PhysicsTests
         Assert.AreEqual(100.0F, objBall.Y)
         Assert.AreEqual(0.0F, objBall.Velocity.Y)
         Assert.AreEqual(40, intCompleted)
+
+        ' A background step that fails hands its error to SimulationCompleted.
+        Dim objError As Exception = Nothing
+        AddHandler objPhysics.SimulationCompleted, Sub(s, e) objError = TryCast(e, System.ComponentModel.AsyncCompletedEventArgs)?.Error
+        objPhysics.AddToSimulation(New WeightlessBody)
+        objPhysics.Run(1)
+        Dim dtmGiveUp As Date = Now.AddSeconds(5)
+        While objError Is Nothing AndAlso Now < dtmGiveUp
+            Application.DoEvents()
+        End While
+        Assert.IsInstanceOf(Of InvalidOperationException)(objError)
     End Sub
 
     <Test>

@@ -186,7 +186,7 @@ Public Class xSomatic
         If TypeOf (Item) Is IPhisics Then
             mobjQueue.Add(Item)
         Else
-            If mblnThrowExceptions = True Then Throw New InvalidCastException("Only objects implementing the IPhisics or IForce interfaces can be added to the simulation.")
+            If mblnThrowExceptions = True AndAlso Not TypeOf (Item) Is IForce Then Throw New InvalidCastException("Only objects implementing the IPhisics or IForce interfaces can be added to the simulation.")
         End If
     End Sub
 
@@ -244,8 +244,9 @@ Public Class xSomatic
     ''' Halts the running simulation.
     ''' </summary>
     Public Sub Halt()
-        ' Only requests a stop; the step ends at its next CancellationPending check.
-        mobjWorker.CancelAsync()
+        ' Only requests a stop of a background step; the step ends at its next CancellationPending
+        ' check. With none running the flag would stay set and end every in-place run.
+        If mobjWorker.IsBusy Then mobjWorker.CancelAsync()
     End Sub
 
     Public ReadOnly Property IsWorking() As Boolean
@@ -288,9 +289,10 @@ Public Class xSomatic
 
     Private Sub mobjWorker_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles mobjWorker.RunWorkerCompleted
         Try
-            ' Passes Nothing as the arguments. BackgroundWorker raises this on the context
-            ' that started the run, and also after a cancelled step.
-            RaiseEvent SimulationCompleted(Me, Nothing)
+            ' Passes the worker's completion arguments, whose Error holds an exception thrown by
+            ' the step. BackgroundWorker raises this on the context that started the run, and
+            ' also after a cancelled step.
+            RaiseEvent SimulationCompleted(Me, e)
         Catch
         End Try
     End Sub
