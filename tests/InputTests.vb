@@ -23,6 +23,7 @@ Public Class InputTests
         Public Frames As Integer
         Public Sub Render(ByVal sender As Object, ByVal e As EventArgs) Implements IRenderer.Render
             Frames += 1
+            Threading.Thread.Sleep(1)
         End Sub
     End Class
 
@@ -58,7 +59,7 @@ Public Class InputTests
         low.Steps.Add(Sub(en) order.Add("low"))
         low.Steps.Add(Sub(en) If (Now - started).TotalMilliseconds > 300 Then en.Halt())
         high.Steps.Add(Sub(en) order.Add("high"))
-        high.Steps.Add(Sub(en) Exit Sub)
+        high.Steps.Add(Sub(en) Threading.Thread.Sleep(1))
         engine.AddTask(low, EngineTaskPriority.Low)
         engine.AddTask(high, EngineTaskPriority.MustExecute)
 
@@ -75,6 +76,10 @@ Public Class InputTests
         ' Each task stays at the level it was added at.
         Assert.AreEqual(1, engine.TotalTaskCount(EngineTaskPriority.Low))
         Assert.AreEqual(1, engine.TotalTaskCount(EngineTaskPriority.MustExecute))
+        ' Each frame and each high pass takes over a millisecond (10,000 ticks); the averages
+        ' follow them.
+        Assert.Greater(engine.AverageTotalRenderTime, 5000L)
+        Assert.Greater(engine.AverageTotalRunTime, 1000L)
 
         ' A Run after Halt(True) still reaches the lower levels.
         high.Steps.Clear() : low.Steps.Clear()
@@ -86,6 +91,20 @@ Public Class InputTests
         low.Steps(0) = Sub(en) en.Halt()
         engine.Run()
         Assert.AreEqual(lowTicks + 1, low.Ticks)
+
+        ' A task that moves itself to another level leaves the next task at its old level its turn.
+        Dim mover As New StepTask, follower As New StepTask
+        mover.Steps.Add(Sub(en)
+                            mover.Priority = EngineTaskPriority.High
+                            en.Halt()
+                        End Sub)
+        follower.Steps.Add(Sub(en) Exit Sub)
+        low.Steps(0) = Sub(en) Exit Sub
+        engine.AddTask(mover, EngineTaskPriority.Low)
+        engine.AddTask(follower, EngineTaskPriority.Low)
+        engine.Run()
+        Assert.AreEqual(1, follower.Ticks)
+        Assert.AreEqual(1, engine.TotalTaskCount(EngineTaskPriority.High))
     End Sub
 
     <Test>

@@ -296,6 +296,7 @@ Public Class Engine
         Dim i As Integer = 0
         ' Count is re-read on each pass because a task can leave this list while it runs.
         While i <= mobjTasks(Priority).Count - 1
+            Dim objTask As IEngineTask = mobjTasks(Priority)(i)
             ExecuteTask(i, eaExec, Priority, lngTotalAllotedExecutionTime)
 
             ' Only Halt(True) stops mid-level. Halt(False) is handled by Run after the level ends.
@@ -304,7 +305,8 @@ Public Class Engine
                 Exit Sub
             End If
 
-            i += 1
+            ' A task that moved to another level has left this list, and the next one stands at i.
+            If i < mobjTasks(Priority).Count AndAlso mobjTasks(Priority)(i) Is objTask Then i += 1
         End While
 
         Dim lngTotalRunTime As Long = mobjTimer.GetTimeInfo(lanlaFen.TimeInformation.TotalTimeInTicks) - lngTotalInitialDelay
@@ -312,7 +314,7 @@ Public Class Engine
         mlngLastTotalRunTime = lngTotalRunTime
         mlngTotalLoopCount += 1
         If mlngTotalLoopCount = Long.MaxValue Then mlngTotalLoopCount = 0
-        mlngAverageTotalRunTime = lngTotalRunTime \ mlngTotalLoopCount
+        mlngAverageTotalRunTime += (lngTotalRunTime - mlngAverageTotalRunTime) \ mlngTotalLoopCount
     End Sub
     ''' <summary>
     ''' Blocks until halted. If the engine is running and paused, this call resumes it instead; if
@@ -408,6 +410,7 @@ Public Class Engine
 
         ' Covers only the Render call, not the render events.
         mlngLastTotalRenderTime = mobjTimer.GetTimeInfo(lanlaFen.TimeInformation.TotalTimeInTicks) - RenderRunTime
+        mlngAverageTotalRenderTime += (mlngLastTotalRenderTime - mlngAverageTotalRenderTime) \ mintTotalFramesRendered
 
         mobjEvents.DoAfterRender(Me, New System.EventArgs)
     End Sub
