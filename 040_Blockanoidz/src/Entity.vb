@@ -44,15 +44,15 @@ Public Class Entity
     Public Event BeforeRotationZChange(ByRef Cancel As Boolean, ByVal OldValue As Single, ByVal NewValue As Single) Implements IEntity.BeforeRotationZChange
     Public Event RotationZChanged(ByVal OldValue As Single, ByVal NewValue As Single) Implements IEntity.RotationZChanged
 
-    Protected Friend msngScaleX As Single
+    Protected Friend msngScaleX As Single = 1
     Public Event BeforeScaleXChange(ByRef Cancel As Boolean, ByVal OldValue As Single, ByVal NewValue As Single) Implements IEntity.BeforeScaleXChange
     Public Event ScaleXChanged(ByVal OldValue As Single, ByVal NewValue As Single) Implements IEntity.ScaleXChanged
 
-    Protected Friend msngScaleY As Single
+    Protected Friend msngScaleY As Single = 1
     Public Event BeforeScaleYChange(ByRef Cancel As Boolean, ByVal OldValue As Single, ByVal NewValue As Single) Implements IEntity.BeforeScaleYChange
     Public Event ScaleYChanged(ByVal OldValue As Single, ByVal NewValue As Single) Implements IEntity.ScaleYChanged
 
-    Protected Friend msngScaleZ As Single
+    Protected Friend msngScaleZ As Single = 1
     Public Event BeforeScaleZChange(ByRef Cancel As Boolean, ByVal OldValue As Single, ByVal NewValue As Single) Implements IEntity.BeforeScaleZChange
     Public Event ScaleZChanged(ByVal OldValue As Single, ByVal NewValue As Single) Implements IEntity.ScaleZChanged
 #End Region
@@ -85,8 +85,7 @@ Public Class Entity
 #Region " Construction "
     ''' <summary>
     ''' Children starts as an empty collection, so the getter returns Nothing only if a caller
-    ''' assigns Nothing. The scale fields are not set here and start at 0, and every bound field
-    ''' also starts at 0.
+    ''' assigns Nothing. The scale fields start at 1, and every bound field starts at 0.
     ''' </summary>
     Public Sub New()
         MyBase.New()
@@ -660,9 +659,9 @@ Public Class Entity
         ByRef MaxX As Single, ByRef MaxY As Single, ByRef MaxZ As Single)
 
 
-        ' Each bound is multiplied by its axis scale. Position is not applied. With scale 0, the
-        ' default, every result is 0. A negative scale swaps order: MinX = -1, MaxX = 3, ScaleX =
-        ' -2 gives MinX = 2, MaxX = -6. Callers needing min <= max must reorder.
+        ' Each bound is multiplied by its axis scale. Position is not applied. With scale 1, the
+        ' default, each result is the raw bound. A negative scale swaps order: MinX = -1, MaxX =
+        ' 3, ScaleX = -2 gives MinX = 2, MaxX = -6. Callers needing min <= max must reorder.
         MinX = Me.msngMinX * Me.msngScaleX
         MinY = Me.msngMinY * Me.msngScaleY
         MinZ = Me.msngMinZ * Me.msngScaleZ
