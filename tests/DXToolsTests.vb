@@ -54,6 +54,8 @@ Imports D3D = Microsoft.DirectX.Direct3D
         Assert.AreEqual(359, pts.Length)
         Assert.That(pts(0).X, Iz.EqualTo(10.0F).Within(0.001F))
         Assert.That(pts(90).Y, Iz.EqualTo(20.0F).Within(0.001F))
+        ' Two segments of two triangles each.
+        Assert.AreEqual(12, GeoHelpers.CreateDonut(rect, 1, 2, 0, 45, 2).Length)
     End Sub
 
     <Test> Public Sub Collision2D_FindsHitsAndMisses()

@@ -117,7 +117,7 @@ Public Module GeoHelpers
 
         NumTris = Rings * 2
 
-        VertArr = New Vector3(NumTris * 3) {}
+        VertArr = New Vector3(NumTris * 3 - 1) {}
 
         ' Both edge points start on the Y axis at their radius; every other point is this pair
         ' rotated by an angle in the third component of the rotation vector.
