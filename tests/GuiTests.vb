@@ -65,6 +65,10 @@ Public Class GuiTests
         Assert.AreEqual(New Drawing.RectangleF(300, 150, 80, 30), btn.Bounds)
         Assert.AreEqual(New Drawing.RectangleF(10, 10, 200, 100), pnl.Bounds)
         Assert.AreEqual(New Drawing.RectangleF(5, 5, 10, 10), btn.Children(0).Bounds)
+        ' A resize that another handler cancels moves nothing.
+        AddHandler root.BeforeWidthChange, Sub(s, e) e.Cancel = True
+        root.Width = 600
+        Assert.AreEqual(New Drawing.RectangleF(300, 150, 80, 30), btn.Bounds)
     End Sub
 
     <Test>

@@ -65,6 +65,8 @@ Public Class Control
     ''' or in Clone, unhooks the old parent's events and hooks the new one's.
     ''' </summary>
     Protected Friend WithEvents mobjParent As Control = Nothing
+    ' The parent's size as its last Before event found it.
+    Private mobjParentSize As SizeF
     Protected Friend mobjChildren As ControlCollection = New ControlCollection(Me)
 
     Protected Friend mstrName As String = String.Empty
@@ -799,22 +801,28 @@ Public Class Control
 #Region " Event Handlers "
 
     ''' <summary>
-    ''' Runs while the parent's bounds are still unchanged, using the difference between the
-    ''' proposed and current size. For example, a parent going from 100x80 to 150x80 passes
-    ''' WidthDiff 50 and HeightDiff 0. Only the parent's Bounds, Width and Height setters reach
-    ''' these handlers, so a change through the parent's Size property, or its Set methods with
-    ''' RaiseEvents False, does not re-anchor children.
+    ''' Runs while the parent's bounds are still unchanged, and keeps the parent's current size.
+    ''' Once the change is made, the After handler below anchors by the difference between the
+    ''' size kept and the size set. For example, a parent going from 100x80 to 150x80 passes
+    ''' WidthDiff 50 and HeightDiff 0, and a change that another handler cancels moves nothing.
+    ''' Only the parent's Bounds, Width and Height setters reach these handlers, so a change
+    ''' through the parent's Size property, or its Set methods with RaiseEvents False, does not
+    ''' re-anchor children.
     ''' </summary>
     Private Sub mobjParent_BeforeBoundsChange(ByVal sender As Object, ByVal e As CommonEventArgs.RectangleFChangeEventArgs) Handles mobjParent.BeforeBoundsChange
-        Me.ApplyAnchor(e.NewValue.Width - e.OldValue.Width, e.NewValue.Height - e.OldValue.Height)
+        mobjParentSize = e.OldValue.Size
     End Sub
 
     Private Sub mobjParent_BeforeHeightChange(ByVal sender As Object, ByVal e As CommonEventArgs.SingleChangeEventArgs) Handles mobjParent.BeforeHeightChange
-        Me.ApplyAnchor(0, e.NewValue - e.OldValue)
+        mobjParentSize = mobjParent.Bounds.Size
     End Sub
 
     Private Sub mobjParent_BeforeWidthChange(ByVal sender As Object, ByVal e As CommonEventArgs.SingleChangeEventArgs) Handles mobjParent.BeforeWidthChange
-        Me.ApplyAnchor(e.NewValue - e.OldValue, 0)
+        mobjParentSize = mobjParent.Bounds.Size
+    End Sub
+
+    Private Sub mobjParent_AfterSizeChange() Handles mobjParent.AfterBoundsChange, mobjParent.AfterWidthChange, mobjParent.AfterHeightChange
+        Me.ApplyAnchor(mobjParent.Width - mobjParentSize.Width, mobjParent.Height - mobjParentSize.Height)
     End Sub
 
     ''' <summary>
