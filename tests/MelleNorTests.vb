@@ -252,6 +252,7 @@ Public Class MelleNorTests
             Assert.IsFalse(objReader.Materials.ContainsKey("broken"))
             Assert.AreEqual(Color.FromArgb(255, 10, 20, 30).ToArgb, objReader.Materials("plain").Diffuse.ToArgb)
             Assert.IsNotInstanceOf(Of Blockanoidz.MaterialTexturedParameters)(objReader.Materials("plain"))
+            Assert.IsFalse(objReader.Materials.Remove("broken"))
         End Using
     End Sub
 

@@ -371,8 +371,8 @@ Public Class ResourceCollection(Of TKey, TValue, TSource)
     ''' Removes an item from the collection
     ''' </summary>
     Public Function Remove(ByVal key As TKey) As Boolean Implements System.Collections.Generic.IDictionary(Of TKey, TValue).Remove
-        ' A missing key throws KeyNotFoundException while these arguments are built, before
-        ' BeforeRemove is raised.
+        ' A missing key returns False before BeforeRemove is raised.
+        If Not mobjItems.ContainsKey(key) Then Return False
         Dim evt As KeyValueSourceEventArgs(Of TKey, TValue, TSource) = _
         New KeyValueSourceEventArgs(Of TKey, TValue, TSource)(mobjItems.Item(key), key, mobjItemSources.Item(key))
         Try
@@ -381,7 +381,7 @@ Public Class ResourceCollection(Of TKey, TValue, TSource)
         End Try
         If evt.Cancel Then
             evt = Nothing
-            ' False is returned only when a BeforeRemove handler cancels.
+            ' False is also returned when a BeforeRemove handler cancels.
             Return False
         End If
         ' The removed item is not disposed, even when CallDisposeOnItems is True.
