@@ -88,6 +88,8 @@ Public Class MelleNorTests
         Finally
             EndGame(objEngine)
         End Try
+        ' A renderer the engine never started disposes cleanly.
+        Call New Blockanoidz_DXRenderer.DXRenderer().Dispose()
     End Sub
 
     ' With its game data under a folder whose name has capital letters and a space, the menu's

@@ -97,7 +97,7 @@ Public Class DXRenderer : Implements IRenderer, IDisposable
     ''' Tracks the current pass. BeginRender pushes RenderingHasBegun onto an empty stack, and
     ''' each nested pass pushes and pops on top of it.
     ''' </summary>
-    Private mobjRenderMode As Stack(Of RenderMode)
+    Private mobjRenderMode As New Stack(Of RenderMode)
     Private mobjVertexDeclaration As VertexDeclaration
     Private WithEvents mobjEngine As ZiderGameEngine
 
