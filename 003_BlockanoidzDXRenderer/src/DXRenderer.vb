@@ -377,7 +377,7 @@ Public Class DXRenderer : Implements IRenderer, IDisposable
             ' Clips the text to the control's screen rectangle. The scissor stays set after
             ' this call until EndRenderingMenu resets it.
             DXTools.Graphics.SetScissorRectangle(mstrGraphics, R)
-            DrawingHelpers.DrawText(Ctrl.Font.ToString, Ctrl.Text, R, intFormat, Ctrl.TextColor)
+            DrawingHelpers.DrawText(Ctrl.Font.ToString & Ctrl.Font.Style.ToString, Ctrl.Text, R, intFormat, Ctrl.TextColor)
         End If
     End Sub
     Private Sub DrawVB(ByVal Name As String, ByVal X As Single, ByVal Y As Single, ByVal Width As Single, ByVal Height As Single)
@@ -508,7 +508,7 @@ Public Class DXRenderer : Implements IRenderer, IDisposable
         End If
 
         ' Drawn after every other pass, so the frame-rate counter sits on top at (10,10).
-        DrawingHelpers.DrawText(My.Settings.DefaultRenderFont.ToString, mobjFPSCounter.FPS.ToString, 10, 10, DrawTextFormat.NoClip, Color.White)
+        DrawingHelpers.DrawText(My.Settings.DefaultRenderFont.ToString & My.Settings.DefaultRenderFont.Style.ToString, mobjFPSCounter.FPS.ToString, 10, 10, DrawTextFormat.NoClip, Color.White)
 
         DXTools.Graphics.EndScene(mstrGraphics, True, Filter.Point, -1)
         ' Clearing the whole stack lets the next BeginRender start, because BeginRender only
@@ -554,7 +554,7 @@ Public Class DXRenderer : Implements IRenderer, IDisposable
         mobjPlaneMesh = Nothing
 
         Meshes.RemoveMesh(mstrPlane1x1)
-        Fonts.RemoveFont(My.Settings.DefaultRenderFont.ToString, True)
+        Fonts.RemoveFont(My.Settings.DefaultRenderFont.ToString & My.Settings.DefaultRenderFont.Style.ToString, True)
         VertexBuffers.RemoveVertexBuffer(mstrPlane1x1, True)
         DXTools.Graphics.ShutdownGraphics(mstrGraphics, True)
         If Not mobjDevice Is Nothing Then mobjDevice.Dispose()
@@ -623,10 +623,10 @@ Public Class DXRenderer : Implements IRenderer, IDisposable
         End If
     End Sub
     Private Sub EnsureFontExists(ByVal F As System.Drawing.Font)
-        ' Fonts are keyed by Font.ToString, so Font objects with equal descriptions share one
-        ' entry.
-        If Not Fonts.FontExists(F.ToString) Then
-            Fonts.CreateFont(F.ToString, F, False, Nothing)
+        ' Fonts are keyed by Font.ToString and the style, which ToString leaves out, so Font
+        ' objects with equal descriptions and style share one entry.
+        If Not Fonts.FontExists(F.ToString & F.Style.ToString) Then
+            Fonts.CreateFont(F.ToString & F.Style.ToString, F, False, Nothing)
         End If
     End Sub
     Public Sub BeginRenderingConsole() Implements IRenderer.BeginRenderingConsole
@@ -694,7 +694,7 @@ Public Class DXRenderer : Implements IRenderer, IDisposable
         ' history.
         DrawingHelpers.DrawLine(rctTotalBox.Left, rctTotalBox.Bottom - mobjEngine.Console.LineHeight, rctTotalBox.Width, rctTotalBox.Bottom - mobjEngine.Console.LineHeight, intBorderColor)
         DrawingHelpers.EndLineDrawing()
-        Dim strBackFont As String = My.Settings.DefaultRenderFont.ToString
+        Dim strBackFont As String = My.Settings.DefaultRenderFont.ToString & My.Settings.DefaultRenderFont.Style.ToString
         If blnCursorVisible Then
             DrawingHelpers.DrawText(strBackFont, mobjEngine.Console.Entryline & "_", 2, intCurrentY, intBackFontColor)
         Else

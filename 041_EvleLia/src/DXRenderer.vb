@@ -272,7 +272,7 @@ Public Class DXRenderer
 			' Clips the text to the control's screen rectangle. The clip stays set for the
 			' children drawn next until one of them sets its own.
 			DXTools.Graphics.SetScissorRectangle(mstrGraphics, r)
-			DXTools.DrawingHelpers.DrawText(Ctrl.Font.ToString, Ctrl.Text, r, format, Ctrl.TextColor)
+			DXTools.DrawingHelpers.DrawText(Ctrl.Font.ToString & Ctrl.Font.Style.ToString, Ctrl.Text, r, format, Ctrl.TextColor)
 		End If
 
 		For intIndex As Integer = 0 To Ctrl.Children.Count - 1
@@ -687,8 +687,9 @@ Public Class DXRenderer
 	End Sub
 
 	Private Sub EnsureFontExists(ByVal F As Font)
-		If DXTools.Fonts.FontExists(F.ToString) = False Then
-			DXTools.Fonts.CreateFont(F.ToString, F, False, Nothing)
+		' Font.ToString holds the family and size but not the style, so the style is added.
+		If DXTools.Fonts.FontExists(F.ToString & F.Style.ToString) = False Then
+			DXTools.Fonts.CreateFont(F.ToString & F.Style.ToString, F, False, Nothing)
 		End If
 	End Sub
 
