@@ -377,7 +377,7 @@ Public Class DXRenderer : Implements IRenderer, IDisposable
             ' Clips the text to the control's screen rectangle. The scissor stays set after
             ' this call until EndRenderingMenu resets it.
             DXTools.Graphics.SetScissorRectangle(mstrGraphics, R)
-            DrawingHelpers.DrawText(Ctrl.Font.ToString & Ctrl.Font.Style.ToString, Ctrl.Text, R, intFormat, Ctrl.TextColor)
+            DrawingHelpers.DrawText(FontKey(Ctrl.Font), Ctrl.Text, R, intFormat, Ctrl.TextColor)
         End If
     End Sub
     Private Sub DrawVB(ByVal Name As String, ByVal X As Single, ByVal Y As Single, ByVal Width As Single, ByVal Height As Single)
@@ -508,7 +508,7 @@ Public Class DXRenderer : Implements IRenderer, IDisposable
         End If
 
         ' Drawn after every other pass, so the frame-rate counter sits on top at (10,10).
-        DrawingHelpers.DrawText(My.Settings.DefaultRenderFont.ToString & My.Settings.DefaultRenderFont.Style.ToString, mobjFPSCounter.FPS.ToString, 10, 10, DrawTextFormat.NoClip, Color.White)
+        DrawingHelpers.DrawText(FontKey(My.Settings.DefaultRenderFont), mobjFPSCounter.FPS.ToString, 10, 10, DrawTextFormat.NoClip, Color.White)
 
         DXTools.Graphics.EndScene(mstrGraphics, True, Filter.Point, -1)
         ' Clearing the whole stack lets the next BeginRender start, because BeginRender only
@@ -554,7 +554,7 @@ Public Class DXRenderer : Implements IRenderer, IDisposable
         mobjPlaneMesh = Nothing
 
         Meshes.RemoveMesh(mstrPlane1x1)
-        Fonts.RemoveFont(My.Settings.DefaultRenderFont.ToString & My.Settings.DefaultRenderFont.Style.ToString, True)
+        Fonts.RemoveFont(FontKey(My.Settings.DefaultRenderFont), True)
         VertexBuffers.RemoveVertexBuffer(mstrPlane1x1, True)
         DXTools.Graphics.ShutdownGraphics(mstrGraphics, True)
         If Not mobjDevice Is Nothing Then mobjDevice.Dispose()
@@ -623,12 +623,17 @@ Public Class DXRenderer : Implements IRenderer, IDisposable
         End If
     End Sub
     Private Sub EnsureFontExists(ByVal F As System.Drawing.Font)
-        ' Fonts are keyed by Font.ToString and the style, which ToString leaves out, so Font
-        ' objects with equal descriptions and style share one entry.
-        If Not Fonts.FontExists(F.ToString & F.Style.ToString) Then
-            Fonts.CreateFont(F.ToString & F.Style.ToString, F, False, Nothing)
+        If Not Fonts.FontExists(FontKey(F)) Then
+            Fonts.CreateFont(FontKey(F), F, False, Nothing)
         End If
     End Sub
+    ''' <summary>
+    ''' Fonts are keyed by Font.ToString and the style, which ToString leaves out, so Font objects
+    ''' with equal descriptions and style share one entry.
+    ''' </summary>
+    Private Shared Function FontKey(ByVal F As System.Drawing.Font) As String
+        Return F.ToString & F.Style.ToString
+    End Function
     Public Sub BeginRenderingConsole() Implements IRenderer.BeginRenderingConsole
         If mobjRenderMode.Peek <> RenderMode.RenderingHasBegun Then
             Exit Sub
@@ -694,7 +699,7 @@ Public Class DXRenderer : Implements IRenderer, IDisposable
         ' history.
         DrawingHelpers.DrawLine(rctTotalBox.Left, rctTotalBox.Bottom - mobjEngine.Console.LineHeight, rctTotalBox.Width, rctTotalBox.Bottom - mobjEngine.Console.LineHeight, intBorderColor)
         DrawingHelpers.EndLineDrawing()
-        Dim strBackFont As String = My.Settings.DefaultRenderFont.ToString & My.Settings.DefaultRenderFont.Style.ToString
+        Dim strBackFont As String = FontKey(My.Settings.DefaultRenderFont)
         If blnCursorVisible Then
             DrawingHelpers.DrawText(strBackFont, mobjEngine.Console.Entryline & "_", 2, intCurrentY, intBackFontColor)
         Else

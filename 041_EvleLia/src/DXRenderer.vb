@@ -272,7 +272,7 @@ Public Class DXRenderer
 			' Clips the text to the control's screen rectangle. The clip stays set for the
 			' children drawn next until one of them sets its own.
 			DXTools.Graphics.SetScissorRectangle(mstrGraphics, r)
-			DXTools.DrawingHelpers.DrawText(Ctrl.Font.ToString & Ctrl.Font.Style.ToString, Ctrl.Text, r, format, Ctrl.TextColor)
+			DXTools.DrawingHelpers.DrawText(FontKey(Ctrl.Font), Ctrl.Text, r, format, Ctrl.TextColor)
 		End If
 
 		For intIndex As Integer = 0 To Ctrl.Children.Count - 1
@@ -687,11 +687,17 @@ Public Class DXRenderer
 	End Sub
 
 	Private Sub EnsureFontExists(ByVal F As Font)
-		' Font.ToString holds the family and size but not the style, so the style is added.
-		If DXTools.Fonts.FontExists(F.ToString & F.Style.ToString) = False Then
-			DXTools.Fonts.CreateFont(F.ToString & F.Style.ToString, F, False, Nothing)
+		If DXTools.Fonts.FontExists(FontKey(F)) = False Then
+			DXTools.Fonts.CreateFont(FontKey(F), F, False, Nothing)
 		End If
 	End Sub
+
+	''' <summary>
+	''' Font.ToString holds the family and size but not the style, so the style is added.
+	''' </summary>
+	Private Shared Function FontKey(ByVal F As Font) As String
+		Return F.ToString & F.Style.ToString
+	End Function
 
 	''' <summary>
 	''' Stops anyone removing the three console colour settings. Only Terminate can remove them,
